@@ -1,0 +1,12 @@
+namespace CNorthwindTierDemo.DataLayer
+{
+	/// <summary>
+	/// An empty class with nothing but a parameterless constructor.
+	/// </summary>
+	public class ScaffoldPlaceholder
+	{
+		public ScaffoldPlaceholder()
+		{
+		}
+	}
+}

@@ -1,0 +1,3 @@
+Partial Class BLMappings
+
+End Class

@@ -1,0 +1,3 @@
+Partial Class Criteria
+
+End Class

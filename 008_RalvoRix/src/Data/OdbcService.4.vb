@@ -5,6 +5,8 @@ Imports System.Data.Odbc
 Imports System.Text
 Imports RalvoRix.Common
 Imports RalvoRix.Enum
+Imports RalvoRix.Enum.EnumerationService
+Imports RalvoRix.Common.ValidationService
 Imports RalvoRix.Exception
 Imports RalvoRix.ExceptionHandler
 Imports System.Runtime.InteropServices

@@ -131,10 +131,10 @@ Namespace Data
                             For Each row As DataRow In sourceTable.Rows
                                 Try
                                     Dim validationFlag As Boolean = True
-                                    For Each mapping As Parameter.DBFieldMapping In command.FieldMappings
+                                    For Each mapping As DBFieldMapping In command.FieldMappings
                                         If validationFlag Then
                                             If (Not mapping.DBRules Is Nothing) AndAlso (mapping.DBRules.Count > 0) Then
-                                                For Each rule As Parameter.DBRule In mapping.DBRules
+                                                For Each rule As DBRule In mapping.DBRules
                                                     If validationFlag Then
                                                         SourceFieldName = mapping.SourceFieldName
                                                         DestinationFieldName = mapping.DestinationFieldName
@@ -205,7 +205,7 @@ Namespace Data
 
                                         ' normal Insert
                                         sqlBuilder.Append("Insert Into " & command.TableName)
-                                        For Each mapping As Parameter.DBFieldMapping In command.FieldMappings
+                                        For Each mapping As DBFieldMapping In command.FieldMappings
                                             SourceFieldName = mapping.SourceFieldName
                                             DestinationFieldName = mapping.DestinationFieldName
                                             If (Not row.IsNull(SourceFieldName)) Then
@@ -318,7 +318,7 @@ Namespace Data
                                             If Not UpdateFlag Then
                                                 sqlBuilder.Append("Insert Into " & command.TableName)
 
-                                                For Each mapping As Parameter.DBFieldMapping In command.FieldMappings
+                                                For Each mapping As DBFieldMapping In command.FieldMappings
                                                     SourceFieldName = mapping.SourceFieldName
                                                     DestinationFieldName = mapping.DestinationFieldName
                                                     If (Not row.IsNull(SourceFieldName)) Then
@@ -353,7 +353,7 @@ Namespace Data
                                                 ' their value, the DB command would not have any assignment from columns to values
                                                 ' giving no difference to a regular select command
                                                 sqlBuilder.Append("Update " & command.TableName & " SET ")
-                                                For Each mapping As Parameter.DBFieldMapping In command.FieldMappings
+                                                For Each mapping As DBFieldMapping In command.FieldMappings
                                                     SourceFieldName = mapping.SourceFieldName
                                                     DestinationFieldName = mapping.DestinationFieldName
                                                     If (Not row.IsNull(SourceFieldName)) Then
@@ -496,7 +496,7 @@ Namespace Data
                     ' Failures while copying output values are ignored, so the reader is still
                     ' returned.
                     Try
-                        For Each param As Parameter.DBParameter In DBcommand.Parameters
+                        For Each param As DBParameter In DBcommand.Parameters
                             If (param.ParameterDirection = ParameterDirection.Output) OrElse (param.ParameterDirection = ParameterDirection.InputOutput) Then
                                 param.ParameterValue = _command.Parameters(param.ParameterName).Value
                             End If
@@ -593,7 +593,7 @@ Namespace Data
                         ' Output values are copied back after Fill. Any error while doing so is
                         ' ignored, and the fill still counts as a success.
                         If DBcommand.Parameters.Count > 0 Then
-                            For Each param As Parameter.DBParameter In DBcommand.Parameters
+                            For Each param As DBParameter In DBcommand.Parameters
                                 If (param.ParameterDirection = ParameterDirection.Output) OrElse (param.ParameterDirection = ParameterDirection.InputOutput) Then
                                     param.ParameterValue = _command.Parameters(param.ParameterName).Value
                                 End If
@@ -713,7 +713,7 @@ Namespace Data
                     ' Get the return values from the PASP stored procedure
                     Try
                         If DBcommand.Parameters.Count > 0 Then
-                            For Each param As Parameter.DBParameter In DBcommand.Parameters
+                            For Each param As DBParameter In DBcommand.Parameters
                                 If (param.ParameterDirection = ParameterDirection.Output) OrElse (param.ParameterDirection = ParameterDirection.InputOutput) Then
                                     param.ParameterValue = _command.Parameters(param.ParameterName).Value
                                 End If

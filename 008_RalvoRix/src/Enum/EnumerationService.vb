@@ -149,6 +149,19 @@ Public Class EnumerationService
         CustomRule
     End Enum
 
+    'Error numbers passed to BuildRuleException by the data services
+    Public Enum ExceptionNumberType
+        GeneralException = 1001
+    End Enum
+
+    Public Enum ExceptionCodeEnum
+        CONFIGURATION_SETTING = 1001
+    End Enum
+
+    Public Enum RuleException
+        EMPTY_RULE = 1001
+    End Enum
+
 #End Region
 
 

@@ -821,7 +821,7 @@ Friend Class ConnectionBuilderForm
     Private Sub StartTableWizard()
         If ValidateLogonDetails() = True Then
             If Program.TableCreationFormInstance Is Nothing Then
-                Program.TableCreationFormInstance = New TableConfigurationForm
+                Program.TableCreationFormInstance = New TableCreationForm
             End If
             Me.Hide()
             Program.TableCreationFormInstance.Topmost = True

@@ -314,8 +314,8 @@ Public Class Lookup
                         ' An exception from the key lookups is ignored here, so one column's
                         ' failure does not stop the rest of the list.
                         Try
-                            booPrimary = FenteDor.Services.SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
-                            booForeignKey = FenteDor.Services.SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
+                            booPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
+                            booForeignKey = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                         Catch
                         End Try
 
@@ -373,8 +373,8 @@ Public Class Lookup
                         col.DataType = UtilityManager.GetNETTypeFromOdbcType(col.OdbcDataType.ToString)
 
                         Try
-                            booPrimary = FenteDor.Services.SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
-                            booForeignKey = FenteDor.Services.SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
+                            booPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
+                            booForeignKey = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                         Catch
                         End Try
 
@@ -438,8 +438,8 @@ Public Class Lookup
                         col.DataType = UtilityManager.GetNETTypeFromOleDbType(col.OleDbDataType.ToString)
 
                         Try
-                            booPrimary = FenteDor.Services.SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
-                            booForeignKey = FenteDor.Services.SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
+                            booPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
+                            booForeignKey = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                         Catch
                         End Try
 

@@ -40,7 +40,7 @@ Public NotInheritable Class Program
     Friend Shared LookupFinishInstance As LookupFinishForm = Nothing
     Friend Shared LoginBuilderInstance As LoginBuilderForm = Nothing
     Friend Shared LookupListInstance As LookupListForm = Nothing
-    Friend Shared TableCreationFormInstance As TableConfigurationForm = Nothing
+    Friend Shared TableCreationFormInstance As TableCreationForm = Nothing
     Friend Shared TableXSDRelationsInstance As TableXSDRelationsForm = Nothing
     Friend Shared RolesBuilderInstance As RolesBuilderForm = Nothing
     Friend Shared ChildDataSourceInstance As ChildDataSourceFormBuilder = Nothing

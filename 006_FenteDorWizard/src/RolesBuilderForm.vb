@@ -1,9 +1,9 @@
 Imports FenteDor.Services
-Imports FenteDor.Services.SchemaManager
-Imports FenteDor.Services.UtilityManager
-Imports FenteDor.Services.PropertyManager
-Imports FenteDor.Services.EnumerationManager
-Imports FenteDor.Services.DLClassManager
+Imports FenteDor.Wizard.SchemaManager
+Imports FenteDor.Wizard.UtilityManager
+Imports FenteDor.Wizard.PropertyManager
+Imports FenteDor.Wizard.EnumerationManager
+Imports FenteDor.Wizard.DLClassManager
 Imports System.Text
 Imports System.Windows.Forms
 Imports System.Data

@@ -3,13 +3,13 @@ Imports System.Xml
 Public Class TableCreationForm
     Inherits System.Windows.Forms.Form
 
-    Private Tables As New List(Of TableClass)
+    Public Tables As New List(Of TableClass)
 
     Sub New()
         InitializeComponent()
     End Sub
 
-    Public Sub GenerateTable(ByVal XSD As String, ByVal ConnectionString As String)
+    Public Sub GenerateTable(ByVal XSD As String, ByVal ConnectionString As String, ByVal Provider As EnumerationManager.ProviderType)
         Dim nt As New NameTable
         Dim xdoc As New XmlDocument(nt)
         Dim ns As New XmlNamespaceManager(nt)
@@ -263,9 +263,20 @@ Public Class TableCreationForm
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The next step: the relations screen gets these tables.
+    ''' </summary>
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         Try
-            Program.ConnectionBuilderInstance.Close()
+            If Program.TableXSDRelationsInstance Is Nothing Then
+                Program.TableXSDRelationsInstance = New TableXSDRelationsForm
+            End If
+            Program.TableXSDRelationsInstance.Tables = Tables
+            Program.TableXSDRelationsInstance.LoadTables()
+            Me.Hide()
+            Program.TableXSDRelationsInstance.TopMost = True
+            Program.TableXSDRelationsInstance.Show()
+            Program.TableXSDRelationsInstance.BringToFront()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try

@@ -1,4 +1,4 @@
-Imports FenteDor.Wizard.WizardEnum
+Imports FenteDor.Wizard.Program.WizardEnum
 Imports System.Windows.Forms
 Imports System.Data.OleDb
 

@@ -14,7 +14,7 @@ Public Class TableXSDRelationsForm
             _ChildTable = DirectCast(TableRelationsFrid.Columns("ChildTable"), DataGridViewComboBoxColumn)
             _ParentTable.Items.Clear()
             _ChildTable.Items.Clear()
-            For Each _Table As TableClass In TableCreationFormInstance.Tables
+            For Each _Table As TableClass In Tables
                 _ParentTable.Items.Add(_Table.TableName)
                 _ChildTable.Items.Add(_Table.TableName)
             Next

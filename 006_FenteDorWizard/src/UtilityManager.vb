@@ -445,6 +445,10 @@ Public Class UtilityManager
         End If
 
     End Function
+    ' Returns the enum value as System.Enum, so that ToString("G") gives its member name.
+    Public Shared Function GetEnumFromValue(ByVal value As [System].Enum) As [System].Enum
+        Return value
+    End Function
     ''' <summary>
     ''' Builds a command and its connection for the current select command, without opening
     ''' them; the caller owns both. A Table command gets the column-list text and no parameters.
@@ -2901,7 +2905,7 @@ Public Class UtilityManager
             For Each p As ParameterManager In ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ParameterList
                 If p.SourceColumn.ToLower = BLM.ColumnName.ToLower Then
                     p.PropertyMapping = (BLM.PropertyName)
-                    p.FieldMapping = BLM.PrivateField()
+                    p.FieldMapping = BLM.PrivateField
                     Exit For
                 End If
             Next
@@ -2909,7 +2913,7 @@ Public Class UtilityManager
                 For Each p As ParameterManager In ConnectionBuilderInstance.DataSource.DLClass.UpdateCommand.ParameterList
                     If p.SourceColumn.ToLower = BLM.ColumnName.ToLower Then
                         p.PropertyMapping = (BLM.PropertyName)
-                        p.FieldMapping = BLM.PrivateField()
+                        p.FieldMapping = BLM.PrivateField
                         Exit For
                     End If
                 Next
@@ -2918,7 +2922,7 @@ Public Class UtilityManager
                 For Each p As ParameterManager In ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.ParameterList
                     If p.SourceColumn.ToLower = BLM.ColumnName.ToLower Then
                         p.PropertyMapping = (BLM.PropertyName)
-                        p.FieldMapping = BLM.PrivateField()
+                        p.FieldMapping = BLM.PrivateField
                         Exit For
                     End If
                 Next
@@ -2927,7 +2931,7 @@ Public Class UtilityManager
                 For Each p As ParameterManager In ConnectionBuilderInstance.DataSource.DLClass.DeleteCommand.ParameterList
                     If p.SourceColumn.ToLower = BLM.ColumnName.ToLower Then
                         p.PropertyMapping = (BLM.PropertyName)
-                        p.FieldMapping = BLM.PrivateField()
+                        p.FieldMapping = BLM.PrivateField
                         Exit For
                     End If
                 Next

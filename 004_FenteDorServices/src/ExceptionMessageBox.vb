@@ -52,8 +52,8 @@ Friend Class ExceptionMessageBox
 
         If Not Exception.InnerException Is Nothing And Exception.InnerException <> String.Empty Then
             ' InnerException holds the inner exception's full ToString text, so only the part
-            ' before the first "   at " frame is shown.
-            Dim i As Integer = Exception.InnerException.IndexOf("   at ")
+            ' before the first "  at " frame is shown (Mono indents frames by two spaces, .NET by three).
+            Dim i As Integer = Exception.InnerException.IndexOf("  at ")
             If Exception.InnerException.Substring(0, i) <> String.Empty Then
                 sbMessage.Append(Environment.NewLine + "---Detail message: ")
                 sbMessage.Append(Exception.InnerException.Substring(0, i))

@@ -82,8 +82,10 @@ Public Class ExceptionPublisher : Inherits MarshalByRefObject
 
                 dbSubscriber.ConnectionString = handler.DatabaseLog.ConnectionString
                 dbSubscriber.LogTable = handler.DatabaseLog.LogTable
-                ' Any provider other than "OLEDB", blank included, selects SQL Server.
+                ' "OLEDB" selects Access and "ODBC" an ODBC driver; any other provider, blank
+                ' included, selects SQL Server.
                 If handler.DatabaseLog.Provider = "OLEDB" Then dbSubscriber.Provider = EnumerationManager.ProviderType.OLEDB Else dbSubscriber.Provider = EnumerationManager.ProviderType.SQLServer
+                If handler.DatabaseLog.Provider = "ODBC" Then dbSubscriber.Provider = EnumerationManager.ProviderType.ODBC
                 dbSubscriber.AdditionalInfo = AdditionalInfo
 
                 subscribers.Add(dbSubscriber)
@@ -110,7 +112,7 @@ Public Class ExceptionPublisher : Inherits MarshalByRefObject
                 subscribers.Add(xmlSubscriber)
             End If
 
-            If handler.DatabaseLog.DBSubscribe = "Yes" Then
+            If handler.EventLog.EventLogSubscribe = "Yes" Then
                 Dim eventLogSubscriber As New EventLogSubscriber
 
                 eventLogSubscriber.ApplicationName = handler.EventLog.EventLogApplication
@@ -230,7 +232,7 @@ Public Class ExceptionPublisher : Inherits MarshalByRefObject
         Dim publisher As New LogPublisher("Application", "Application")
         publisher.Publish(exception, additionalInfo)
     End Sub
-    Private Shared Function SerializeToXml(ByVal exception As ExceptionManager, ByVal additionalInfo As Collections.Specialized.NameValueCollection) As XmlDocument
+    Friend Shared Function SerializeToXml(ByVal exception As ExceptionManager, ByVal additionalInfo As Collections.Specialized.NameValueCollection) As XmlDocument
         Dim FenteDorRoot As String = "Root"
         Dim AddInfo As String = "AddInfo"
         Dim ExRoot As String = "Exception"

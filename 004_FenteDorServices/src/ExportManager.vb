@@ -943,10 +943,13 @@ Public Class ExportManager
 
     ''' <summary>
     ''' COMMA is 1, so the default value 0 is not COMMA and is exported as tab-separated text.
+    ''' The other names are those the callers use for the same two formats.
     ''' </summary>
     Public Enum TextExportFormat
         COMMA = 1
         TAB = 2
+        CSV = COMMA : CommaDelimited = COMMA : CommaSeparated = COMMA : TextFileCommaDelimited = COMMA
+        TabDelimited = TAB : TextFileTabDelimited = TAB
     End Enum
 
 End Class

@@ -169,9 +169,9 @@ Public Class FileManager
 	''' when a target file already exists, and the files copied before it stay.
 	''' </summary>
 	Public Shared Sub CopyFiles(ByVal sourceDir As String, ByVal destDir As String)
-		' Make sure that the paths end in a backslash
-		If Not sourceDir.EndsWith("\") Then sourceDir &= "\"
-		If Not destDir.EndsWith("\") Then destDir &= "\"
+		' Make sure that the paths end in a directory separator
+		If Not sourceDir.EndsWith(Path.DirectorySeparatorChar) Then sourceDir &= Path.DirectorySeparatorChar
+		If Not destDir.EndsWith(Path.DirectorySeparatorChar) Then destDir &= Path.DirectorySeparatorChar
 
 		' Setup the directories as arrays and then loop through and copy each file
 		Dim fileDirList() As String = Directory.GetFiles(sourceDir)

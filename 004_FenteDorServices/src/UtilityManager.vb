@@ -46,6 +46,12 @@ Public Class UtilityManager
 
         Return result.ToString()
     End Function
+    ''' <summary>
+    ''' Throws the last failure that a RalvoRix service recorded, with its message.
+    ''' </summary>
+    Friend Shared Sub ThrowLast(ByVal exceptions As ExceptionCollection)
+        Throw New ApplicationException(CType(exceptions(exceptions.Count - 1), ExceptionService).Message)
+    End Sub
     Friend Shared Function IsEvaluation() As [Boolean]
 
         Return Evaluation

@@ -508,8 +508,8 @@ Public Class DataManager
     Public Shared Sub UpdateDataset(ByVal Dataset As System.Data.DataSet, ByVal CommandPath As String)
         Dim dbc_Slct, dbc_Ins, dbc_Upd, dbc_Del As System.Data.IDbCommand
 
-        ' Each call reloads the file and creates a separate connection. The file must define all
-        ' four command sections, because a missing section throws inside GetCommand.
+        ' Each call reloads the file and creates a separate connection. A command section the
+        ' file lacks gives no command, and rows needing it then fail in Update.
         dbc_Slct = GetCommand(CommandPath, EnumerationManager.CommandActionType.SelectCommand)
         dbc_Ins = GetCommand(CommandPath, EnumerationManager.CommandActionType.InsertCommand)
         dbc_Upd = GetCommand(CommandPath, EnumerationManager.CommandActionType.UpdateCommand)
@@ -768,6 +768,8 @@ Public Class DataManager
         ' definition file.
         oDoc.XmlResolver = Nothing
         oDoc.Load(CommandPath)
+        ' A definition file without the requested command section gives no command.
+        If oDoc.DocumentElement.SelectSingleNode("DLClass/" & Type.ToString) Is Nothing Then Return Nothing
 
         Select Case Type
             Case EnumerationManager.CommandActionType.SelectCommand
@@ -794,13 +796,14 @@ Public Class DataManager
         ConnString = oDoc.DocumentElement.SelectSingleNode("DLClass/Connection/ConnectionString").InnerText
 
         'the parameters colletion
-        If Not oDoc.DocumentElement.SelectNodes("DLClass/SelectCommand/ParameterList") Is Nothing Then
-            ' Parameters are read from the SelectCommand section whatever Type was requested. The
-            ' loop below attaches each one to the command being built.
-            CmdNodes = oDoc.DocumentElement.SelectNodes("DLClass/SelectCommand/ParameterList/Parameter")
+        If Not oDoc.DocumentElement.SelectNodes("DLClass/" & Type.ToString & "/Parameters") Is Nothing Then
+            ' Parameters are read from the requested command's section. The loop below attaches
+            ' each one to the command being built.
+            CmdNodes = oDoc.DocumentElement.SelectNodes("DLClass/" & Type.ToString & "/Parameters/Parameter")
         End If
 
-        ' Provider must be exactly "SQLServer", "OleDb", "Access", "Oracle" or "Odbc". Any other
+        ' Provider must be exactly "SQLServer", "OleDb" or "OLEDB", "Access", "Oracle", or "Odbc" or
+        ' "ODBC" (the wizard writes the upper-case names). Any other
         ' value falls through and the function returns Nothing. Callers then skip every provider
         ' branch.
         Select Case ConnProvider
@@ -824,18 +827,18 @@ Public Class DataManager
 
                             Dim oSQLParam As New SqlClient.SqlParameter
                             oSQLParam.ParameterName = CmdNode.Attributes("Name").Value
-                            ' CType on a String converts through its numeric value, so SqlDataType
-                            ' must hold the SqlDbType number. Direction, by contrast, is parsed by
-                            ' member name, for example "Input" or "InputOutput".
-                            oSQLParam.SqlDbType = CType(CmdNode.Attributes("SqlDataType").Value, SqlDbType)
+                            ' SqlDataType and Direction are parsed by member name, for example
+                            ' "VarChar" and "Input" or "InputOutput".
+                            oSQLParam.SqlDbType = CType([Enum].Parse(GetType(SqlDbType), CmdNode.Attributes("SqlDataType").Value), SqlDbType)
                             ' Size is converted from the attribute text on assignment, so
                             ' non-numeric text throws here.
                             oSQLParam.Size = CmdNode.Attributes("Size").Value
                             oSQLParam.SourceColumn = CmdNode.Attributes("SourceColumn").Value
-                            ' Value must be whole-number text: "42" becomes 42L. Text like "4.5",
-                            ' or an empty attribute, throws FormatException and no command is
-                            ' returned.
-                            oSQLParam.Value = Long.Parse(CmdNode.Attributes("Value").Value)
+                            ' Value, where given, must be whole-number text: "42" becomes 42L. Text
+                            ' like "4.5", or an empty attribute, throws FormatException and no
+                            ' command is returned. Without one (the wizard writes none) it is NULL.
+                            oSQLParam.Value = DBNull.Value
+                            If Not CmdNode.Attributes("Value") Is Nothing Then oSQLParam.Value = Long.Parse(CmdNode.Attributes("Value").Value)
                             oSQLParam.Direction = CType([Enum].Parse(GetType(ParameterDirection), CmdNode.Attributes("Direction").Value), ParameterDirection)
                             oSQLCmd.Parameters.Add(oSQLParam)
                             oSQLParam = Nothing
@@ -846,7 +849,7 @@ Public Class DataManager
 
                 oReturnCmd = oSQLCmd
 
-            Case "OleDb", "Access" ' Ole Db and other Odbc connections''''''''''''''''''''''''''''''''''''''''''''''''
+            Case "OleDb", "OLEDB", "Access" ' Ole Db and other Odbc connections''''''''''''''''''''''''''''''''''''''''''''''''
 
                 Dim oOleDbConn As New OleDb.OleDbConnection(ConnString)
                 Dim oOleDbCmd As New OleDb.OleDbCommand(CmdText, oOleDbConn)
@@ -867,7 +870,8 @@ Public Class DataManager
                             oOleDbParam.OleDbType = CType([Enum].Parse(GetType(System.Data.OleDb.OleDbType), CmdNode.Attributes("OleDbDataType").Value), System.Data.OleDb.OleDbType)
                             oOleDbParam.Size = CmdNode.Attributes("Size").Value
                             oOleDbParam.SourceColumn = CmdNode.Attributes("SourceColumn").Value
-                            oOleDbParam.Value = Long.Parse(CmdNode.Attributes("value").Value)
+                            oOleDbParam.Value = DBNull.Value
+                            If Not CmdNode.Attributes("Value") Is Nothing Then oOleDbParam.Value = Long.Parse(CmdNode.Attributes("Value").Value)
                             oOleDbParam.Direction = CType([Enum].Parse(GetType(ParameterDirection), CmdNode.Attributes("Direction").Value), ParameterDirection)
                             oOleDbCmd.Parameters.Add(oOleDbParam)
                             oOleDbParam = Nothing
@@ -893,12 +897,13 @@ Public Class DataManager
                         For Each CmdNode As System.Xml.XmlNode In CmdNodes
 
                             Dim oOracleParam As New OracleClient.OracleParameter
-                            oOracleParam.ParameterName = CmdNode.Attributes("@Name").Value
-                            oOracleParam.OracleType = CType(CmdNode.Attributes("@SqlDataType").Value, OracleClient.OracleType)
-                            oOracleParam.Size = CInt(CmdNode.Attributes("@Size").Value)
-                            oOracleParam.SourceColumn = CmdNode.Attributes("@SourceColumn").Value
-                            oOracleParam.Value = CmdNode.Attributes("@Value").Value
-                            oOracleParam.Direction = CType([Enum].Parse(GetType(ParameterDirection), CmdNode.Attributes("@Direction").Value), ParameterDirection)
+                            oOracleParam.ParameterName = CmdNode.Attributes("Name").Value
+                            oOracleParam.OracleType = CType([Enum].Parse(GetType(OracleClient.OracleType), CmdNode.Attributes("OracleDataType").Value), OracleClient.OracleType)
+                            oOracleParam.Size = CInt(CmdNode.Attributes("Size").Value)
+                            oOracleParam.SourceColumn = CmdNode.Attributes("SourceColumn").Value
+                            oOracleParam.Value = DBNull.Value
+                            If Not CmdNode.Attributes("Value") Is Nothing Then oOracleParam.Value = CmdNode.Attributes("Value").Value
+                            oOracleParam.Direction = CType([Enum].Parse(GetType(ParameterDirection), CmdNode.Attributes("Direction").Value), ParameterDirection)
                             oOracleCmd.Parameters.Add(oOracleParam)
                             oOracleParam = Nothing
 
@@ -908,7 +913,7 @@ Public Class DataManager
 
                 oReturnCmd = oOracleCmd
 
-            Case "Odbc" ' Odbc '''''''''''''''''''''''''''''''''''''''''''''''''''
+            Case "Odbc", "ODBC" ' Odbc '''''''''''''''''''''''''''''''''''''''''''''''''''
 
                 Dim oOdbcConn As New Odbc.OdbcConnection(ConnString)
                 Dim oOdbcCmd As New Odbc.OdbcCommand(CmdText, oOdbcConn)
@@ -923,12 +928,13 @@ Public Class DataManager
                         For Each CmdNode As System.Xml.XmlNode In CmdNodes
 
                             Dim oOdbcParam As New Odbc.OdbcParameter
-                            oOdbcParam.ParameterName = CmdNode.Attributes("@Name").Value
-                            oOdbcParam.OdbcType = CType(CmdNode.Attributes("@SqlDataType").Value, Odbc.OdbcType)
-                            oOdbcParam.Size = CInt(CmdNode.Attributes("@Size").Value)
-                            oOdbcParam.SourceColumn = CmdNode.Attributes("@SourceColumn").Value
-                            oOdbcParam.Value = CmdNode.Attributes("@Value").Value
-                            oOdbcParam.Direction = CType([Enum].Parse(GetType(ParameterDirection), CmdNode.Attributes("@Direction").Value), ParameterDirection)
+                            oOdbcParam.ParameterName = CmdNode.Attributes("Name").Value
+                            oOdbcParam.OdbcType = CType([Enum].Parse(GetType(Odbc.OdbcType), CmdNode.Attributes("OdbcDataType").Value), Odbc.OdbcType)
+                            oOdbcParam.Size = CInt(CmdNode.Attributes("Size").Value)
+                            oOdbcParam.SourceColumn = CmdNode.Attributes("SourceColumn").Value
+                            oOdbcParam.Value = DBNull.Value
+                            If Not CmdNode.Attributes("Value") Is Nothing Then oOdbcParam.Value = CmdNode.Attributes("Value").Value
+                            oOdbcParam.Direction = CType([Enum].Parse(GetType(ParameterDirection), CmdNode.Attributes("Direction").Value), ParameterDirection)
                             oOdbcCmd.Parameters.Add(oOdbcParam)
                             oOdbcParam = Nothing
 

@@ -934,11 +934,13 @@ Public Class ExportManager
 
     Private Shared Function EncodeHtml(ByVal value As Object) As String
         ' Nothing and DBNull both render as empty text. CStr converts using the current culture,
-        ' which is en-US if an Excel export ran earlier on this thread.
+        ' which is en-US if an Excel export ran earlier on this thread. WebUtility encodes as
+        ' HttpUtility does; on Mono the first HttpUtility call makes System.Web take over the
+        ' configuration, and the FenteDor/ExceptionLog section could no longer be read.
         If value Is Nothing OrElse Convert.IsDBNull(value) Then
             Return String.Empty
         End If
-        Return HttpUtility.HtmlEncode(CStr(value))
+        Return Net.WebUtility.HtmlEncode(CStr(value))
     End Function
 
     ''' <summary>

@@ -68,6 +68,7 @@ Public Class ExceptionTests
         Assert.Contains("Subject: Exception", mail.Result)
         Assert.Contains("Message: outer failure", mail.Result)
         Assert.Contains(Directory.GetFiles(eventLogDir, "*.log", SearchOption.AllDirectories), Function(entry) File.ReadAllText(entry).Contains("outer failure"))
+        Assert.NotNull(System.Configuration.ConfigurationManager.GetSection("FenteDor/ExceptionLog"))
     End Sub
 
     ''' <summary>A one-message SMTP listener: returns what the client sent after DATA.</summary>

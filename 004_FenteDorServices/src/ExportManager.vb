@@ -934,19 +934,24 @@ Public Class ExportManager
 
     Private Shared Function EncodeHtml(ByVal value As Object) As String
         ' Nothing and DBNull both render as empty text. CStr converts using the current culture,
-        ' which is en-US if an Excel export ran earlier on this thread.
+        ' which is en-US if an Excel export ran earlier on this thread. WebUtility encodes as
+        ' HttpUtility does; on Mono the first HttpUtility call makes System.Web take over the
+        ' configuration, and the FenteDor/ExceptionLog section could no longer be read.
         If value Is Nothing OrElse Convert.IsDBNull(value) Then
             Return String.Empty
         End If
-        Return HttpUtility.HtmlEncode(CStr(value))
+        Return Net.WebUtility.HtmlEncode(CStr(value))
     End Function
 
     ''' <summary>
     ''' COMMA is 1, so the default value 0 is not COMMA and is exported as tab-separated text.
+    ''' The other names are those the callers use for the same two formats.
     ''' </summary>
     Public Enum TextExportFormat
         COMMA = 1
         TAB = 2
+        CSV = COMMA : CommaDelimited = COMMA : CommaSeparated = COMMA : TextFileCommaDelimited = COMMA
+        TabDelimited = TAB : TextFileTabDelimited = TAB
     End Enum
 
 End Class

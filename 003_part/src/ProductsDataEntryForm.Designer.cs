@@ -137,6 +137,7 @@ partial class ProductsDataEntryForm
         this.SupplierIDComboBox.Size = new System.Drawing.Size(175, 20);
       this.SupplierIDComboBox.TabIndex = 4;
         this.SupplierIDComboBox.FormattingEnabled = true;
+        this.SupplierIDComboBox.SelectedIndexChanged += new System.EventHandler(this.SupplierIDComboBox_SelectedIndexChanged);
         // 
         // CategoryIDLabel
         // 
@@ -164,6 +165,7 @@ partial class ProductsDataEntryForm
         this.CategoryIDComboBox.Size = new System.Drawing.Size(175, 20);
       this.CategoryIDComboBox.TabIndex = 5;
         this.CategoryIDComboBox.FormattingEnabled = true;
+        this.CategoryIDComboBox.SelectedIndexChanged += new System.EventHandler(this.CategoryIDComboBox_SelectedIndexChanged);
         // 
         // QuantityPerUnitLabel
         // 

@@ -584,6 +584,8 @@ var RowFieldList = new StringCollection();
         // Fetch a fresh record on every navigation, so edits to the previous object are not
         // carried over.
         BLProductsObject = BLProducts.GetRecord(ProductID);
+        // Delete and "Export Current Record" act on the record shown, also after navigation.
+        this.ProductID = ProductID;
         BLProductsBindingSource.DataSource = BLProductsObject;
     }
     
@@ -592,6 +594,7 @@ var RowFieldList = new StringCollection();
         // Read-only mode hides Save, Delete, Add and Cancel and disables the input fields.
         DisableControls();
         BLProductsObject = BLProducts.GetRecord(ProductID);
+        this.ProductID = ProductID;
         BLProductsBindingSource.DataSource = BLProductsObject;
     }
 

@@ -421,6 +421,8 @@ Public Class CustomersDataEntryForm
         ' record stays bound in an editable form.
         EnableControls()
         BLCustomersObject = BLCustomers.GetRecord(CustomerID)
+        ' Delete and "Export Current Record" act on the record shown, also after navigation.
+        Me.CustomerID = CustomerID
         BLCustomersBindingSource.DataSource = BLCustomersObject
         ' The orders grid is rebound to the child collection of the newly loaded customer, so it
         ' always shows that customer's orders.
@@ -431,6 +433,7 @@ Public Class CustomersDataEntryForm
     Public Sub ViewData(ByVal CustomerID As String)
         DisableControls()
         BLCustomersObject = BLCustomers.GetRecord(CustomerID)
+        Me.CustomerID = CustomerID
         BLCustomersBindingSource.DataSource = BLCustomersObject
         BLCustomersOrdersBindingSource.DataSource = BLCustomersObject.OrdersCollection
     End Sub

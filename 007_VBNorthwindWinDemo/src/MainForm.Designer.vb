@@ -25,6 +25,7 @@ Partial Class MainForm
         Me.mnuSearch = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuCustomers = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuProducts = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuOrders = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuTools = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuNotepad = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuCalculator = New System.Windows.Forms.ToolStripMenuItem()
@@ -67,6 +68,12 @@ Partial Class MainForm
         Me.mnuProducts.Name = "mnuProducts"
         Me.mnuProducts.Size = New System.Drawing.Size(35, 20)
         Me.mnuProducts.Text = "Products"
+        '
+        'mnuOrders
+        '
+        Me.mnuOrders.Name = "mnuOrders"
+        Me.mnuOrders.Size = New System.Drawing.Size(35, 20)
+        Me.mnuOrders.Text = "Orders"
         '
         'mnuNotepad
         '
@@ -140,7 +147,7 @@ Partial Class MainForm
         Me.mnuSearch.Name = "mnuSearch"
         Me.mnuSearch.Size = New System.Drawing.Size(35, 20)
         Me.mnuSearch.Text = "&Search"
-        Me.mnuSearch.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCustomers, Me.mnuProducts})
+        Me.mnuSearch.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCustomers, Me.mnuProducts, Me.mnuOrders})
         '
         'mnuTools
         '
@@ -188,6 +195,7 @@ Partial Class MainForm
     Friend WithEvents mnuSearch As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuCustomers As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuProducts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOrders As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTools As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuNotepad As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuCalculator As System.Windows.Forms.ToolStripMenuItem

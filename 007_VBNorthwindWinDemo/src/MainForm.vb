@@ -79,6 +79,23 @@ Public Class MainForm
 
     End Sub
 
+    Private Sub mnuOrders_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOrders.Click
+
+        Dim methodName As String = "mnuOrders_Click"
+
+        Try
+
+            OrdersSearchForm.MdiParent = Me
+            OrdersSearchForm.Show()
+
+        Catch ex As Exception
+
+            PublishException(ex, methodName)
+
+        End Try
+
+    End Sub
+
     Private Sub mnuNotepad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNotepad.Click
 
         Dim methodName As String = "mnuNotepad_Click"

@@ -528,6 +528,9 @@ Public Class BLCustomers
     ''' Orders are deleted before the customer row they belong to.
     ''' </summary>
     Private Sub DataPortal_Delete(ByVal criteria As Criteria)
+        ' This instance was made by the data portal for the delete, so the customer's orders are
+        ' loaded first.
+        mOrdersCollection = CustomersOrdersCollection.GetChildren(criteria.CustomerID)
         OrdersCollection.Delete()
         DLCustomers.DeleteRecord(criteria.CustomerID)
     End Sub

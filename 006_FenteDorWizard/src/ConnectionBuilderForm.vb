@@ -279,7 +279,7 @@ Friend Class ConnectionBuilderForm
 
     End Sub
 
-    Private Sub optOracleIntegrated_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub optOracleIntegrated_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optOracleIntegrated.CheckedChanged
         If optOracleIntegrated.Checked Then
             txtOracleUsername.Enabled = False
             txtOraclePassword.Enabled = False
@@ -289,7 +289,7 @@ Friend Class ConnectionBuilderForm
         End If
     End Sub
 
-    Private Sub optOracleSecurity_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub optOracleSecurity_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optOracleCustom.CheckedChanged
         If optOracleCustom.Checked = True Then
             txtOracleUsername.Enabled = True
             txtOraclePassword.Enabled = True
@@ -725,8 +725,8 @@ Friend Class ConnectionBuilderForm
                             If Program.LookupBuilderInstance.optSelectTable.Checked Then
                                 Program.LookupBuilderInstance.LoadTables()
                             Else
-                                If Program.CommandBuilderInstance.optSelectSP.Checked Then
-                                    Program.CommandBuilderInstance.LoadStoredProcedures()
+                                If Program.LookupBuilderInstance.optSelectSP.Checked Then
+                                    Program.LookupBuilderInstance.LoadStoredProcedures()
                                 End If
                             End If
                         End If

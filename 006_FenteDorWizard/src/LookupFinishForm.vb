@@ -22,19 +22,16 @@ Public Class LookupFinishForm
             ' the user comes back to this step.
             Me.Hide()
 
-            ' Only a lookup source goes back to an earlier step. The lookup builder is preferred,
-            ' and the roles builder is shown only when no lookup builder exists.
-            If Program.ConnectionBuilderInstance.DSourceType = EnumerationManager.DataSourceType.Lookup Then
+            ' A lookup source goes back to the lookup builder, a login source to the roles
+            ' builder.
+            If Program.ConnectionBuilderInstance.DSourceType = EnumerationManager.DataSourceType.Lookup AndAlso Program.LookupBuilderInstance IsNot Nothing Then
 
-                If Program.LookupBuilderInstance IsNot Nothing Then
+                Program.LookupBuilderInstance.Show()
+                Program.LookupBuilderInstance.BringToFront()
+            ElseIf Program.RolesBuilderInstance IsNot Nothing Then
 
-                    Program.LookupBuilderInstance.Show()
-                    Program.LookupBuilderInstance.BringToFront()
-                ElseIf Program.RolesBuilderInstance IsNot Nothing Then
-
-                    Program.RolesBuilderInstance.Show()
-                    Program.RolesBuilderInstance.BringToFront()
-                End If
+                Program.RolesBuilderInstance.Show()
+                Program.RolesBuilderInstance.BringToFront()
             End If
 
         Catch ex As Exception

@@ -695,12 +695,12 @@ Public Class LookupListForm
     End Sub
 
     ''' <summary>
-    ''' Saves the lookups under the name "Northwind", then closes ConnectionBuilderInstance.
+    ''' Saves the lookups into the current project, then closes ConnectionBuilderInstance.
     ''' </summary>
     Private Sub bntFinish_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bntFinish.Click
         Try
             CreateLookups()
-            UtilityManager.SaveLookups(LookupsCol, "Northwind")
+            UtilityManager.SaveLookups(LookupsCol, Program.ProjectName)
             Program.ConnectionBuilderInstance.Close()
         Catch ex As Exception
             UtilityManager.DisplayException(ex, Me)

@@ -30,8 +30,8 @@ Public Class SingleLookupSelectionForm
                     If Program.LookupBuilderInstance.optSelectTable.Checked Then
                         Program.LookupBuilderInstance.LoadTables()
 
-                    ElseIf Program.CommandBuilderInstance.optSelectSP.Checked Then
-                        Program.CommandBuilderInstance.LoadStoredProcedures()
+                    ElseIf Program.LookupBuilderInstance.optSelectSP.Checked Then
+                        Program.LookupBuilderInstance.LoadStoredProcedures()
                     End If
                 End If
 

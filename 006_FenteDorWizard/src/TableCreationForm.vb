@@ -4,6 +4,9 @@ Public Class TableCreationForm
     Inherits System.Windows.Forms.Form
 
     Public Tables As New List(Of TableClass)
+    ' The table shown in the grid and the data set the grid edits.
+    Private ShownTable As TableClass
+    Private ShownColumns As Columns
 
     Sub New()
         InitializeComponent()
@@ -18,6 +21,10 @@ Public Class TableCreationForm
         Dim Elements As XmlNodeList
 
         Dim searchText As String = FenteDor.Services.FileManager.ReadFile(XSD)
+        ' Coming back from the connection screen reads the XSD anew.
+        Tables.Clear()
+        TableComBox.Items.Clear()
+        ShownTable = Nothing
 
         ' Any "xsd:" after the first character selects the "xsd" prefix; otherwise "xs" is
         ' assumed. The prefix matters for the literal text checks on each element's type
@@ -170,7 +177,30 @@ Public Class TableCreationForm
         Next
         ColumnsGrid.DataSource = ColumnDataSet
         ColumnsGrid.DataMember = ColumnDataSet.ColumnTable.TableName
+        ShownTable = Table
+        ShownColumns = ColumnDataSet
+    End Sub
 
+    ''' <summary>
+    ''' Writes the grid's rows back to the columns of the table shown, so the relations step and
+    ''' Finish create the columns as configured here.
+    ''' </summary>
+    Private Sub SaveColumTable()
+        If ShownTable Is Nothing Then Return
+        ColumnsGrid.EndEdit()
+        ShownTable.Columns.Clear()
+        For Each row As Columns.ColumnTableRow In ShownColumns.ColumnTable.Rows
+            If row.RowState <> DataRowState.Deleted AndAlso Not row.IsNull("ColumnName") Then
+                Dim CC As New ColumnClass
+                CC.ColumnName = row.ColumnName
+                If Not row.IsNull("DataType") Then CC.DataType = row.DataType
+                If Not row.IsNull("Size") Then CC.Size = row.Size
+                If Not row.IsNull("Nullable") Then CC.Nullable = row.Nullable
+                If Not row.IsNull("IsPrimaryKey") Then CC.IsPrimaryKey = row.IsPrimaryKey
+                If Not row.IsNull("IsAutoNumber") Then CC.IsAutoNumber = row.IsAutoNumber
+                ShownTable.Columns.Add(CC)
+            End If
+        Next
 
     End Sub
 
@@ -180,6 +210,7 @@ Public Class TableCreationForm
     ''' </summary>
     Private Sub TableComBox_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles TableComBox.SelectionChangeCommitted
         Try
+            SaveColumTable()
             For Each t As TableClass In Tables
                 If t.TableName = TableComBox.SelectedItem.ToString Then
                     BuildColumTable(t)
@@ -268,6 +299,7 @@ Public Class TableCreationForm
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         Try
+            SaveColumTable()
             If Program.TableXSDRelationsInstance Is Nothing Then
                 Program.TableXSDRelationsInstance = New TableXSDRelationsForm
             End If

@@ -268,6 +268,7 @@ Public Class TableListForm
     Public Sub GetTableList()
         Try
             Me.Cursor = Cursors.WaitCursor
+            TableList.Clear()
             For Each tnode As TreeNode In tvwTables.Nodes
                 ' Only top-level nodes are read, and each node's Text is the table name.
                 If tnode.Checked = True Then TableList.Add(tnode.Text)

@@ -103,7 +103,7 @@ Public Class TableRelations
 
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Overrides Function Clone() As System.Data.DataSet
-        Dim cln As BLMappings = CType(MyBase.Clone(), BLMappings)
+        Dim cln As TableRelations = CType(MyBase.Clone(), TableRelations)
         cln.InitVars()
         cln.SchemaSerializationMode = Me.SchemaSerializationMode
         Return cln

@@ -623,7 +623,7 @@ Public Class UtilityManager
     ''' Runs the generated procedure script on SQL Server inside one transaction. On success it
     ''' rewrites every command of type Table in the XML file to call its new procedure, then
     ''' saves the file and a copy of the script. Sql is the text built with separator "G" and is
-    ''' split on that character before running. SqlDoc is the "GO" version that is written to
+    ''' split at the separator lines before running. SqlDoc is the "GO" version that is written to
     ''' disk.
     ''' </summary>
     Private Shared Sub ExecuteBatchQuery(ByVal XmlDoc As XmlDocument, ByVal Sql As String, ByVal SqlDoc As String, ByVal CommandPath As String)
@@ -674,11 +674,14 @@ Public Class UtilityManager
             cmd.Transaction = tran
 
             Try
-                Dim sqllist As String() = Sql.Split("G"c)
+                ' The batches end at the lines that hold only the separator.
+                Dim sqllist As String() = System.Text.RegularExpressions.Regex.Split(Sql, "^\s*G\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
                 Dim query As String
                 For Each query In sqllist
-                    cmd.CommandText = query.Trim()
-                    cmd.ExecuteNonQuery()
+                    If query.Trim() <> String.Empty Then
+                        cmd.CommandText = query.Trim()
+                        cmd.ExecuteNonQuery()
+                    End If
                 Next
                 ' A command can be missing from the file, hence the presence check on each
                 ' block. For example, BuildDataCommands sets UpdateCommand to Nothing for
@@ -3249,10 +3252,11 @@ Public Class UtilityManager
         ConnectionBuilderInstance.DataSource.DLClass.Connection.ConnectionString = newConnString
         SaveDataEntryDataSource(path)
         Try
-            ' Procedures are made only for SQL Server, and only when the table list's chkSP
-            ' box is checked. Any error is ignored, so the saved file stays.
+            ' Procedures are made only for SQL Server, and only when the chkSP box of the table
+            ' list (several tables) or of the command screen (one table) is checked. Any error is
+            ' ignored, so the saved file stays.
             If ConnectionBuilderInstance.DataSource.DLClass.Connection.Provider = EnumerationManager.ProviderType.SQLServer Then
-                If TableListInstance.chkSP.Checked Then
+                If If(TableListInstance IsNot Nothing, TableListInstance.chkSP, CommandBuilderInstance.chkSP).Checked Then
                     GenerateStoredProcedures(path)
                 End If
             End If

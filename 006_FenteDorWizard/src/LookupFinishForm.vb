@@ -249,7 +249,7 @@ Public Class LookupFinishForm
             Else
 
                 Dim xmll As New XmlDocument
-                Dim filePath As String = UtilityManager.GetAssemblyDirectory() & "\Projects\Lookup\" & Program.ConnectionBuilderInstance.ExistingLookupDataSource.Name & ".xml"
+                Dim filePath As String = UtilityManager.GetProjectDirectory(ProjectName) & "\Lookup\" & Program.ConnectionBuilderInstance.ExistingLookupDataSource.Name & ".xml"
                 ' A new Solution is assigned before the file is read. If the file has no Solution
                 ' element, the lookup keeps this empty one.
                 Program.ConnectionBuilderInstance.Lookup.Solution = New SolutionClassManager

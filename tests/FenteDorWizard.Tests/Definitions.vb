@@ -10,12 +10,17 @@ Friend Module Definitions
             .Database = "Northwind", .UserID = "sa", .Security = EnumerationManager.SecurityType.Custom, .ConnectionTimeout = 7}
     End Function
 
-    ''' <summary>Writes a definition with the given root element (DataSource, Lookup or LoginDataSource).</summary>
+    ''' <summary>
+    ''' Writes a definition with the given root element (DataSource, Lookup or LoginDataSource).
+    ''' A DataSource reads its table through a Table select command keyed on the table's ID.
+    ''' </summary>
     Friend Function Write(ByVal root As String, ByVal name As String) As String
         Dim definition As Object
         Select Case root
             Case "DataSource"
-                definition = New DataSourceManager With {.Name = name, .DLClass = New DLClassManager With {.Connection = Connection()}}
+                Dim selectCommand As New CommandManager With {.ObjectName = name, .TableBaseName = name, .CommandText = "select * from " & name}
+                selectCommand.ParameterList.Add(New ParameterManager With {.Name = "@ID", .SourceColumn = "ID", .SqlDataType = SqlDbType.Int, .Direction = ParameterDirection.Input})
+                definition = New DataSourceManager With {.Name = name, .DLClass = New DLClassManager With {.Connection = Connection(), .SelectCommand = selectCommand}}
             Case "Lookup"
                 Dim lookup As New LPClassManager With {.Name = name}
                 lookup.LPClass.Connection = Connection()

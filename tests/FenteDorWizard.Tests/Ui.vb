@@ -86,6 +86,60 @@ Friend Module Ui
             End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Starts the data source wizard and sets up what its first screen hands on after a
+    ''' successful connection test (which needs a SQL Server): the connection, the data source
+    ''' type and, for a reopened definition, the loaded file.
+    ''' </summary>
+    Friend Function Behind(ByVal type As FenteDor.Wizard.EnumerationManager.DataSourceType, ByVal project As String, Optional ByVal definition As String = "") As FenteDor.Wizard.ConnectionBuilderForm
+        For Each folder As String In {"DataEntry", "Login", "Lookup"}
+            Directory.CreateDirectory(Path.Combine(WizardDirectory(), "Projects", project, folder))
+        Next
+        Start(FenteDor.Wizard.Program.WizardEnum.Datasource, project, definition)
+        Dim form = FenteDor.Wizard.Program.ConnectionBuilderInstance
+        Run(Sub()
+                form.DSourceType = type
+                form.Connection.Provider = FenteDor.Wizard.EnumerationManager.ProviderType.SQLServer
+                form.Connection.DataSource = "(local)"
+                form.Connection.Database = "Northwind"
+                form.Connection.ConnectionTimeout = 1
+                form.Connection.UserID = "sa"
+                form.Connection.Password = ""
+                Try
+                    form.Connection.TestConnection()
+                Catch ex As Exception
+                End Try
+                If form.DataSource.DLClass Is Nothing Then form.DataSource.DLClass = New FenteDor.Wizard.DLClassManager
+                form.DataSource.DLClass.Connection = form.Connection
+                form.Lookup.LPClass.Connection = form.Connection
+                If form.Login.DLClass Is Nothing Then form.Login.DLClass = New FenteDor.Wizard.DLLoginClassManager
+                form.Login.DLClass.Connection = form.Connection
+                form.Hide()
+            End Sub)
+        Return form
+    End Function
+
+    ''' <summary>Shows a screen the way the one before it does, and returns it.</summary>
+    Friend Function Open(Of T As Form)(ByVal create As Func(Of T)) As T
+        Dim screen As T = Nothing
+        Run(Sub()
+                screen = create()
+                screen.TopMost = True
+                screen.Show()
+            End Sub)
+        Return screen
+    End Function
+
+    ''' <summary>Sets the text of a control of a screen, as a user types it.</summary>
+    Friend Sub Type(ByVal screen As Form, ByVal name As String, ByVal text As String)
+        Run(Sub() screen.Controls.Find(name, True)(0).Text = text)
+    End Sub
+
+    ''' <summary>The path of a file in a project folder, with this system's separators.</summary>
+    Friend Function ProjectFile(ByVal project As String, ByVal folder As String, ByVal name As String) As String
+        Return Path.Combine(WizardDirectory(), "Projects", project, folder, name & ".xml")
+    End Function
+
     ''' <summary>The wizard's visible screens, by type name.</summary>
     Friend Function VisibleScreens() As List(Of String)
         Dim names As New List(Of String)

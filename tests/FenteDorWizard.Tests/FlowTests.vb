@@ -1,0 +1,199 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports FenteDor.Wizard
+Imports Xunit
+
+''' <summary>
+''' The screens after the connection screen, each opened as the screen before it opens it. They
+''' begin behind the connection test (Ui.Behind); the database jobs end at the SQL Server client.
+''' </summary>
+Public Class FlowTests
+
+    <Fact>
+    Public Sub DataEntryScreensGoForwardBackAndCancel()
+        Ui.Behind(EnumerationManager.DataSourceType.DataEntry, "FlowEntry")
+        Dim selection = Ui.Open(Function() New SingleSelectionForm())
+        Program.SingleSelectionInstance = selection
+        ' Single: the command screen opens and lists the tables, which asks the database.
+        Ui.Click(selection.btnNext)
+        Assert.Equal({"CommandBuilderForm"}, Ui.VisibleScreens().ToArray())
+        Assert.Equal({"A table or view  for the select command must be selected"}, Ui.Click(Program.CommandBuilderInstance.btnNext).ToArray())
+        Ui.Click(Program.CommandBuilderInstance.btnPrevious)
+        Assert.Equal({"SingleSelectionForm"}, Ui.VisibleScreens().ToArray())
+        ' Multiple: the table list, which needs at least one table checked.
+        Ui.Run(Sub() selection.optMultiple.Checked = True)
+        Ui.Click(selection.btnNext)
+        Assert.Equal({"TableListForm"}, Ui.VisibleScreens().ToArray())
+        Assert.Equal({"You must select at least one table"}, Ui.Click(Program.TableListInstance.btnNext).ToArray())
+        Ui.Click(Program.TableListInstance.btnPrevious)
+        Assert.Equal({"SingleSelectionForm"}, Ui.VisibleScreens().ToArray())
+        ' Cancel asks first; No keeps the wizard, Yes ends it with all its screens.
+        Ui.Answer = DialogResult.No
+        Assert.Equal({"Are you sure you want to cancel?"}, Ui.Click(selection.btnCancel).ToArray())
+        Assert.Equal({"SingleSelectionForm"}, Ui.VisibleScreens().ToArray())
+        Ui.Answer = DialogResult.Yes
+        Ui.Click(selection.btnCancel)
+        Assert.Empty(Ui.VisibleScreens())
+        Assert.Null(Program.ConnectionBuilderInstance)
+        Assert.Null(Program.CommandBuilderInstance)
+    End Sub
+
+    <Fact>
+    Public Sub LookupSelectionOpensTheLookupBuilderForStoredProcedures()
+        Ui.Behind(EnumerationManager.DataSourceType.Lookup, "FlowLookup")
+        Dim selection = Ui.Open(Function() New SingleLookupSelectionForm())
+        Program.SingleLookupSelectionInstance = selection
+        Program.LookupBuilderInstance = Ui.Open(Function() New LookupBuilderForm())
+        Ui.Run(Sub()
+                   Program.LookupBuilderInstance.Hide()
+                   Program.LookupBuilderInstance.optSelectSP.Checked = True
+               End Sub)
+        ' The procedures are read from the database: only the client's error is shown.
+        Dim shown = Ui.Click(selection.btnNext)
+        Assert.All(shown, Sub(message) Assert.Contains("SNI", message))
+        Assert.Equal({"LookupBuilderForm"}, Ui.VisibleScreens().ToArray())
+        Ui.Click(Program.LookupBuilderInstance.btnPrevious)
+        Assert.Equal({"SingleLookupSelectionForm"}, Ui.VisibleScreens().ToArray())
+    End Sub
+
+    <Theory>
+    <InlineData("Lookup")>
+    <InlineData("LoginDataSource")>
+    Public Sub ReopenedLookupOrLoginIsWrittenBackOnFinish(ByVal root As String)
+        Dim project As String = "Reopen" & root
+        Dim folder As String = If(root = "Lookup", "Lookup", "Login")
+        Dim type = If(root = "Lookup", EnumerationManager.DataSourceType.Lookup, EnumerationManager.DataSourceType.Login)
+        Dim saved As String = Ui.ProjectFile(project, folder, "Saved")
+        Directory.CreateDirectory(Path.GetDirectoryName(saved))
+        File.Copy(Definitions.Write(root, "Saved"), saved, True)
+        Dim form = Ui.Behind(type, project, saved)
+        If type = EnumerationManager.DataSourceType.Login Then
+            ' The login flow ends after the roles screen.
+            Program.RolesBuilderInstance = Ui.Open(Function() New RolesBuilderForm())
+            Ui.Run(Sub() Program.RolesBuilderInstance.Hide())
+        End If
+        Dim finish = Ui.Open(Function() New LookupFinishForm())
+        Program.LookupFinishInstance = finish
+        Assert.Equal("Saved", finish.Controls.Find("txtName", True)(0).Text)
+        ' Previous goes back to the screen before: the roles screen for a login source.
+        If type = EnumerationManager.DataSourceType.Login Then
+            Ui.Click(finish.btnPrevious)
+            Assert.Equal({"RolesBuilderForm"}, Ui.VisibleScreens().ToArray())
+            Ui.Run(Sub() finish.Show())
+        End If
+        Ui.Type(finish, "txtClassName", "SavedClass")
+        Ui.Type(finish, "txtDescription", "written back")
+        Assert.Empty(Ui.Click(finish.bntFinish))
+        Assert.Null(Program.ConnectionBuilderInstance)
+        Dim text As String = File.ReadAllText(saved)
+        Assert.Contains("written back", text)
+        Assert.Contains("SavedClass", text)
+        Assert.Contains("<" & root, text)
+    End Sub
+
+    <Fact>
+    Public Sub NewLookupFinishRefusesAnExistingName()
+        File.Delete(Ui.ProjectFile("FlowLookupName", "Lookup", "Shippers"))
+        Ui.Behind(EnumerationManager.DataSourceType.Lookup, "FlowLookupName")
+        Dim finish = Ui.Open(Function() New LookupFinishForm())
+        Program.LookupFinishInstance = finish
+        Ui.Type(finish, "txtClassName", "Shippers")
+        Ui.Type(finish, "txtName", "Shippers")
+        Assert.Empty(Ui.Click(finish.bntFinish))
+        Assert.True(File.Exists(Ui.ProjectFile("FlowLookupName", "Lookup", "Shippers")))
+        Ui.Behind(EnumerationManager.DataSourceType.Lookup, "FlowLookupName")
+        finish = Ui.Open(Function() New LookupFinishForm())
+        Program.LookupFinishInstance = finish
+        Ui.Type(finish, "txtClassName", "Shippers")
+        Ui.Type(finish, "txtName", "Shippers")
+        Assert.Equal({"Data source already exists"}, Ui.Click(finish.bntFinish).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DataEntryFinishWritesTheDefinitionAndRunsTheStoredProcedureScript()
+        Dim project As String = "FlowFinish"
+        Dim saved As String = Ui.ProjectFile(project, "DataEntry", "Categories")
+        Directory.CreateDirectory(Path.GetDirectoryName(saved))
+        File.Copy(Definitions.Write("DataSource", "Categories"), saved, True)
+        Ui.Behind(EnumerationManager.DataSourceType.DataEntry, project, saved)
+        Program.CommandBuilderInstance = Ui.Open(Function() New CommandBuilderForm())
+        Ui.Run(Sub()
+                   Program.CommandBuilderInstance.Hide()
+                   Program.CommandBuilderInstance.chkSP.Checked = True
+               End Sub)
+        Program.ConnectionBuilderInstance.DataSource = Program.ConnectionBuilderInstance.ExistingDataSource
+        Program.ChildDataSourceInstance = Ui.Open(Function() New ChildDataSourceFormBuilder())
+        Ui.Run(Sub() Program.ChildDataSourceInstance.Hide())
+        Dim finish = Ui.Open(Function() New FinishForm())
+        Program.FinishInstance = finish
+        Assert.Equal("Categories", finish.Controls.Find("txtName", True)(0).Text)
+        Ui.Type(finish, "txtDescription", "written back")
+        ' The definition is saved, the script is made from the template, and running it on
+        ' SQL Server fails here with the client's error, which is shown.
+        Dim shown = Ui.Click(finish.bntFinish)
+        Assert.Contains("SNI", Assert.Single(shown))
+        Assert.Contains("written back", File.ReadAllText(saved))
+        Dim script As String = File.ReadAllText(Path.Combine(Ui.WizardDirectory(), "Projects", "temp.txt"))
+        Assert.Contains("spSelectCategories", script)
+        Assert.Contains(vbLf & "GO", script)
+        ' Previous goes back to the child data source screen.
+        Ui.Click(finish.btnPrevious)
+        Assert.Equal({"ChildDataSourceFormBuilder"}, Ui.VisibleScreens().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ProjectScreensGoFromTheLookupListToTheTableList()
+        Dim project As String = "FlowProject" & Guid.NewGuid().ToString("N")
+        Ui.Start(Program.WizardEnum.Project, "")
+        Dim form = Program.ConnectionBuilderInstance
+        Ui.Run(Sub()
+                   form.Connection.ConnectionTimeout = 1
+                   Program.ProjectName = project
+                   form.DataSource.DLClass = New DLClassManager With {.Connection = form.Connection}
+                   form.Lookup.LPClass.Connection = form.Connection
+                   form.Hide()
+               End Sub)
+        Program.LookupListInstance = Ui.Open(Function() New LookupListForm())
+        Ui.Click(Program.LookupListInstance.btnNext)
+        Assert.Equal({"TableListForm"}, Ui.VisibleScreens().ToArray())
+        Ui.Click(Program.TableListInstance.btnPrevious)
+        Assert.Equal({"LookupListForm"}, Ui.VisibleScreens().ToArray())
+        Ui.Click(Program.LookupListInstance.btnPrevious)
+        Assert.Equal({"ConnectionBuilderForm"}, Ui.VisibleScreens().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TableWizardConfiguresTheXsdTablesAndTheirRelations()
+        Ui.Start(Program.WizardEnum.Table, "FlowTable")
+        Dim form = Program.ConnectionBuilderInstance
+        Ui.Run(Sub()
+                   form.txtXSD.Text = Path.Combine(AppContext.BaseDirectory, "Orders.xsd")
+                   form.Connection.ConnectionTimeout = 1
+                   form.Hide()
+               End Sub)
+        ' As the connection screen's Next does after its test.
+        Dim tables = Ui.Open(Function()
+                                 Program.TableCreationFormInstance = New TableCreationForm()
+                                 Program.TableCreationFormInstance.GenerateTable(form.txtXSD.Text, form.Connection.ConnectionString, form.Connection.Provider)
+                                 Return Program.TableCreationFormInstance
+                             End Function)
+        Assert.Equal({"Customer", "Order"}, tables.TableComBox.Items.Cast(Of String).ToArray())
+        ' The primary key set in the grid reaches the table handed on.
+        Ui.Run(Sub() tables.ColumnsGrid.Rows(0).Cells("IsPrimaryKeyDataGridViewCheckBoxColumn").Value = True)
+        Ui.Click(tables.btnOK)
+        Dim relations = Program.TableXSDRelationsInstance
+        Assert.Equal({"TableXSDRelationsForm"}, Ui.VisibleScreens().ToArray())
+        Assert.Same(tables.Tables, relations.Tables)
+        Assert.True(relations.Tables(0).Columns(0).IsPrimaryKey)
+        Assert.Equal({"Customer", "Order"}, relations.ParentTable.Items.Cast(Of String).ToArray())
+        Ui.Click(relations.btnPrevious)
+        Assert.Equal({"TableCreationForm"}, Ui.VisibleScreens().ToArray())
+        Ui.Click(tables.btnOK)
+        ' Finish creates each table on SQL Server; here each one reports the client's error.
+        Dim shown = Ui.Click(relations.bntFinish)
+        Assert.Equal(2, shown.Count)
+        Assert.All(shown, Sub(message) Assert.Contains("cannot be created", message))
+        Assert.Null(Program.ConnectionBuilderInstance)
+    End Sub
+
+End Class

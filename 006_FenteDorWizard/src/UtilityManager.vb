@@ -435,7 +435,7 @@ Public Class UtilityManager
         ' the named members.
         If enumType.BaseType Is GetType([System].Enum) Then
             Dim p As System.Reflection.FieldInfo() = enumType.GetFields(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static)
-            Dim parList(p.Length) As [System].Enum
+            Dim parList(p.Length - 1) As [System].Enum
             For i As Integer = 0 To p.Length - 1
                 parList(i) = DirectCast(p(i).GetValue(Nothing), [System].Enum)
             Next

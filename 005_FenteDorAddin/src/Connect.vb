@@ -556,7 +556,7 @@ Public Class Connect
                 Else
                     ProjExt = "CSharp"
                     FileExt = ".cs"
-                    GenerateWinDataEntryForm(strMiscellaneousPath, ApplicationObject.ActiveDocument.ProjectItem.ContainingProject.Name, "CSharp")
+                    GenerateWinMainForm(strMiscellaneousPath, ApplicationObject.ActiveDocument.ProjectItem.ContainingProject.Name, False, "CSharp")
                 End If
 
                 Return
@@ -616,7 +616,7 @@ Public Class Connect
                 Else
                     ProjExt = "CSharp"
                     FileExt = ".cs"
-                    GenerateWinDataEntryForm(strMiscellaneousPath, ApplicationObject.ActiveDocument.ProjectItem.ContainingProject.Name, "CSharp")
+                    GenerateWebGlobal(strMiscellaneousPath, ApplicationObject.ActiveDocument.ProjectItem.ContainingProject.Name, "CSharp")
                 End If
 
                 Return

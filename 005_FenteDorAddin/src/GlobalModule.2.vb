@@ -798,9 +798,10 @@ Partial Module GlobalModule
             Try
                 ' Every piece runs on the same connection and transaction. A failure in any piece
                 ' rolls back the pieces already run, and the command file is not saved.
-                Dim sqlString() As String = Sql.Split("G"c)
+                Dim sqlString() As String = System.Text.RegularExpressions.Regex.Split(Sql, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                 For Each sql1 As String In sqlString
+                    If sql1.Trim().Length = 0 Then Continue For
                     PermissionCmd.CommandText = sql1.Trim
                     PermissionCmd.ExecuteNonQuery()
                 Next

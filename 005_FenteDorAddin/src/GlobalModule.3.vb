@@ -344,14 +344,14 @@ Partial Module GlobalModule
                     ChildDSName = n.SelectSingleNode("Name").InnerText
                     ChildCollectionClassName = n.SelectSingleNode("@CollectionClassName").Value
                     ChildClassName = n.SelectSingleNode("@ChildClassName").Value
-                    GenerateBLClass(GetProjectDirectory(ProjectName) & " \DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
+                    GenerateBLClass(GetProjectDirectory(ProjectName) & "\DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
                 Next
             Else
                 For Each n As XmlNode In DSCollection
                     ChildDSName = n.SelectSingleNode("Name").InnerText
                     ChildCollectionClassName = n.SelectSingleNode("@CollectionClassName").Value
                     ChildClassName = n.SelectSingleNode("@ChildClassName").Value
-                    GenerateBLClass(GetProjectDirectory(ProjectName) & " \DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
+                    GenerateBLClass(GetProjectDirectory(ProjectName) & "\DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
                 Next
             End If
         End If
@@ -457,8 +457,8 @@ Partial Module GlobalModule
                     XsltParams.AddParam("ChildClassName", "", ChildClassName)
                     XsltParams.AddParam("CurrentDate", "", Date.Today.ToLongDateString)
 
-                    GenerateBLClass(GetProjectDirectory(ProjectName) & " \DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
-                    GenerateDLClass(GetProjectDirectory(ProjectName) & " \DataEntry\" & ChildDSName & ".xml", DLProjectName, Language)
+                    GenerateBLClass(GetProjectDirectory(ProjectName) & "\DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
+                    GenerateDLClass(GetProjectDirectory(ProjectName) & "\DataEntry\" & ChildDSName & ".xml", DLProjectName, Language)
 
                     GenerateBLChildCollectionClass(CommandPath, ChildCollectionName, XsltParams, BLProjectName, Language)
                 Next
@@ -473,8 +473,8 @@ Partial Module GlobalModule
                     XsltParams.AddParam("ChildCollectionName", "", ChildCollectionName)
                     XsltParams.AddParam("ChildClassName", "", ChildClassName)
 
-                    GenerateBLClass(GetProjectDirectory(ProjectName) & " \DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
-                    GenerateDLClass(GetProjectDirectory(ProjectName) & " \DataEntry\" & ChildDSName & ".xml", DLProjectName, Language)
+                    GenerateBLClass(GetProjectDirectory(ProjectName) & "\DataEntry\" & ChildDSName & ".xml", BLProjectName, DLProjectName, Language, True)
+                    GenerateDLClass(GetProjectDirectory(ProjectName) & "\DataEntry\" & ChildDSName & ".xml", DLProjectName, Language)
 
                     GenerateBLChildCollectionClass(CommandPath, ChildCollectionName, XsltParams, BLProjectName, Language)
                 Next

@@ -521,8 +521,8 @@ Partial Friend Module GlobalModule
 
     ''' <summary>
     ''' CommandName is a name, not a path. The description must already exist as CommandName.xml in
-    ''' the projects directory. When SearchDatasource returns False, the call ends without any
-    ''' message.
+    ''' the DataEntry folder of the selected project (GlobalModule.ProjectName). When it does not,
+    ''' the call ends without any message.
     ''' </summary>
     Friend Sub GenerateTypedDataset(ByVal CommandName As String, ByVal ProjectName As String)
 
@@ -545,11 +545,11 @@ Partial Friend Module GlobalModule
         CodeDoc = New XmlDocument
         DestPath = GetProjectsDirectory()
 
-        XmlPath = DestPath & "\" & CommandName & ".xml"
+        XmlPath = GetDataEntryDirectory(GlobalModule.ProjectName) & "\" & CommandName & ".xml"
 
         ProjItem = Nothing
 
-        If Not (SearchDatasource(CommandName, ContentTypeEnum.Command)) Then
+        If Not File.Exists(XmlPath) Then
             Exit Sub
         End If
 

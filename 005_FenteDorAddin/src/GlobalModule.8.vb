@@ -120,11 +120,11 @@ Partial Module GlobalModule
 
         sel.StartOfDocument(False)
 
-        If sel.FindPattern(RegionName, vsFindOptions.vsFindOptionsWildcards) Then
+        If sel.FindPattern(RegionName) Then
             sel.LineDown()
             sel.SelectLine()
             sel.Insert(Content)
-        ElseIf sel.FindPattern(NewRegion, vsFindOptions.vsFindOptionsWildcards) Then
+        ElseIf sel.FindPattern(NewRegion) Then
             sel.LineDown()
             sel.SelectLine()
             sel.Insert(Content)
@@ -279,11 +279,11 @@ Partial Module GlobalModule
         Dim StartLine As Long
         Dim StartCol As Long
 
-        If sel.FindPattern(PrivateRegion, vsFindOptions.vsFindOptionsWildcards) Then
+        If sel.FindPattern(PrivateRegion) Then
             StartLine = sel.TopPoint.Line
             StartCol = sel.TopPoint.AtStartOfLine
 
-            If sel.FindPattern(EndRegion, vsFindOptions.vsFindOptionsWildcards) Then
+            If sel.FindPattern(EndRegion) Then
                 sel.SwapAnchor()
                 sel.MoveToDisplayColumn(StartLine, StartCol, True)
                 sel.Delete()
@@ -328,11 +328,11 @@ Partial Module GlobalModule
         Dim StartLine As Long
         Dim StartCol As Long
 
-        If sel.FindPattern(PublicRegion, vsFindOptions.vsFindOptionsWildcards) Then
+        If sel.FindPattern(PublicRegion) Then
             StartLine = sel.TopPoint.Line
             StartCol = sel.TopPoint.AtStartOfLine
 
-            If sel.FindPattern(EndRegion, vsFindOptions.vsFindOptionsWildcards) Then
+            If sel.FindPattern(EndRegion) Then
                 sel.SwapAnchor()
                 sel.MoveToDisplayColumn(StartLine, StartCol, True)
                 sel.Delete()
@@ -557,7 +557,7 @@ Partial Module GlobalModule
 
         sel.StartOfDocument(False)
 
-        If sel.FindPattern("#Region", vsFindOptions.vsFindOptionsWildcards) Then
+        If sel.FindPattern("#Region") Then
             While sel.FindPattern("<summary>", vsFindOptions.vsFindOptionsWildcards)
                 StartLine = sel.TopPoint.Line
                 StartCol = sel.TopPoint.AtStartOfLine

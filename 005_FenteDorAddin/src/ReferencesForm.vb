@@ -1,6 +1,6 @@
 Public Class ReferencesForm
 
-    Inherits WizardTemplate
+    Inherits FenteDor.Wizard.WizardTemplate
 
     ' Flags to verify what type of projects are present
     Dim IsWin As Boolean = False
@@ -22,7 +22,7 @@ Public Class ReferencesForm
     Private Sub btnPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrevious.Click
         Try
             Me.Hide()
-            ReferencesFormInstance.Show()
+            SolutionFormInstance.Show()
         Catch ex As Exception
 
         End Try

@@ -414,6 +414,7 @@ Public Class TreeViewUserControl
 
         End Select
 
+        Program.WizardType = Program.WizardEnum.DataSource
         Program.Main(String.Empty)
     End Sub
     ''' <summary>
@@ -476,6 +477,7 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateLookupClass(CommandPath, DLProj.Name, "CSharp")
                         End If
                     Else
                         ' In a project with a project file the language comes from the file
@@ -488,6 +490,7 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateLookupClass(CommandPath, DLProj.Name, "CSharp")
                         End If
                     End If
 
@@ -502,6 +505,7 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateDLLoginClass(CommandPath, DLProj.Name, "CSharp")
                         End If
                     Else
                         If String.Compare(Path.GetExtension(DLProj.FullName), ".vbproj") = 0 Then
@@ -511,6 +515,7 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateDLLoginClass(CommandPath, DLProj.Name, "CSharp")
                         End If
                     End If
 
@@ -538,6 +543,7 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateDLClass(CommandPath, DLProj.Name, "CSharp")
                         End If
                     Else
                         If String.Compare(Path.GetExtension(DLProj.FullName), ".vbproj") = 0 Then
@@ -547,6 +553,7 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateDLClass(CommandPath, DLProj.Name, "CSharp")
                         End If
                     End If
 
@@ -572,6 +579,8 @@ Public Class TreeViewUserControl
 
                                 ProjExt = "CSharp"
                                 FileExt = ".cs"
+                                Call GenerateBLClass(CommandPath, BLProj.Name, DLProj.Name, "CSharp", False)
+                                Call GenerateBLChildAndCollectionClasses(CommandPath, BLProj.Name, DLProj.Name, "CSharp")
                             End If
 
                         Else
@@ -586,6 +595,8 @@ Public Class TreeViewUserControl
 
                                 ProjExt = "CSharp"
                                 FileExt = ".cs"
+                                Call GenerateBLClass(CommandPath, BLProj.Name, DLProj.Name, "CSharp", False)
+                                Call GenerateBLChildAndCollectionClasses(CommandPath, BLProj.Name, DLProj.Name, "CSharp")
                             End If
                         End If
                     ElseIf WebOnly Then
@@ -601,6 +612,8 @@ Public Class TreeViewUserControl
 
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GenerateBLClass(CommandPath, BLProj.Name, Nothing, "CSharp", False)
+                            Call GenerateBLChildAndCollectionClasses(CommandPath, BLProj.Name, Nothing, "CSharp")
                         End If
 
                     Else
@@ -633,6 +646,8 @@ Public Class TreeViewUserControl
 
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GlobalModule.GenerateWinSearchForm(CommandPath, WinProj.Name, "CSharp")
+                            Call GlobalModule.GenerateWinDataEntryForm(CommandPath, WinProj.Name, "CSharp")
                         End If
                     Else
 
@@ -646,6 +661,8 @@ Public Class TreeViewUserControl
 
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GlobalModule.GenerateWinSearchForm(CommandPath, WinProj.Name, "CSharp")
+                            Call GlobalModule.GenerateWinDataEntryForm(CommandPath, WinProj.Name, "CSharp")
                         End If
                     End If
 
@@ -663,6 +680,8 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GlobalModule.GenerateWebSearchForm(CommandPath, WebProj.Name, "CSharp")
+                            Call GlobalModule.GenerateWebDataEntryForm(CommandPath, WebProj.Name, "CSharp")
 
                         End If
                     Else
@@ -674,6 +693,8 @@ Public Class TreeViewUserControl
                         Else
                             ProjExt = "CSharp"
                             FileExt = ".cs"
+                            Call GlobalModule.GenerateWebSearchForm(CommandPath, WebProj.Name, "CSharp")
+                            Call GlobalModule.GenerateWebDataEntryForm(CommandPath, WebProj.Name, "CSharp")
 
                         End If
                     End If
@@ -2391,7 +2412,7 @@ Public Class TreeViewUserControl
         WinProj = Nothing
         WebProj = Nothing
 
-        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing Or XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
+        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing OrElse XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
             'No Solution element
             'Crear el elemento
             CreateSolutionNode(XmlDoc, CommandPath)
@@ -2443,7 +2464,7 @@ Public Class TreeViewUserControl
         WinProj = Nothing
         WebProj = Nothing
 
-        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing Or XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
+        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing OrElse XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
             'No Solution element
             'Crear el elemento
             CreateSolutionNode(XmlDoc, CommandPath)
@@ -2519,7 +2540,7 @@ Public Class TreeViewUserControl
         WinProj = Nothing
         WebProj = Nothing
 
-        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing Or XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
+        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing OrElse XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
             'No Solution element
             'Crear el elemento
             CreateSolutionNode(XmlDoc, CommandPath)
@@ -2630,7 +2651,7 @@ Public Class TreeViewUserControl
         WinProj = Nothing
         WebProj = Nothing
 
-        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing Or XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
+        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing OrElse XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
             'No Solution element
             'Crear el elemento
             CreateSolutionNode(XmlDoc, CommandPath)
@@ -2717,7 +2738,7 @@ Public Class TreeViewUserControl
 
         XmlDoc.Load(CommandPath)
 
-        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing Or XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
+        If XmlDoc.DocumentElement.SelectSingleNode("Solution") Is Nothing OrElse XmlDoc.DocumentElement.SelectSingleNode("Solution").Attributes("Name") Is Nothing Then
             'No Solution element
             'Crear el elemento
             CreateSolutionNode(XmlDoc, CommandPath)

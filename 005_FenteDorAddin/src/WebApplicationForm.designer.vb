@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class WebApplicationForm
-    Inherits FenteDorAddin.WizardTemplate
+    Inherits FenteDor.Wizard.WizardTemplate
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -650,7 +650,7 @@ Public Class ValidationService
         Catch e As System.Exception
             Dim exception1 As ExceptionService
             exception1 = CommonService.BuildException(e, "ValidateRule")
-            exceptions.Add(e)
+            exceptions.Add(exception1)
             Return False
         End Try
     End Function
@@ -846,7 +846,7 @@ Public Class ValidationService
         Catch e As System.Exception
             Dim exception1 As ExceptionService
             exception1 = CommonService.BuildException(e, "ValidateRule")
-            exceptions.Add(e)
+            exceptions.Add(exception1)
             Return False
         End Try
     End Function

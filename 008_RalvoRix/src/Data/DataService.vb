@@ -420,6 +420,7 @@ Namespace Data
                     End Try
 
             End Select
+            Return ret
 
         End Function
 
@@ -702,6 +703,7 @@ Namespace Data
                     End Try
 
             End Select
+            Return ret
 
         End Function
 
@@ -1442,6 +1444,7 @@ Namespace Data
                     End Try
 
             End Select
+            Return ret
 
         End Function
 #End Region
@@ -1716,6 +1719,7 @@ Namespace Data
                     End Try
 
             End Select
+            Return ret
 
         End Function
 #End Region
@@ -1986,6 +1990,7 @@ Namespace Data
                     End Try
 
             End Select
+            Return ret
 
         End Function
 #End Region
@@ -2233,6 +2238,7 @@ Namespace Data
                     End Try
 
             End Select
+            Return ret
 
         End Function
 #End Region

@@ -255,10 +255,10 @@ Namespace Data
                                             Dim ex As DBExceptionService = Me.BuildRuleException(1001, "The primary key for updating the data must be provided", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
                                             exceptions.Add(ex)
                                             ex = Nothing
-                                            ' Exit Function returns the default False, but the
-                                            ' Finally block still runs and commits what earlier
-                                            ' rows wrote if no transactional row had failed.
-                                            Exit Function
+                                            ' Returns False, but the Finally block still runs
+                                            ' and commits what earlier rows wrote if no
+                                            ' transactional row had failed.
+                                            Return False
                                         Else
 
                                             Dim keySql, keys, sql As String

@@ -362,8 +362,8 @@ Namespace Xml
         Friend Shared Function ExecuteUpdateCommand(ByVal DBcommand As RalvoRix.Data.DBSelectCommand, ByVal dataSet As DataSet, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xmlFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xml"
-                Dim xsdFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xsd"
+                Dim xmlFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xml")
+                Dim xsdFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xsd")
                 Dim dataService As New DataService
                 'do we need to save the dataset schema, or should one already be in existance.
                 dataService.SaveXml(dataSet, xmlFile, XmlWriteMode.IgnoreSchema, exceptions)
@@ -380,8 +380,8 @@ Namespace Xml
         Friend Shared Function ExecuteUpdateCommand(ByVal DBcommand As RalvoRix.Data.DBSelectCommand, ByVal dataTable As DataTable, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xmlFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xml"
-                Dim xsdFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xsd"
+                Dim xmlFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xml")
+                Dim xsdFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xsd")
                 Dim dataService As New DataService
                 'do we need to save the dataset schema, or should one already be in existance.
                 dataService.SaveXml(dataTable, xmlFile, XmlWriteMode.IgnoreSchema, exceptions)
@@ -398,8 +398,8 @@ Namespace Xml
         Friend Shared Function ExecuteSelectCommand(ByVal DBcommand As RalvoRix.Data.DBSelectCommand, ByVal dataSet As DataSet, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xmlFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xml"
-                Dim xsdFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xsd"
+                Dim xmlFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xml")
+                Dim xsdFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xsd")
 
                 'do not throw an error here simply return false to indicate that
                 'the xml file could not be found
@@ -429,7 +429,7 @@ Namespace Xml
         Friend Shared Function ExecuteSelectPackage(ByVal package As RalvoRix.Data.DBSelectPackage, ByVal dataSet As DataSet, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xsdFile As String = package.Commands(0).ConnectionString & "\" & package.Commands(0).CommandText & ".xsd"
+                Dim xsdFile As String = Path.Combine(package.Commands(0).ConnectionString, package.Commands(0).CommandText & ".xsd")
                 Dim command As RalvoRix.Data.DBSelectCommand
                 Dim commandFile As String
 
@@ -438,7 +438,7 @@ Namespace Xml
                 Dim xmlDataDocument As New XmlDataDocument(dataSet)
 
                 For Each command In package.Commands
-                    commandFile = command.ConnectionString & "\" & command.CommandText & ".xml"
+                    commandFile = Path.Combine(command.ConnectionString, command.CommandText & ".xml")
                     xmlDataDocument.Load(commandFile)
                 Next command
 

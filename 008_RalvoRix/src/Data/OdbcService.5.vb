@@ -572,7 +572,7 @@ Namespace Data
                     ' Checks if startRecord contains valid value and use in Fill as
                     ' begin point to gather records from data source
                     If startRecord > 0 Then
-                        returnValue = adapter.Fill(dataSet, 1, startRecord, sqlString)
+                        returnValue = adapter.Fill(dataSet, 0, startRecord, sqlString)
                     Else
                         ' fills value from the begining 
                         returnValue = adapter.Fill(dataSet, sqlString)
@@ -585,7 +585,7 @@ Namespace Data
                     ' Fills Schema if the param FillSchema is TRUE
                     ' Retreives original columns names from the data source, gathering in the DataSet
                     If DBcommand.FillSchema Then
-                        adapter.FillSchema(dataSet, SchemaType.Source)
+                        adapter.FillSchema(dataSet, SchemaType.Source, sqlString)
                     End If
 
                     ' Get the return values from the PASP stored procedure
@@ -694,7 +694,7 @@ Namespace Data
                     ' Checks if startRecord contains valid value and use in Fill as
                     ' begin point to gather records from data source
                     If startRecord > 0 Then
-                        returnValue = adapter.Fill(dataSet, 1, startRecord, sqlString)
+                        returnValue = adapter.Fill(dataSet, 0, startRecord, sqlString)
                     Else
                         ' fills value from the begining 
                         returnValue = adapter.Fill(dataSet, sqlString)
@@ -707,7 +707,7 @@ Namespace Data
                     ' Fills Schema if the param FillSchema is TRUE
                     ' Retreives original columns names from the data source, gathering in the DataSet
                     If DBcommand.FillSchema Then
-                        adapter.FillSchema(dataSet, SchemaType.Source)
+                        adapter.FillSchema(dataSet, SchemaType.Source, sqlString)
                     End If
 
                     ' Get the return values from the PASP stored procedure

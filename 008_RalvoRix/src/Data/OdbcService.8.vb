@@ -201,7 +201,7 @@ Namespace Data
                             ' blocks below record that.
                             dataSet.Tables(tableName).BeginLoadData()
                             If maxRecords > 0 Then
-                                recordsAffected = dataAdapter.Fill(dataSet, 1, maxRecords, tableName)
+                                recordsAffected = dataAdapter.Fill(dataSet, 0, maxRecords, tableName)
                             Else
                                 recordsAffected = dataAdapter.Fill(dataSet, tableName)
                             End If
@@ -209,7 +209,7 @@ Namespace Data
                             If obj.FillSchema Then
                                 ' FillSchema runs the select command again in schema-only mode and
                                 ' adds the source schema to dataSet after the rows are loaded.
-                                dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                                dataAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                             End If
                             ' Now apply the output parameters to the DBParameters
                             ' Added: 17/02/03
@@ -236,13 +236,13 @@ Namespace Data
 
                             dataSet.Tables(tableName).BeginLoadData()
                             If maxRecords > 0 Then
-                                recordsAffected = dataAdapter.Fill(dataSet, 1, maxRecords, tableName)
+                                recordsAffected = dataAdapter.Fill(dataSet, 0, maxRecords, tableName)
                             Else
                                 recordsAffected = dataAdapter.Fill(dataSet, tableName)
                             End If
                             dataSet.Tables(tableName).EndLoadData()
                             If obj.FillSchema Then
-                                dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                                dataAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                             End If
                             If _command.Connection.State = ConnectionState.Open Then
                                 ' Closed before the output parameters are read. The values remain

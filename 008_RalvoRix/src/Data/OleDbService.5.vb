@@ -669,11 +669,10 @@ Namespace Data
                 'call the database and begin to fill the datatable object.
                 dataSet.Tables(tableName).BeginLoadData()
 
-                ' startRecord is zero-based, so Fill(dataSet, 1, numCount, ...) skips the first
-                ' result row. For example, numCount 10 loads rows 2 through 11. With numCount zero
-                ' or less, all rows are loaded.
+                ' startRecord is zero-based, so Fill(dataSet, 0, numCount, ...) loads the first
+                ' numCount result rows. With numCount zero or less, all rows are loaded.
                 If numCount > 0 Then
-                    returnRows = sqlAdapter.Fill(dataSet, 1, numCount, tableName)
+                    returnRows = sqlAdapter.Fill(dataSet, 0, numCount, tableName)
 
                 Else
                     returnRows = sqlAdapter.Fill(dataSet, tableName)
@@ -686,7 +685,7 @@ Namespace Data
 
                 ' The schema is read after the data, using the source's own column names.
                 If DBcommand.FillSchema Then
-                    sqlAdapter.FillSchema(dataSet, SchemaType.Source)
+                    sqlAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                 End If
 
                 ' Output values are copied only after Fill has consumed the result. Errors while
@@ -801,7 +800,7 @@ Namespace Data
                 dataSet.Tables(tableName).BeginLoadData()
 
                 If numCount > 0 Then
-                    returnRows = sqlAdapter.Fill(dataSet, 1, numCount, tableName)
+                    returnRows = sqlAdapter.Fill(dataSet, 0, numCount, tableName)
                 Else
                     returnRows = sqlAdapter.Fill(dataSet, tableName)
 
@@ -810,7 +809,7 @@ Namespace Data
                 dataSet.Tables(tableName).EndLoadData()
 
                 If DBcommand.FillSchema Then
-                    sqlAdapter.FillSchema(dataSet, SchemaType.Source)
+                    sqlAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                 End If
 
                 Try

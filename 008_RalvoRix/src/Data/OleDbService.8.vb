@@ -143,7 +143,7 @@ Namespace Data
                             ' A positive maxRecords limits the number of rows fetched. Zero or a
                             ' negative value fills every row the query returns.
                             If maxRecords > 0 Then
-                                rowCount = adapter.Fill(dataSet, 1, maxRecords, tableName)
+                                rowCount = adapter.Fill(dataSet, 0, maxRecords, tableName)
                             Else
                                 rowCount = adapter.Fill(dataSet, tableName)
                             End If
@@ -153,7 +153,7 @@ Namespace Data
                                 ' FillSchema runs the select command a second time, asking only
                                 ' for schema. It therefore also runs inside the shared
                                 ' transaction.
-                                adapter.FillSchema(dataSet, SchemaType.Source)
+                                adapter.FillSchema(dataSet, SchemaType.Source, tableName)
                             End If
                             'As long as the call to open the connection worked, we will try retrieving any out values from the command
                             Try
@@ -171,14 +171,14 @@ Namespace Data
                             End If
                             dataSet.Tables(tableName).BeginLoadData()
                             If maxRecords > 0 Then
-                                rowCount = adapter.Fill(dataSet, 1, maxRecords, tableName)
+                                rowCount = adapter.Fill(dataSet, 0, maxRecords, tableName)
                             Else
                                 rowCount = adapter.Fill(dataSet, tableName)
                             End If
                             dataSet.Tables(tableName).EndLoadData()
 
                             If command.FillSchema Then
-                                adapter.FillSchema(dataSet, SchemaType.Source)
+                                adapter.FillSchema(dataSet, SchemaType.Source, tableName)
                             End If
                             ' This is closed before the output values are read. It must stay above
                             ' the loop so the private connection is released even when no

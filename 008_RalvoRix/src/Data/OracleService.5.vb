@@ -626,9 +626,9 @@ exitPoint:
 
                 ' Generate the dataSet And check to see if a record starting point is supplied.
                 If recordCount > 0 Then
-                    ' startRecord is zero-based, so 1 skips the first source row. With recordCount
-                    ' 10, source rows 2 through 11 are loaded.
-                    returnVariable = da.Fill(dataSet, 1, recordCount, tableName)
+                    ' startRecord is zero-based, so 0 starts at the first source row. With
+                    ' recordCount 10, source rows 1 through 10 are loaded.
+                    returnVariable = da.Fill(dataSet, 0, recordCount, tableName)
                 Else
                     returnVariable = da.Fill(dataSet, tableName)
                 End If
@@ -637,7 +637,7 @@ exitPoint:
 
                 If DBcommand.FillSchema Then
                     ' The schema is read after the data, from the source, into the same data set.
-                    da.FillSchema(dataSet, SchemaType.Source)
+                    da.FillSchema(dataSet, SchemaType.Source, tableName)
                 End If
 
                 ' check for parameter values in case some are out
@@ -755,7 +755,7 @@ exitPoint:
 
                 ' Generate the dataSet And check to see if a record starting point is supplied.
                 If recordCount > 0 Then
-                    returnVariable = da.Fill(dataSet, 1, recordCount, tableName)
+                    returnVariable = da.Fill(dataSet, 0, recordCount, tableName)
                 Else
                     returnVariable = da.Fill(dataSet, tableName)
                 End If
@@ -763,7 +763,7 @@ exitPoint:
                 dataSet.Tables.Item(tableName).EndLoadData()
 
                 If DBcommand.FillSchema Then
-                    da.FillSchema(dataSet, SchemaType.Source)
+                    da.FillSchema(dataSet, SchemaType.Source, tableName)
                 End If
 
                 ' check for parameter values in case some are out

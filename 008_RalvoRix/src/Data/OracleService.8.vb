@@ -501,7 +501,7 @@ Namespace Data
                             If DBcommand.FillSchema Then
                                 ' FillSchema runs the select command again to read column and key
                                 ' information after the rows are loaded.
-                                dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                                dataAdapter.FillSchema(dataSet, SchemaType.Source, strTable)
                             End If
 
                             'update output parameter values
@@ -545,7 +545,7 @@ Namespace Data
 
                             'fill schema if necessary
                             If DBcommand.FillSchema Then
-                                dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                                dataAdapter.FillSchema(dataSet, SchemaType.Source, strTable)
                             End If
 
 

@@ -472,13 +472,12 @@ Namespace Data
                     dataSet.Tables.Add(New DataTable(tableName))
                 End If
                 dataSet.Tables(tableName).BeginLoadData()
-                If DBcommand.FillSchema Then dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                If DBcommand.FillSchema Then dataAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                 Dim actualRecords As Integer
-                ' Fill's startRecord is zero-based, so 1 skips the first record. Example:
-                ' totalRecords = 10 loads records at indexes 1 through 10. Zero or less loads
-                ' every record.
+                ' Fill's startRecord is zero-based. Example: totalRecords = 10 loads records
+                ' at indexes 0 through 9. Zero or less loads every record.
                 If totalRecords > 0 Then
-                    actualRecords = dataAdapter.Fill(dataSet, 1, totalRecords, tableName)
+                    actualRecords = dataAdapter.Fill(dataSet, 0, totalRecords, tableName)
                 Else
                     actualRecords = dataAdapter.Fill(dataSet, tableName)
                 End If
@@ -566,10 +565,10 @@ Namespace Data
                     dataSet.Tables.Add(New DataTable(tableName))
                 End If
                 dataSet.Tables(tableName).BeginLoadData()
-                If DBcommand.FillSchema Then dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                If DBcommand.FillSchema Then dataAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                 Dim actualRecords As Integer
                 If totalRecords > 0 Then
-                    actualRecords = dataAdapter.Fill(dataSet, 1, totalRecords, tableName)
+                    actualRecords = dataAdapter.Fill(dataSet, 0, totalRecords, tableName)
                 Else
                     actualRecords = dataAdapter.Fill(dataSet, tableName)
                 End If

@@ -389,7 +389,7 @@ Namespace Data
                             dataSet.Tables(tableName).BeginLoadData()
                             ' A maxRecords of zero or less means no row cap.
                             If maxRecords > 0 Then
-                                rowsReturned = dataAdapter.Fill(dataSet, 1, maxRecords, tableName)
+                                rowsReturned = dataAdapter.Fill(dataSet, 0, maxRecords, tableName)
                             Else
                                 rowsReturned = dataAdapter.Fill(dataSet, tableName)
                             End If
@@ -397,7 +397,7 @@ Namespace Data
                             If DBcommand.FillSchema Then
                                 ' FillSchema runs after the data is loaded and adds key and
                                 ' constraint information from the source to the dataset's tables.
-                                dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                                dataAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
                             End If
 
                             'Read in  output parameter values.
@@ -420,13 +420,13 @@ Namespace Data
                             End If
                             dataSet.Tables(tableName).BeginLoadData()
                             If maxRecords > 0 Then
-                                rowsReturned = dataAdapter.Fill(dataSet, 1, maxRecords, tableName)
+                                rowsReturned = dataAdapter.Fill(dataSet, 0, maxRecords, tableName)
                             Else
                                 rowsReturned = dataAdapter.Fill(dataSet, tableName)
                             End If
                             dataSet.Tables(tableName).EndLoadData()
                             If DBcommand.FillSchema Then
-                                dataAdapter.FillSchema(dataSet, SchemaType.Source)
+                                dataAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
 
                             End If
                             ' The command's own connection was opened above for this one command,

@@ -52,3 +52,69 @@ Public MustInherit Class TestBase
         End Try
     End Sub
 End Class
+
+''' <summary>
+''' A small SMTP listener on 127.0.0.1:25 (System.Web.Mail always uses port 25) that accepts
+''' every command and keeps the DATA part of each message.
+''' </summary>
+Public NotInheritable Class SmtpSink
+    Implements IDisposable
+
+    Private ReadOnly listener As New TcpListener(IPAddress.Loopback, 25)
+    Public ReadOnly Mails As New List(Of String)
+
+    Public Sub New()
+        ' Another test run on this machine may hold the port for a moment.
+        For attempt As Integer = 1 To 60
+            Try
+                listener.Start()
+                Exit For
+            Catch ex As SocketException When attempt < 60
+                Thread.Sleep(500)
+            End Try
+        Next
+        Dim worker As New Thread(AddressOf Serve)
+        worker.IsBackground = True
+        worker.Start()
+    End Sub
+
+    Private Sub Serve()
+        Try
+            Do
+                Using client As TcpClient = listener.AcceptTcpClient()
+                    Dim reader As New StreamReader(client.GetStream(), Text.Encoding.ASCII)
+                    Dim writer As New StreamWriter(client.GetStream(), Text.Encoding.ASCII)
+                    writer.NewLine = vbCrLf
+                    writer.AutoFlush = True
+                    writer.WriteLine("220 localhost")
+                    Dim line As String = reader.ReadLine()
+                    Do While line IsNot Nothing
+                        If line.ToUpperInvariant().StartsWith("DATA") Then
+                            writer.WriteLine("354 end with .")
+                            Dim mail As New Text.StringBuilder
+                            line = reader.ReadLine()
+                            Do While line IsNot Nothing AndAlso line <> "."
+                                mail.AppendLine(line)
+                                line = reader.ReadLine()
+                            Loop
+                            SyncLock Mails
+                                Mails.Add(mail.ToString())
+                            End SyncLock
+                        ElseIf line.ToUpperInvariant().StartsWith("QUIT") Then
+                            writer.WriteLine("221 bye")
+                            Exit Do
+                        End If
+                        writer.WriteLine("250 ok")
+                        line = reader.ReadLine()
+                    Loop
+                End Using
+            Loop
+        Catch
+            ' The listener was stopped.
+        End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        listener.Stop()
+    End Sub
+End Class

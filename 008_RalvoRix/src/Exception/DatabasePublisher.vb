@@ -236,7 +236,7 @@ Namespace Exception
 					param.ParameterName = "@CommandName"
 					param.ParameterSize = 50
 					param.ParameterType = System.Data.DbType.String
-					param.ParameterValue = dbException.CommandName
+					param.ParameterValue = If(dbException.CommandName, String.Empty)
 					cmd.Parameters.Add(param)
 					param = Nothing
 

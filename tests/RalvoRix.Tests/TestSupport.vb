@@ -118,3 +118,44 @@ Public NotInheritable Class SmtpSink
         listener.Stop()
     End Sub
 End Class
+
+''' <summary>
+''' A small HTTP listener on a free loopback port that answers each request with its method, its
+''' X-Test header and its body.
+''' </summary>
+Public NotInheritable Class HttpSink
+    Implements IDisposable
+
+    Private ReadOnly listener As New HttpListener
+    Public ReadOnly Url As String
+
+    Public Sub New()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Url = "http://127.0.0.1:" & CType(probe.LocalEndpoint, IPEndPoint).Port & "/"
+        probe.Stop()
+        listener.Prefixes.Add(Url)
+        listener.Start()
+        Dim worker As New Thread(AddressOf Serve)
+        worker.IsBackground = True
+        worker.Start()
+    End Sub
+
+    Private Sub Serve()
+        Try
+            Do
+                Dim context As HttpListenerContext = listener.GetContext()
+                Dim body As String = New StreamReader(context.Request.InputStream).ReadToEnd()
+                Dim reply() As Byte = Text.Encoding.ASCII.GetBytes(context.Request.HttpMethod & " " & context.Request.Headers("X-Test") & " " & body)
+                context.Response.OutputStream.Write(reply, 0, reply.Length)
+                context.Response.Close()
+            Loop
+        Catch
+            ' The listener was closed.
+        End Try
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        listener.Close()
+    End Sub
+End Class

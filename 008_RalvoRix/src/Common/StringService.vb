@@ -23,7 +23,7 @@ Namespace Common
 				Dim numberOfWords As Integer = 1
 
 				indexFrom = stringValue.IndexOf(delimitChar)
-				While indexFrom > 0
+				While indexFrom >= 0
 					numberOfWords = numberOfWords + 1
 					indexFrom = stringValue.IndexOf(delimitChar, indexFrom + 1)
 				End While
@@ -45,12 +45,12 @@ Namespace Common
 				Dim numberOfOccurrences As Integer = 0
 
 				indexFrom = stringValue.IndexOf(searchFor)
-				If indexFrom > 0 Then
+				If indexFrom >= 0 Then
 					numberOfOccurrences = 1
 				End If
-				While indexFrom > 0
+				While indexFrom >= 0
 					indexFrom = stringValue.IndexOf(searchFor, indexFrom + 1)
-					If indexFrom > 0 Then
+					If indexFrom >= 0 Then
 						numberOfOccurrences = numberOfOccurrences + 1
 					End If
 				End While

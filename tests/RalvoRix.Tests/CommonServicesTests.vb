@@ -30,7 +30,7 @@ Public Class CommonServicesTests
 
         Assert.True(ValidationService.ValidateRule(New DBRule(DBRuleEnum.MaxLength, 5), "short", Errors))
         Assert.False(ValidationService.ValidateRule(New DBRule(DBRuleEnum.MinValue, 18), 17, Errors))
-        Assert.Equal(1, Errors.Count)
+        Assert.Equal(1000, CType(Errors(0), RalvoRix.Exception.ExceptionService).ErrorNumber)
         ' A rule that cannot be checked (no value for IsDate) is reported, not thrown.
         Assert.False(ValidationService.ValidateRule(New DBRule(DBRuleEnum.IsDate), Nothing, Errors))
         Assert.Equal(2, Errors.Count)

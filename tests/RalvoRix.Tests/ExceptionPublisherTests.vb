@@ -93,4 +93,12 @@ Public Class ExceptionPublisherTests
             Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ReportsMissingSubscribersAndSettings()
+        Assert.False(Publisher.Publish(Failure, New ExceptionSubscriberCollection, Errors))
+        Assert.False(Publisher.Publish(Failure, Subscribers(New DatabaseSubscriber), Errors))
+        Assert.Equal(2, Errors.Count)
+        Assert.Equal("Connection string is required", CType(Errors(1), ExceptionService).Message)
+    End Sub
 End Class

@@ -160,6 +160,7 @@ Public Class CommonService
         Dim xgException As New ExceptionService
         xgException.Message = message
         xgException.ErrorSource = source
+        xgException.ErrorNumber = number
         xgException.MethodName = methodName
         xgException.RuleViolation = True
         Return xgException

@@ -27,12 +27,13 @@ Namespace Exception
 
             Try
 
-                ' Nothing or an empty collection returns False with nothing added to exceptions.
+                ' Nothing or an empty collection is recorded in exceptions and returns False.
                 If subscribers Is Nothing OrElse subscribers.Count = 0 Then
                     Dim ex As New ExceptionService
                     ex.Message = "The Exception publisher must have at least one subscriber"
                     ex.RuleViolation = True
                     ex.MethodName = "ExceptionPublisher.Publish"
+                    exceptions.Add(ex)
                     Return False
                 End If
 
@@ -164,12 +165,13 @@ Namespace Exception
                 Dim additionalInfo As System.Collections.Specialized.NameValueCollection = subscriber.AdditionalInfo
 
                 ' In Visual Basic, Nothing = String.Empty is True, so an unset connection string
-                ' or table name also returns False here. Neither case adds anything to exceptions.
+                ' or table name is also recorded in exceptions and returns False here.
                 If connectionString = String.Empty Then
                     Dim ex As New ExceptionService
                     ex.Message = "Connection string is required"
                     ex.RuleViolation = True
                     ex.MethodName = "ExceptionPublisher.Publish"
+                    exceptions.Add(ex)
                     Return False
                 End If
 
@@ -178,6 +180,7 @@ Namespace Exception
                     ex.Message = "Table name is required"
                     ex.RuleViolation = True
                     ex.MethodName = "ExceptionPublisher.Publish"
+                    exceptions.Add(ex)
                     Return False
                 End If
 

@@ -108,6 +108,10 @@ Public Class CommonServicesTests
             XmlService.Serialize(file, note, format, Errors)
             Assert.Equal(3, CType(XmlService.DeSerialize(file, New Note, format, Errors), Note).Pages)
         Next
+        ' Binary takes types that XmlSerializer refuses, such as a Hashtable.
+        Dim table As New Hashtable From {{"a", 1}}
+        XmlService.Serialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors)
+        Assert.Equal(1, CType(XmlService.DeSerialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors), Hashtable)("a"))
         Assert.True(Errors.Count = 0, Messages())
 
         Dim xsd As String = Path.Combine(Folder, "note.xsd")

@@ -63,7 +63,7 @@ Namespace Xml
             End If
 
             Dim oFileStream As System.IO.FileStream = Nothing
-            Dim xmlSerializer As New XmlSerializer(objectType.GetType)
+            Dim xmlSerializer As XmlSerializer = Nothing
 
             Try
                 Dim formatter As IFormatter
@@ -80,6 +80,7 @@ Namespace Xml
                         oFileStream = File.Create(filePath)
                         formatter.Serialize(oFileStream, objectType)
                     Case RalvoRix.Enum.EnumerationService.SerialisationFormat.Xml
+                        xmlSerializer = New XmlSerializer(objectType.GetType)
                         oFileStream = File.Create(filePath)
                         xmlSerializer.Serialize(oFileStream, objectType)
 
@@ -107,7 +108,7 @@ Namespace Xml
 
             Dim formatter As IFormatter
             Dim oFileStream As System.IO.FileStream = Nothing
-            Dim xmlSerializer As New XmlSerializer(objectType.GetType)
+            Dim xmlSerializer As XmlSerializer = Nothing
             Try
                 CommonService.IsEvaluation()
                 If File.Exists(filePath) Then
@@ -129,6 +130,7 @@ Namespace Xml
                         objectType = formatter.Deserialize(oFileStream)
 
                     Case RalvoRix.Enum.EnumerationService.SerialisationFormat.Xml
+                        xmlSerializer = New XmlSerializer(objectType.GetType)
                         objectType = xmlSerializer.Deserialize(oFileStream)
                 End Select
 

@@ -8,7 +8,7 @@ Imports RalvoRix.Enum.EnumerationService
 Imports Xunit
 
 ''' <summary>
-''' Validation, conversion, string, date/time, crypto and XML services.
+''' Validation, conversion, string, date/time, logging, crypto and XML services.
 ''' </summary>
 Public Class CommonServicesTests
     Inherits TestBase
@@ -70,6 +70,25 @@ Public Class CommonServicesTests
         Assert.Equal(2.0, DateTimeService.DiffWeeks(start, start.AddDays(20)))
         Assert.Equal(29, DateTimeService.DaysInMonth(2024, 2))
         Assert.Equal(3, DateTimeService.YearsBetweenDates(start, New Date(2027, 1, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub LoggingServiceWritesClearsAndDeletesALog()
+        Dim logDir As String = Path.Combine(Folder, "eventlog")
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & logDir)
+        Try
+            LoggingService.LogEvent("RalvoRixLog", "Stock low", "Store", "Check", Diagnostics.EventLogEntryType.Warning, Errors)
+            Dim entry As String = File.ReadAllText(Directory.GetFiles(Path.Combine(logDir, "RalvoRixLog"))(0))
+            Assert.Contains("<ClassName>Store</ClassName>", entry)
+            Assert.Contains("<Message>Stock low</Message>", entry)
+            LoggingService.ClearLogEntries("RalvoRixLog", Errors)
+            Assert.Empty(Directory.GetFiles(Path.Combine(logDir, "RalvoRixLog"), "*.log"))
+            LoggingService.DeleteLog("RalvoRixLog", Errors)
+            Assert.False(Directory.Exists(Path.Combine(logDir, "RalvoRixLog")))
+            Assert.True(Errors.Count = 0, Messages())
+        Finally
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", Nothing)
+        End Try
     End Sub
 
     <Fact>

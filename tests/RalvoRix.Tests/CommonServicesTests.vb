@@ -39,7 +39,7 @@ Public Class CommonServicesTests
     <Fact>
     Public Sub ConversionConvertsAndReportsBadInput()
         Dim encoded As String = ConversionService.ConvertToBase64String(New Date(2020, 5, 1), Errors)
-        Assert.Equal(New Date(2020, 5, 1), ConversionService.ConvertFromBase64String(encoded, Errors))
+        Assert.Equal(New Date(2020, 5, 1), CDate(ConversionService.ConvertFromBase64String(encoded, Errors)))
         Assert.Equal(42, ConversionService.ConvertStringToInteger("42", Errors))
         Assert.Equal("2020-05-01T00:00:00", ConversionService.ConvertDateToString(New Date(2020, 5, 1), Errors))
         Assert.Equal("say 'hi'", ConversionService.CleanQuotes("say ""hi""", Errors))
@@ -130,7 +130,7 @@ Public Class CommonServicesTests
         ' Binary takes types that XmlSerializer refuses, such as a Hashtable.
         Dim table As New Hashtable From {{"a", 1}}
         XmlService.Serialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors)
-        Assert.Equal(1, CType(XmlService.DeSerialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors), Hashtable)("a"))
+        Assert.Equal(1, CInt(CType(XmlService.DeSerialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors), Hashtable)("a")))
         Assert.True(Errors.Count = 0, Messages())
 
         Dim xsd As String = Path.Combine(Folder, "note.xsd")

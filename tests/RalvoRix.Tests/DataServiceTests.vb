@@ -74,7 +74,7 @@ Public Class DataServiceTests
         insert.UseTransaction = True
         Assert.True(Data.ExecuteActionCommand(insert, Errors), Messages())
         Assert.Equal(TransactionStatus.Success, insert.TransactionStatus)
-        Assert.Equal("Dan", Sql(Shop, "SELECT Name FROM Customer WHERE Id = 4"))
+        Assert.Equal("Dan", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 4")))
 
         ' A failing statement is reported, not thrown.
         Assert.False(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Nowhere VALUES (1)"), Errors))
@@ -113,7 +113,7 @@ Public Class DataServiceTests
         batch.CommandText.Add("UPDATE Customer SET Age = Age + 1")
         batch.CommandText.Add("DELETE FROM Customer WHERE Id = 3")
         Assert.True(Data.ExecuteBatchCommand(batch, Errors), Messages())
-        Assert.Equal(72L, Sql(Shop, "SELECT SUM(Age) FROM Customer"))
+        Assert.Equal(72L, CLng(Sql(Shop, "SELECT SUM(Age) FROM Customer")))
     End Sub
 
     <Fact>
@@ -134,12 +134,12 @@ Public Class DataServiceTests
         t.Select("Id = 2")(0).Delete()
         t.Rows.Add(5, "Eve")
         Assert.True(Data.ExecuteUpdateCommand(cmd, ds, Errors), Messages())
-        Assert.Equal("Anna,Cid,Eve", Sql(Shop, "SELECT group_concat(Name) FROM (SELECT Name FROM Customer ORDER BY Id)"))
+        Assert.Equal("Anna,Cid,Eve", CStr(Sql(Shop, "SELECT group_concat(Name) FROM (SELECT Name FROM Customer ORDER BY Id)")))
 
         t.AcceptChanges()
         t.Rows.Add(6, "Fay")
         Assert.True(Data.ExecuteUpdateCommand(cmd, t, Errors), Messages())
-        Assert.Equal(4L, Sql(Shop, "SELECT COUNT(*) FROM Customer"))
+        Assert.Equal(4L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
     End Sub
 
     Private Function Column(ByVal name As String, ByVal type As DbType, ByVal source As String) As DBParameter
@@ -176,8 +176,8 @@ Public Class DataServiceTests
         Dim dts As DBTransferCommand = Transfer(SelectCommand("SELECT * FROM Staging", "Staging"))
 
         Assert.True(Data.ExecuteDTSCommand(dts, Errors))
-        Assert.Equal(18L, Sql(Shop, "SELECT Age FROM Customer WHERE Id = 10"))
-        Assert.Equal(4L, Sql(Shop, "SELECT COUNT(*) FROM Customer"))
+        Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = 10")))
+        Assert.Equal(4L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
         Assert.Equal(3, dts.FailedRecords.Rows.Count)
         Assert.Contains("email", dts.FailedRecords.Rows(0).RowError)
         Assert.Equal(3, Errors.Count)
@@ -196,8 +196,8 @@ Public Class DataServiceTests
         upsert.UpdateKeys.Add(New DBUpdateKey("Id", "Id", DbType.Int32))
         Errors.Clear()
         Assert.True(Data.ExecuteDTSCommand(upsert, rows, Errors), Messages())
-        Assert.Equal("Ann B", Sql(Shop, "SELECT Name FROM Customer WHERE Id = 1"))
-        Assert.Equal(18L, Sql(Shop, "SELECT Age FROM Customer WHERE Id = 7"))
+        Assert.Equal("Ann B", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 1")))
+        Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = 7")))
     End Sub
 
     Private Function Scalar(ByVal connection As String, ByVal text As String) As DBScalarCommand
@@ -238,7 +238,7 @@ Public Class DataServiceTests
         updates.Commands.Add(orders)
         ds.Tables("Orders").Select("OrderId = 100")(0)("Total") = 50
         Assert.True(Data.ExecuteUpdatePackage(updates, ds, Errors), Messages())
-        Assert.Equal(66L, Sql(Shop, "SELECT SUM(Total) FROM Orders"))
+        Assert.Equal(66L, CLng(Sql(Shop, "SELECT SUM(Total) FROM Orders")))
 
         Dim actions As New DBActionPackage
         actions.Commands.Add(Action(Shop, "DELETE FROM Orders WHERE CustomerId = ?", 2))
@@ -247,14 +247,14 @@ Public Class DataServiceTests
             c.UseTransaction = True
         Next
         Assert.True(Data.ExecuteActionPackage(actions, Errors), Messages())
-        Assert.Equal(2L, Sql(Shop, "SELECT COUNT(*) FROM Customer"))
+        Assert.Equal(2L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
 
         Sql(Shop, "CREATE TABLE Staging(Id INTEGER, Name TEXT, Email TEXT, Age INTEGER)")
         Sql(Shop, "INSERT INTO Staging VALUES (20,'Kim','kim@example.com',44)")
         Dim transfers As New DBTransferPackage
         transfers.Commands.Add(Transfer(SelectCommand("SELECT * FROM Staging", "Staging")))
         Assert.True(Data.ExecuteDTSPackage(transfers, Errors), Messages())
-        Assert.Equal("Kim", Sql(Shop, "SELECT Name FROM Customer WHERE Id = 20"))
+        Assert.Equal("Kim", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 20")))
     End Sub
 
     <Fact>
@@ -263,14 +263,14 @@ Public Class DataServiceTests
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Customer(Id, Name) VALUES (?, ?)", 8, "Lea"), Errors))
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "UPDATE Customer SET Age = ? WHERE Id = ?", 9, 8), Errors))
         Data.RollbackTransaction(Errors)
-        Assert.Equal(0L, Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = 8"))
+        Assert.Equal(0L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = 8")))
 
         Data.BeginTransaction(IsolationLevel.ReadCommitted)
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Customer(Id, Name) VALUES (?, ?)", 8, "Lea"), Errors))
         Assert.Equal(4, Data.ExecuteSelectCommand(SelectCommand("SELECT * FROM Customer", "c"), Errors).Tables("c").Rows.Count)
         Data.CommitTransaction(Errors)
         Assert.True(Errors.Count = 0, Messages())
-        Assert.Equal("Lea", Sql(Shop, "SELECT Name FROM Customer WHERE Id = 8"))
+        Assert.Equal("Lea", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 8")))
     End Sub
 
     <Fact>
@@ -282,15 +282,15 @@ Public Class DataServiceTests
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "DELETE FROM Customer WHERE Id = ?", 3), Errors))
         Assert.True(Data.ExecuteActionCommand(Action(archive, "INSERT INTO Log VALUES (?)", "gone"), Errors))
         Data.RollbackDistributedTransaction(Errors)
-        Assert.Equal(3L, Sql(Shop, "SELECT COUNT(*) FROM Customer"))
-        Assert.Equal(0L, Sql(archive, "SELECT COUNT(*) FROM Log"))
+        Assert.Equal(3L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
+        Assert.Equal(0L, CLng(Sql(archive, "SELECT COUNT(*) FROM Log")))
 
         Data.BeginDistributedTransaction(IsolationLevel.ReadCommitted)
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "DELETE FROM Customer WHERE Id = ?", 3), Errors))
         Assert.True(Data.ExecuteActionCommand(Action(archive, "INSERT INTO Log VALUES (?)", "gone"), Errors))
         Data.CommitDistributedTransaction(Errors)
         Assert.True(Errors.Count = 0, Messages())
-        Assert.Equal(2L, Sql(Shop, "SELECT COUNT(*) FROM Customer"))
-        Assert.Equal(1L, Sql(archive, "SELECT COUNT(*) FROM Log"))
+        Assert.Equal(2L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
+        Assert.Equal(1L, CLng(Sql(archive, "SELECT COUNT(*) FROM Log")))
     End Sub
 End Class

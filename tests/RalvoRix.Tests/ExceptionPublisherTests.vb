@@ -72,8 +72,8 @@ Public Class ExceptionPublisherTests
         dbFailure.CommandText = "UPDATE Stock SET Qty = 0"
         Assert.True(Publisher.Publish(dbFailure, Subscribers(subscriber), Errors), Messages())
 
-        Assert.Equal("Order failed", Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText IS NULL"))
-        Assert.Equal("Deadlock", Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText = 'UPDATE Stock SET Qty = 0'"))
+        Assert.Equal("Order failed", CStr(Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText IS NULL")))
+        Assert.Equal("Deadlock", CStr(Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText = 'UPDATE Stock SET Qty = 0'")))
         Assert.Contains("<User_Name>jo</User_Name>", CStr(Sql(subscriber.ConnectionString, "SELECT AdditionalInfo FROM ExceptionLog LIMIT 1")))
     End Sub
 

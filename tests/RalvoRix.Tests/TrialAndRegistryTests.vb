@@ -8,8 +8,7 @@ Imports Xunit
 ''' <summary>
 ''' Mono keeps HKEY_LOCAL_MACHINE under MONO_REGISTRY_PATH (read once per process) and
 ''' HKEY_CURRENT_USER under ~/.mono/registry. This fixture points the first at a temp folder,
-''' gives it the SOFTWARE key every Windows machine has, and removes both stores afterwards
-''' (the user store only when it did not exist before).
+''' gives it the SOFTWARE key every Windows machine has, and removes what it made afterwards.
 ''' </summary>
 Public NotInheritable Class RegistryStore
     Implements IDisposable
@@ -25,7 +24,17 @@ Public NotInheritable Class RegistryStore
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(MachineStore, True)
-        If Not userStoreExisted AndAlso Directory.Exists(userStore) Then Directory.Delete(userStore, True)
+        ' The user store goes only as far as it is empty, so keys another program put there stay.
+        If Not userStoreExisted Then
+            Try
+                Directory.Delete(Path.Combine(userStore, "CurrentUser", "software"))
+                Directory.Delete(Path.Combine(userStore, "CurrentUser"))
+                File.Delete(Path.Combine(userStore, "last-btime"))
+                Directory.Delete(userStore)
+                Directory.Delete(Path.GetDirectoryName(userStore))
+            Catch ex As IOException
+            End Try
+        End If
     End Sub
 End Class
 

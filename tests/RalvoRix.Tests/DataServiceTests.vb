@@ -15,7 +15,7 @@ Public Class DataServiceTests
     Public Sub New()
         Shop = Db("shop")
         Sql(Shop, "CREATE TABLE Customer(Id INTEGER PRIMARY KEY, Name TEXT NOT NULL, Email TEXT, Age INTEGER)")
-        Sql(Shop, "INSERT INTO Customer VALUES (1,'Ann','ann@a.example',30),(2,'Bob','bob@b.example',40),(3,'Cid',NULL,50)")
+        Sql(Shop, "INSERT INTO Customer VALUES (?,?,?,?),(?,?,?,?),(?,?,?,?)", 1, "Ann", "ann@example.com", 30, 2, "Bob", "bob@example.com", 40, 3, "Cid", DBNull.Value, 50)
     End Sub
 
     Private Function Param(ByVal name As String, ByVal type As DbType, ByVal value As Object) As DBParameter
@@ -74,10 +74,10 @@ Public Class DataServiceTests
         insert.UseTransaction = True
         Assert.True(Data.ExecuteActionCommand(insert, Errors), Messages())
         Assert.Equal(TransactionStatus.Success, insert.TransactionStatus)
-        Assert.Equal("Dan", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 4")))
+        Assert.Equal("Dan", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 4)))
 
         ' A failing statement is reported, not thrown.
-        Assert.False(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Nowhere VALUES (1)"), Errors))
+        Assert.False(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Nowhere VALUES (?)", 1), Errors))
         Assert.Equal(1, Errors.Count)
     End Sub
 
@@ -110,10 +110,10 @@ Public Class DataServiceTests
         batch.ProviderType = ProviderEnum.ODBC
         batch.ConnectionString = Shop
         batch.UseTransaction = True
-        batch.CommandText.Add("UPDATE Customer SET Age = Age + 1")
-        batch.CommandText.Add("DELETE FROM Customer WHERE Id = 3")
+        batch.CommandText.Add("UPDATE Customer SET Age = Age * 2")
+        batch.CommandText.Add("DELETE FROM Customer WHERE Email IS NULL")
         Assert.True(Data.ExecuteBatchCommand(batch, Errors), Messages())
-        Assert.Equal(72L, CLng(Sql(Shop, "SELECT SUM(Age) FROM Customer")))
+        Assert.Equal(140L, CLng(Sql(Shop, "SELECT SUM(Age) FROM Customer")))
     End Sub
 
     <Fact>
@@ -172,11 +172,11 @@ Public Class DataServiceTests
     <Fact>
     Public Sub TransferAppliesMappingsRulesAndKeepsFailedRecords()
         Sql(Shop, "CREATE TABLE Staging(Id INTEGER, Name TEXT, Email TEXT, Age INTEGER)")
-        Sql(Shop, "INSERT INTO Staging VALUES (10,'Gus','gus@example.com',NULL),(11,'Hal','no-mail',30),(12,NULL,'x@example.com',20),(13,'Ivy','ivy@example.com',0)")
+        Sql(Shop, "INSERT INTO Staging VALUES (?,?,?,?),(?,?,?,?),(?,?,?,?),(?,?,?,?)", 10, "Gus", "gus@example.com", DBNull.Value, 11, "Hal", "no-mail", 30, 12, DBNull.Value, "x@example.com", 20, 13, "Ivy", "ivy@example.com", 0)
         Dim dts As DBTransferCommand = Transfer(SelectCommand("SELECT * FROM Staging", "Staging"))
 
         Assert.True(Data.ExecuteDTSCommand(dts, Errors))
-        Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = 10")))
+        Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = ?", 10)))
         Assert.Equal(4L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
         Assert.Equal(3, dts.FailedRecords.Rows.Count)
         Assert.Contains("email", dts.FailedRecords.Rows(0).RowError)
@@ -196,8 +196,8 @@ Public Class DataServiceTests
         upsert.UpdateKeys.Add(New DBUpdateKey("Id", "Id", DbType.Int32))
         Errors.Clear()
         Assert.True(Data.ExecuteDTSCommand(upsert, rows, Errors), Messages())
-        Assert.Equal("Ann B", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 1")))
-        Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = 7")))
+        Assert.Equal("Ann B", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 1)))
+        Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = ?", 7)))
     End Sub
 
     Private Function Scalar(ByVal connection As String, ByVal text As String) As DBScalarCommand
@@ -211,7 +211,7 @@ Public Class DataServiceTests
     <Fact>
     Public Sub PackagesRunSelectScalarActionUpdateAndTransferCommands()
         Sql(Shop, "CREATE TABLE Orders(OrderId INTEGER PRIMARY KEY, CustomerId INTEGER, Total INTEGER)")
-        Sql(Shop, "INSERT INTO Orders VALUES (100,1,5),(101,1,7),(102,2,9)")
+        Sql(Shop, "INSERT INTO Orders VALUES (?,?,?),(?,?,?),(?,?,?)", 100, 1, 5, 101, 1, 7, 102, 2, 9)
 
         Dim selects As New DBSelectPackage
         selects.DatasetName = "Shop"
@@ -250,11 +250,11 @@ Public Class DataServiceTests
         Assert.Equal(2L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
 
         Sql(Shop, "CREATE TABLE Staging(Id INTEGER, Name TEXT, Email TEXT, Age INTEGER)")
-        Sql(Shop, "INSERT INTO Staging VALUES (20,'Kim','kim@example.com',44)")
+        Sql(Shop, "INSERT INTO Staging VALUES (?,?,?,?)", 20, "Kim", "kim@example.com", 44)
         Dim transfers As New DBTransferPackage
         transfers.Commands.Add(Transfer(SelectCommand("SELECT * FROM Staging", "Staging")))
         Assert.True(Data.ExecuteDTSPackage(transfers, Errors), Messages())
-        Assert.Equal("Kim", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 20")))
+        Assert.Equal("Kim", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 20)))
     End Sub
 
     <Fact>
@@ -263,14 +263,14 @@ Public Class DataServiceTests
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Customer(Id, Name) VALUES (?, ?)", 8, "Lea"), Errors))
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "UPDATE Customer SET Age = ? WHERE Id = ?", 9, 8), Errors))
         Data.RollbackTransaction(Errors)
-        Assert.Equal(0L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = 8")))
+        Assert.Equal(0L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = ?", 8)))
 
         Data.BeginTransaction(IsolationLevel.ReadCommitted)
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Customer(Id, Name) VALUES (?, ?)", 8, "Lea"), Errors))
         Assert.Equal(4, Data.ExecuteSelectCommand(SelectCommand("SELECT * FROM Customer", "c"), Errors).Tables("c").Rows.Count)
         Data.CommitTransaction(Errors)
         Assert.True(Errors.Count = 0, Messages())
-        Assert.Equal("Lea", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = 8")))
+        Assert.Equal("Lea", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 8)))
     End Sub
 
     <Fact>

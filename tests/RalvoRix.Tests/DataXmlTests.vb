@@ -25,7 +25,7 @@ Public Class DataXmlTests
     Public Sub ExportsAndImportsXmlAndSchema()
         Dim shop As String = Db("shop")
         Sql(shop, "CREATE TABLE Item(Id INTEGER, Name TEXT)")
-        Sql(shop, "INSERT INTO Item VALUES (1,'Pen'),(2,'Ink')")
+        Sql(shop, "INSERT INTO Item VALUES (?,?),(?,?)", 1, "Pen", 2, "Ink")
         Dim cmd As DBSelectCommand = Command(ProviderEnum.ODBC, shop, "SELECT * FROM Item", "Item")
 
         Assert.Contains("<Name>Ink</Name>", Data.GetXml(cmd, Errors))

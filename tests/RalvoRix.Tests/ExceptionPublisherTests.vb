@@ -73,8 +73,8 @@ Public Class ExceptionPublisherTests
         Assert.True(Publisher.Publish(dbFailure, Subscribers(subscriber), Errors), Messages())
 
         Assert.Equal("Order failed", CStr(Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText IS NULL")))
-        Assert.Equal("Deadlock", CStr(Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText = 'UPDATE Stock SET Qty = 0'")))
-        Assert.Contains("<User_Name>jo</User_Name>", CStr(Sql(subscriber.ConnectionString, "SELECT AdditionalInfo FROM ExceptionLog LIMIT 1")))
+        Assert.Equal("Deadlock", CStr(Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText = ?", dbFailure.CommandText)))
+        Assert.Contains("<User_Name>jo</User_Name>", CStr(Sql(subscriber.ConnectionString, "SELECT MAX(AdditionalInfo) FROM ExceptionLog")))
     End Sub
 
     <Fact>

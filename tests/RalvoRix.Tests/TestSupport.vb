@@ -27,11 +27,14 @@ Public MustInherit Class TestBase
         Return "Driver=SQLite3;Database=" & Path.Combine(Folder, name & ".db")
     End Function
 
-    ''' <summary>Runs SQL straight through ODBC (setup and checks) and returns the first value.</summary>
-    Protected Shared Function Sql(ByVal connectionString As String, ByVal text As String) As Object
+    ''' <summary>Runs SQL straight through ODBC (setup and checks), with values bound to its "?" markers, and returns the first value.</summary>
+    Protected Shared Function Sql(ByVal connectionString As String, ByVal text As String, ByVal ParamArray values() As Object) As Object
         Using connection As New OdbcConnection(connectionString)
             connection.Open()
             Using command As New OdbcCommand(text, connection)
+                For Each value As Object In values
+                    command.Parameters.Add(New OdbcParameter With {.Value = value})
+                Next
                 Return command.ExecuteScalar()
             End Using
         End Using

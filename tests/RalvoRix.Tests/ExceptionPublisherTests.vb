@@ -69,7 +69,7 @@ Public Class ExceptionPublisherTests
         Assert.True(Publisher.Publish(Failure, Subscribers(subscriber), Errors), Messages())
         Dim dbFailure As New DBExceptionService
         dbFailure.Message = "Deadlock"
-        dbFailure.CommandText = "UPDATE Stock SET Qty = 0"
+        dbFailure.CommandText = "UPDATE Stock SET Qty = ?"
         Assert.True(Publisher.Publish(dbFailure, Subscribers(subscriber), Errors), Messages())
 
         Assert.Equal("Order failed", CStr(Sql(subscriber.ConnectionString, "SELECT Message FROM ExceptionLog WHERE CommanText IS NULL")))

@@ -53,7 +53,15 @@ Public Class ExceptionTests
             "MachineName, AppDomainName, AssemblyName, ThreadIdentityName, WindowsIdentityName, AdditionalInfo, Environment, OpSystemVersion, DateCreated)",
             New Odbc.OdbcConnection(connectionString)))
         Dim smtp As New TcpListener(IPAddress.Loopback, 25)
-        smtp.Start()
+        ' Another test run may hold port 25 (System.Web.Mail's fixed port) for a moment.
+        For attempt As Integer = 1 To 60
+            Try
+                smtp.Start()
+                Exit For
+            Catch ex As SocketException When attempt < 60
+                Threading.Thread.Sleep(500)
+            End Try
+        Next
         Dim mail As Task(Of String) = Task.Run(Function() ReceiveMail(smtp))
 
         ExceptionPublisher.Publish(Thrown(), New NameValueCollection From {{"Order Id", "7"}})

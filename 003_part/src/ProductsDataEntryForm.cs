@@ -280,9 +280,9 @@ public partial class ProductsDataEntryForm : Form
         string MethodName = nameof(SupplierIDComboBox_SelectedIndexChanged); //Assumes C#6.0!
         try
         {
-            // Copies the selected id into the read-only box. With no selection, SelectedValue is
-            // null and ToString throws. The handler catches the exception and publishes it.
-            SupplierIDTextBox.Text = SupplierIDComboBox.SelectedValue.ToString();
+            // Copies the selected id into the read-only box. With no selection (a new product)
+            // SelectedValue is null and the box is emptied.
+            SupplierIDTextBox.Text = Convert.ToString(SupplierIDComboBox.SelectedValue);
         }
         catch (Exception ex)
         {
@@ -295,7 +295,7 @@ public partial class ProductsDataEntryForm : Form
         string MethodName = nameof(CategoryIDComboBox_SelectedIndexChanged); //Assumes C#6.0!
         try
         {
-            CategoryIDTextBox.Text = CategoryIDComboBox.SelectedValue.ToString();
+            CategoryIDTextBox.Text = Convert.ToString(CategoryIDComboBox.SelectedValue);
         }
         catch (Exception ex)
         {

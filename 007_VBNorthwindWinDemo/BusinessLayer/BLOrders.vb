@@ -591,6 +591,8 @@ Imports System.Runtime.CompilerServices
     ''' </summary>
     Friend Sub Insert()
         DLOrders.InsertRecord(mOrderID, mCustomerID, mEmployeeID, mOrderDate, mRequiredDate, mShippedDate, mShipVia, mFreight, mShipName, mShipAddress, mShipCity, mShipRegion, mShipPostalCode, mShipCountry)
+        ' Stored now, so the parent's next save updates it instead of inserting it again.
+        MarkOld()
     End Sub
 
     Protected Overrides Sub DataPortal_Update()
@@ -605,6 +607,7 @@ Imports System.Runtime.CompilerServices
     ''' </summary>
     Friend Sub Update()
         DLOrders.UpdateRecord(mCustomerID, mEmployeeID, mOrderDate, mRequiredDate, mShippedDate, mShipVia, mFreight, mShipName, mShipAddress, mShipCity, mShipRegion, mShipPostalCode, mShipCountry, mOrderID)
+        MarkOld()
     End Sub
 
     Private Sub DataPortal_Delete(ByVal criteria As Criteria)

@@ -72,7 +72,10 @@ Public MustInherit Class BusinessBase(Of T As BusinessBase(Of T))
     mIsDirty = True
   End Sub
 
-  Private Sub MarkOld() Implements Core.IDataPortalTarget.MarkOld
+  ''' <summary>
+  ''' The object is stored: no longer new, and clean.
+  ''' </summary>
+  Protected Sub MarkOld() Implements Core.IDataPortalTarget.MarkOld
     mIsNew = False
     mIsDirty = False
   End Sub

@@ -280,9 +280,9 @@ public partial class ProductsDataEntryForm : Form
         string MethodName = nameof(SupplierIDComboBox_SelectedIndexChanged); //Assumes C#6.0!
         try
         {
-            // Copies the selected id into the read-only box. With no selection, SelectedValue is
-            // null and ToString throws. The handler catches the exception and publishes it.
-            SupplierIDTextBox.Text = SupplierIDComboBox.SelectedValue.ToString();
+            // Copies the selected id into the read-only box. With no selection (a new product)
+            // SelectedValue is null and the box is emptied.
+            SupplierIDTextBox.Text = Convert.ToString(SupplierIDComboBox.SelectedValue);
         }
         catch (Exception ex)
         {
@@ -295,7 +295,7 @@ public partial class ProductsDataEntryForm : Form
         string MethodName = nameof(CategoryIDComboBox_SelectedIndexChanged); //Assumes C#6.0!
         try
         {
-            CategoryIDTextBox.Text = CategoryIDComboBox.SelectedValue.ToString();
+            CategoryIDTextBox.Text = Convert.ToString(CategoryIDComboBox.SelectedValue);
         }
         catch (Exception ex)
         {
@@ -584,6 +584,8 @@ var RowFieldList = new StringCollection();
         // Fetch a fresh record on every navigation, so edits to the previous object are not
         // carried over.
         BLProductsObject = BLProducts.GetRecord(ProductID);
+        // Delete and "Export Current Record" act on the record shown, also after navigation.
+        this.ProductID = ProductID;
         BLProductsBindingSource.DataSource = BLProductsObject;
     }
     
@@ -592,6 +594,7 @@ var RowFieldList = new StringCollection();
         // Read-only mode hides Save, Delete, Add and Cancel and disables the input fields.
         DisableControls();
         BLProductsObject = BLProducts.GetRecord(ProductID);
+        this.ProductID = ProductID;
         BLProductsBindingSource.DataSource = BLProductsObject;
     }
 

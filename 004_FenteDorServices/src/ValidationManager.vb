@@ -1,9 +1,11 @@
 ''' <summary>
-''' The field checks of the business layers, done by RalvoRix.Common.ValidationService.
+''' The field checks of the business layers, done by RalvoRix.Common.ValidationService. A field
+''' may be left empty: only its length is checked.
 ''' </summary>
 Public Class ValidationManager
 
     Public Shared Function IsMaxLength(ByVal value As String, ByVal maxLength As Integer) As Boolean
+        If String.IsNullOrEmpty(value) Then Return True
         Return RalvoRix.Common.ValidationService.IsMaxLength(value, maxLength, New RalvoRix.Exception.ExceptionCollection)
     End Function
 

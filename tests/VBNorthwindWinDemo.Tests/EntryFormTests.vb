@@ -16,6 +16,8 @@ Public Class EntryFormTests
             ' What the ErrorProvider shows beside the field (Mono's ErrorProvider does not read it).
             Dim customer As ComponentModel.IDataErrorInfo = CType(CType(Screen.Find(entry, "BLCustomersBindingSource"), BindingSource).Current, ComponentModel.IDataErrorInfo)
             Assert.Equal("CompanyName column length must be less  40", customer("CompanyName"))
+            ' An optional field left empty breaks no rule.
+            Assert.Equal("", customer("Region"))
 
             CType(Screen.Find(entry, "btnSave"), Button).PerformClick()
             Assert.Contains("CompanyName column length must be less  40", screen.Errors.Single())

@@ -734,7 +734,6 @@ Partial Module GlobalModule
             projItem = project.ProjectItems.Item(ConfigName & ".sitemap")
         End If
 
-        selection = ApplicationObject.ActiveDocument.Selection
         templatePath = GetTemplatesDirectory()
 
         'Make sure that file is open because FindProjItem dosen't open file automatically
@@ -743,6 +742,7 @@ Partial Module GlobalModule
         'Make sure that designer output window is active
         projItem.Document.Activate()
 
+        selection = ApplicationObject.ActiveDocument.Selection
         selection.StartOfDocument()
         selection.SelectAll()
         selection.Delete()

@@ -125,6 +125,23 @@ Public Class GenerateTests
     End Sub
 
     <Fact>
+    Public Sub OverwritingTheSiteMapRewritesTheSiteMapAndNotTheActiveDocument()
+        Using Host As New AddinHost
+            Host.Solution("Site/")
+            Host.SelectNode("Projects", "Miscellenous", "WebSiteMap")
+            Host.Menu("mnuGenerateWebSiteMap")
+            Host.Definition("Miscelleneous/WebSiteMap.xml", "<siteMap><siteMapNode title=""Orders"" /></siteMap>")
+            Host.Dte.ItemOperations.OpenFile(Path.Combine(Host.Work, "Site/Default.aspx"))
+            Host.Reply(DialogResult.Yes)
+            Host.Menu("mnuGenerateWebSiteMap")
+            Assert.Equal("<siteMap><siteMapNode title=""Orders"" /></siteMap>", Host.Text("Site/Web.sitemap"))
+            Host.Dte.ItemOperations.OpenFile(Path.Combine(Host.Work, "Site/Default.aspx")).Activate()
+            Host.Dte.ActiveDocument.Selection.SelectAll()
+            Assert.Equal(String.Empty, Host.Dte.ActiveDocument.Selection.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StoredProceduresAreRunOnTheDefinitionsSqlServer()
         Using Host As New AddinHost
             Host.Solution("Shop.vbproj")

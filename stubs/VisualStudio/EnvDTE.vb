@@ -216,10 +216,10 @@ Namespace EnvDTE
             End Get
         End Property
 
-        ''' <summary>Closes every window of the host.</summary>
+        ''' <summary>Ends the host: its windows go.</summary>
         Public Sub Quit()
             For Each w As Window In CType(Me, EnvDTE80.DTE2).Windows
-                If w.Form IsNot Nothing Then w.Form.Close()
+                If w.Form IsNot Nothing Then w.Form.Dispose()
             Next
             CType(Me, EnvDTE80.DTE2).MainWindow.Form.Close()
         End Sub

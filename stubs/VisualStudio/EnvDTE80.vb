@@ -41,8 +41,24 @@ Namespace EnvDTE80
             Next
             Dim Frame As New Form
             Frame.Size = New Drawing.Size(800, 600)
+            AddHandler Frame.Load, Sub() ShowMenuBar(Frame)
             AddHandler Frame.FormClosed, Sub() If Application.MessageLoop Then Application.ExitThread()
             _MainWindow = New Window(Me, "Microsoft Visual Studio", Nothing, Frame)
+        End Sub
+
+        ''' <summary>The main window shows the menu bar; a menu item runs its command.</summary>
+        Private Sub ShowMenuBar(ByVal Frame As Form)
+            Dim Strip As New MenuStrip
+            For Each Popup As CommandBarPopup In _CommandBars("MenuBar").Controls
+                Dim Menu As New ToolStripMenuItem(Popup.Caption)
+                For Each Control As CommandBarControl In Popup.CommandBar.Controls
+                    Dim Name As String = Control.CommandName
+                    Menu.DropDownItems.Add(Control.Caption, Nothing, Sub() ExecuteCommand(Name))
+                Next
+                Strip.Items.Add(Menu)
+            Next
+            Frame.Controls.Add(Strip)
+            Frame.MainMenuStrip = Strip
         End Sub
 
         Public ReadOnly Property ActiveDocument() As Document
@@ -132,6 +148,11 @@ Namespace EnvDTE80
             Dim Frame As New Form
             Frame.FormBorderStyle = FormBorderStyle.SizableToolWindow
             Frame.StartPosition = FormStartPosition.Manual
+            ' Closing a tool window hides it; the add-in's command shows it again.
+            AddHandler Frame.FormClosing, Sub(sender, e)
+                                              e.Cancel = True
+                                              Frame.Hide()
+                                          End Sub
             Hosted.Dock = DockStyle.Fill
             Frame.Controls.Add(Hosted)
             ControlObject = Hosted

@@ -207,10 +207,11 @@ Friend NotInheritable Class AddinHost
         ' The explorer's file watcher is not among its components, so it outlives the window; the
         ' host process would end here, so it is stopped with it.
         CType(Explorer.GetType.GetField("_DataSourceWatcher", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Explorer), FileSystemWatcher).Dispose()
+        Addin.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
+        Dte.Quit()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
             f.Close()
         Next
-        Addin.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
         Pump()
         For Each Kept As KeyValuePair(Of String, String) In Saved
             If Kept.Value Is Nothing Then File.Delete(Kept.Key) Else File.WriteAllText(Kept.Key, Kept.Value)

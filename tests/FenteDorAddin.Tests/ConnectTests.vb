@@ -26,7 +26,7 @@ Public Class ConnectTests
                 Host.Addin.QueryStatus(Name, vsCommandStatusTextWanted.vsCommandStatusTextWantedNone, Status, Nothing)
                 Assert.Equal(If(Name.StartsWith("Other"), vsCommandStatus.vsCommandStatusUnsupported, vsCommandStatus.vsCommandStatusEnabled Or vsCommandStatus.vsCommandStatusSupported), Status)
             Next
-            Host.Explorer.FindForm().Hide()
+            Host.Explorer.FindForm().Close()
             Host.Dte.ExecuteCommand("FenteDorAddin.Connect.FenteDorMainMenu")
             Assert.True(Host.Explorer.FindForm().Visible)
         End Using

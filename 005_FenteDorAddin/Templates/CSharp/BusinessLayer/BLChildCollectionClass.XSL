@@ -10,8 +10,8 @@
   <xsl:variable name="ch" select="/*/ChildDataSources/ChildDataSource[@CollectionClassName=$ChildCollectionName][1]"/>
   <xsl:variable name="keys" select="$ch/Parameters/Parameter"/>
   <xsl:variable name="pc" select="$ch/Relationships/Relation/ParentColumn"/>
-  <xsl:variable name="ns" select="/*/BLClass/@BLNamespace"/>
-  <xsl:variable name="dlns" select="/*/DLClass/@DLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/BLClass/@BLNamespace)"/>
+  <xsl:variable name="dlns" select="string(/*/DLClass/@DLNamespace)"/>
 
   <xsl:template match="/*">using System;
 using Csla;

@@ -7,8 +7,8 @@
   <xsl:param name="IsChild">False</xsl:param>
   <xsl:variable name="cls" select="/*/BLClass/@ClassName"/>
   <xsl:variable name="dl" select="/*/DLClass/@ClassName"/>
-  <xsl:variable name="ns" select="/*/BLClass/@BLNamespace"/>
-  <xsl:variable name="dlns" select="/*/DLClass/@DLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/BLClass/@BLNamespace)"/>
+  <xsl:variable name="dlns" select="string(/*/DLClass/@DLNamespace)"/>
   <xsl:variable name="keys" select="/*/DLClass/SelectCommand/Parameters/Parameter"/>
   <xsl:variable name="roles" select="/*/BLClass/Roles/Role"/>
   <xsl:variable name="ni">[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]</xsl:variable>

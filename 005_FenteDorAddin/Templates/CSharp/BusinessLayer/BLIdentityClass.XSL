@@ -5,7 +5,7 @@
   <xsl:param name="CurrentDate"/>
   <xsl:variable name="dl" select="/*/DLClass/@ClassName"/>
   <xsl:variable name="pw" select="/*/DLClass/Password/@ColumnName"/>
-  <xsl:variable name="ns" select="/*/DLClass/@LoginNamespace"/>
+  <xsl:variable name="ns" select="string(/*/DLClass/@LoginNamespace)"/>
 
   <xsl:template match="/*">using System;
 using System.Security.Principal;

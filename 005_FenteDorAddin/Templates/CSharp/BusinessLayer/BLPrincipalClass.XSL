@@ -3,7 +3,7 @@
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform">
   <xsl:output method="text" encoding="utf-8"/>
   <xsl:param name="CurrentDate"/>
-  <xsl:variable name="ns" select="/*/DLClass/@LoginNamespace"/>
+  <xsl:variable name="ns" select="string(/*/DLClass/@LoginNamespace)"/>
 
   <xsl:template match="/*">using System;
 using System.Security.Principal;

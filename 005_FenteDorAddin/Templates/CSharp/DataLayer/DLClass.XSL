@@ -12,7 +12,7 @@
       <xsl:otherwise>OleDb</xsl:otherwise>
     </xsl:choose>
   </xsl:variable>
-  <xsl:variable name="ns" select="/*/DLClass/@DLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/DLClass/@DLNamespace)"/>
 
   <xsl:template match="/*">using System;
 using System.Data;

@@ -12,7 +12,7 @@
       <xsl:otherwise>OleDb</xsl:otherwise>
     </xsl:choose>
   </xsl:variable>
-  <xsl:variable name="ns" select="/*/LPClass/@LPNamespace"/>
+  <xsl:variable name="ns" select="string(/*/LPClass/@LPNamespace)"/>
 
   <xsl:template match="/*">
     <xsl:variable name="cls" select="LPClass/@ClassName"/>using System;

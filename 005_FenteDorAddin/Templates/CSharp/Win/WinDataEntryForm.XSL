@@ -7,7 +7,7 @@
   <xsl:variable name="bl" select="/*/BLClass/@ClassName"/>
   <xsl:variable name="keys" select="/*/DLClass/SelectCommand/Parameters/Parameter"/>
   <xsl:variable name="m" select="/*/DataEntryFormClass/Mappings/Mapping"/>
-  <xsl:variable name="ns" select="/*/DataEntryFormClass/@PLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/DataEntryFormClass/@PLNamespace)"/>
 
   <xsl:template match="/*">using System;
 using System.Data;

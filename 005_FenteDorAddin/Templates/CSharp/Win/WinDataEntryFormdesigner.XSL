@@ -3,7 +3,7 @@
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform">
   <xsl:output method="text" encoding="utf-8"/>
   <xsl:variable name="cls" select="/*/DataEntryFormClass/@ClassName"/>
-  <xsl:variable name="ns" select="/*/DataEntryFormClass/@PLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/DataEntryFormClass/@PLNamespace)"/>
   <xsl:variable name="m" select="/*/DataEntryFormClass/Mappings/Mapping"/>
   <xsl:variable name="ch" select="/*/ChildDataSources/ChildDataSource"/>
   <xsl:variable name="top" select="20 + 26 * count($m) + 160 * count($ch)"/>

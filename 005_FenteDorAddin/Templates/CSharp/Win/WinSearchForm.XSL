@@ -7,7 +7,7 @@
   <xsl:variable name="de" select="/*/DataEntryFormClass/@ClassName"/>
   <xsl:variable name="bl" select="/*/BLClass/@ClassName"/>
   <xsl:variable name="keys" select="/*/DLClass/SelectCommand/Parameters/Parameter"/>
-  <xsl:variable name="ns" select="/*/SearchScreenClass/@PLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/SearchScreenClass/@PLNamespace)"/>
 
   <xsl:template match="/*">using System;
 using System.Data;

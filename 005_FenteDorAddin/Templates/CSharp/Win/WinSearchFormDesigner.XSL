@@ -3,7 +3,7 @@
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform">
   <xsl:output method="text" encoding="utf-8"/>
   <xsl:variable name="cls" select="/*/SearchScreenClass/@ClassName"/>
-  <xsl:variable name="ns" select="/*/SearchScreenClass/@PLNamespace"/>
+  <xsl:variable name="ns" select="string(/*/SearchScreenClass/@PLNamespace)"/>
   <xsl:variable name="m" select="/*/SearchScreenClass/Mappings/Mapping"/>
   <xsl:variable name="top" select="20 + 26 * count($m)"/>
 

@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's Csla.Data.SafeDataReader: reads a data reader's columns by name or
 ' position and gives a database null as "", 0, DateTime.MinValue or False (written from its callers
-' in 007_VBNorthwindWinDemo).
+' in 007_VBNorthwindWinDemo and in the code the add-in's templates generate).
 Namespace Data
 
   Public Class SafeDataReader
@@ -53,6 +53,21 @@ Namespace Data
       Dim i As Integer = mDataReader.GetOrdinal(name)
       If mDataReader.IsDBNull(i) Then Return False
       Return Convert.ToBoolean(mDataReader.GetValue(i))
+    End Function
+
+    Public Function GetFloat(ByVal name As String) As Single
+      Dim i As Integer = mDataReader.GetOrdinal(name)
+      If mDataReader.IsDBNull(i) Then Return 0
+      Return Convert.ToSingle(mDataReader.GetValue(i))
+    End Function
+
+    ' Other column types are read as they are; a database null stays DBNull.
+    Public Function GetValue(ByVal i As Integer) As Object
+      Return mDataReader.GetValue(i)
+    End Function
+
+    Public Function GetOrdinal(ByVal name As String) As Integer
+      Return mDataReader.GetOrdinal(name)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -63,7 +63,7 @@ Namespace Xml
             End If
 
             Dim oFileStream As System.IO.FileStream = Nothing
-            Dim xmlSerializer As New XmlSerializer(objectType.GetType)
+            Dim xmlSerializer As XmlSerializer = Nothing
 
             Try
                 Dim formatter As IFormatter
@@ -80,6 +80,7 @@ Namespace Xml
                         oFileStream = File.Create(filePath)
                         formatter.Serialize(oFileStream, objectType)
                     Case RalvoRix.Enum.EnumerationService.SerialisationFormat.Xml
+                        xmlSerializer = New XmlSerializer(objectType.GetType)
                         oFileStream = File.Create(filePath)
                         xmlSerializer.Serialize(oFileStream, objectType)
 
@@ -107,7 +108,7 @@ Namespace Xml
 
             Dim formatter As IFormatter
             Dim oFileStream As System.IO.FileStream = Nothing
-            Dim xmlSerializer As New XmlSerializer(objectType.GetType)
+            Dim xmlSerializer As XmlSerializer = Nothing
             Try
                 CommonService.IsEvaluation()
                 If File.Exists(filePath) Then
@@ -129,6 +130,7 @@ Namespace Xml
                         objectType = formatter.Deserialize(oFileStream)
 
                     Case RalvoRix.Enum.EnumerationService.SerialisationFormat.Xml
+                        xmlSerializer = New XmlSerializer(objectType.GetType)
                         objectType = xmlSerializer.Deserialize(oFileStream)
                 End Select
 
@@ -362,8 +364,8 @@ Namespace Xml
         Friend Shared Function ExecuteUpdateCommand(ByVal DBcommand As RalvoRix.Data.DBSelectCommand, ByVal dataSet As DataSet, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xmlFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xml"
-                Dim xsdFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xsd"
+                Dim xmlFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xml")
+                Dim xsdFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xsd")
                 Dim dataService As New DataService
                 'do we need to save the dataset schema, or should one already be in existance.
                 dataService.SaveXml(dataSet, xmlFile, XmlWriteMode.IgnoreSchema, exceptions)
@@ -380,8 +382,8 @@ Namespace Xml
         Friend Shared Function ExecuteUpdateCommand(ByVal DBcommand As RalvoRix.Data.DBSelectCommand, ByVal dataTable As DataTable, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xmlFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xml"
-                Dim xsdFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xsd"
+                Dim xmlFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xml")
+                Dim xsdFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xsd")
                 Dim dataService As New DataService
                 'do we need to save the dataset schema, or should one already be in existance.
                 dataService.SaveXml(dataTable, xmlFile, XmlWriteMode.IgnoreSchema, exceptions)
@@ -398,8 +400,8 @@ Namespace Xml
         Friend Shared Function ExecuteSelectCommand(ByVal DBcommand As RalvoRix.Data.DBSelectCommand, ByVal dataSet As DataSet, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xmlFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xml"
-                Dim xsdFile As String = DBcommand.ConnectionString & "\" & DBcommand.CommandText & ".xsd"
+                Dim xmlFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xml")
+                Dim xsdFile As String = Path.Combine(DBcommand.ConnectionString, DBcommand.CommandText & ".xsd")
 
                 'do not throw an error here simply return false to indicate that
                 'the xml file could not be found
@@ -429,7 +431,7 @@ Namespace Xml
         Friend Shared Function ExecuteSelectPackage(ByVal package As RalvoRix.Data.DBSelectPackage, ByVal dataSet As DataSet, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As Boolean
             Dim exService As DBExceptionService
             Try
-                Dim xsdFile As String = package.Commands(0).ConnectionString & "\" & package.Commands(0).CommandText & ".xsd"
+                Dim xsdFile As String = Path.Combine(package.Commands(0).ConnectionString, package.Commands(0).CommandText & ".xsd")
                 Dim command As RalvoRix.Data.DBSelectCommand
                 Dim commandFile As String
 
@@ -438,7 +440,7 @@ Namespace Xml
                 Dim xmlDataDocument As New XmlDataDocument(dataSet)
 
                 For Each command In package.Commands
-                    commandFile = command.ConnectionString & "\" & command.CommandText & ".xml"
+                    commandFile = Path.Combine(command.ConnectionString, command.CommandText & ".xml")
                     xmlDataDocument.Load(commandFile)
                 Next command
 

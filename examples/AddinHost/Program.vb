@@ -9,9 +9,9 @@ Module Program
     <STAThread()>
     Sub Main()
         Dim Host As New EnvDTE80.DTE2
+        Host.MainWindow.Visible = True
         Dim Addin As New FenteDorAddin.Connect
         Addin.OnConnection(Host, Extensibility.ext_ConnectMode.ext_cm_Startup, New EnvDTE.AddIn("FenteDorAddin.Connect", Addin), Nothing)
-        Host.MainWindow.Visible = True
         Application.Run()
         Addin.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
     End Sub

@@ -46,13 +46,27 @@ Namespace Exception
         ''' <param name="exception">The error information.</param>
         ''' <param name="additionalInfo">Addition information inthe name value collection.</param>
         Public Sub Publish(ByVal exception As System.Exception, ByVal additionalInfo As Collections.Specialized.NameValueCollection, ByVal exceptions As ExceptionCollection)
+            Try
+                Me.SendMail(BuildBody(exception, additionalInfo), exceptions)
+            Catch publishError As System.Exception
+                ' Any failure while building the body is recorded, and the mail is not sent.
+                Dim commonEx As ExceptionService = RalvoRix.Common.CommonService.BuildException(publishError, "LogPublisher:Publish")
+                exceptions.Add(commonEx)
+            Finally
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The text of a published exception: the additional info, then one numbered block per
+        ''' exception in the inner chain. LogPublisher writes the same text to the event log.
+        ''' </summary>
+        Friend Shared Function BuildBody(ByVal exception As System.Exception, ByVal additionalInfo As Collections.Specialized.NameValueCollection) As String
             ' ex walks the InnerException chain, while exception keeps the outermost error for the
             ' Nothing check.
             Dim ex As System.Exception = exception
             Dim nestingLevel As Integer
             Dim info As PropertyInfo
 
-            Try
                 Dim body As New System.Text.StringBuilder()
 
                 ' When additionalInfo is Nothing, the general section is left out entirely.
@@ -86,8 +100,8 @@ Namespace Exception
                             ' too long and disrupts the rest.
 
                             If (Not info.Name = "InnerException") AndAlso Not (info.Name = "StackTrace") Then
-                                ' If a property getter throws, the outer Catch records the error
-                                ' and no mail is sent.
+                                ' If a property getter throws, the caller's Catch records the
+                                ' error and nothing is sent.
                                 If info.GetValue(ex, Nothing) Is Nothing Then
                                     body.AppendFormat("{0}{1}: NULL", Environment.NewLine, info.Name)
                                 Else
@@ -108,14 +122,8 @@ Namespace Exception
                     Loop
                 End If
 
-                Me.SendMail(body.ToString(), exceptions)
-            Catch publishError As System.Exception
-                ' Any failure while building the body is recorded, and the mail is not sent.
-                Dim commonEx As ExceptionService = RalvoRix.Common.CommonService.BuildException(publishError, "LogPublisher:Publish")
-                exceptions.Add(commonEx)
-            Finally
-            End Try
-        End Sub
+                Return body.ToString()
+        End Function
 
         ''' <summary>
         ''' Send the email

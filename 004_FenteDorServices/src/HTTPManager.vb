@@ -160,7 +160,9 @@ Public Class HttpManager
 			If Not responseStream Is Nothing Then
 				' Decoding as ASCII turns every byte above 127 into "?".
 				Dim sr As New StreamReader(responseStream, System.Text.Encoding.ASCII)
-				Return sr.ReadToEnd
+				Dim text As String = sr.ReadToEnd
+				response.Close()
+				Return text
 			Else
 				Return String.Empty
 			End If
@@ -240,7 +242,9 @@ Public Class HttpManager
 
 			If Not responseStream Is Nothing Then
 				Dim sr As New StreamReader(responseStream, System.Text.Encoding.ASCII)
-				Return sr.ReadToEnd
+				Dim text As String = sr.ReadToEnd
+				response.Close()
+				Return text
 			Else
 				Return String.Empty
 			End If
@@ -294,7 +298,9 @@ Public Class HttpManager
 
 			If Not responseStream Is Nothing Then
 				Dim sr As New StreamReader(responseStream, System.Text.Encoding.ASCII)
-				Return sr.ReadToEnd
+				Dim text As String = sr.ReadToEnd
+				response.Close()
+				Return text
 			Else
 				Return String.Empty
 			End If
@@ -361,7 +367,9 @@ Public Class HttpManager
 
 			If Not responseStream Is Nothing Then
 				Dim sr As New StreamReader(responseStream, System.Text.Encoding.ASCII)
-				Return sr.ReadToEnd
+				Dim text As String = sr.ReadToEnd
+				response.Close()
+				Return text
 			Else
 				Return String.Empty
 			End If
@@ -445,7 +453,9 @@ Public Class HttpManager
 
 			If Not responseStream Is Nothing Then
 				Dim sr As New StreamReader(responseStream, System.Text.Encoding.ASCII)
-				Return sr.ReadToEnd
+				Dim text As String = sr.ReadToEnd
+				response.Close()
+				Return text
 			Else
 				Return String.Empty
 			End If

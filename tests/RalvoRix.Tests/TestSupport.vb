@@ -150,6 +150,8 @@ Public NotInheritable Class HttpSink
                 Dim context As HttpListenerContext = listener.GetContext()
                 Dim body As String = New StreamReader(context.Request.InputStream).ReadToEnd()
                 Dim reply() As Byte = Text.Encoding.ASCII.GetBytes(context.Request.HttpMethod & " " & context.Request.Headers("X-Test") & " " & body)
+                ' A known length keeps the connection open for the next request, as most servers do.
+                context.Response.ContentLength64 = reply.Length
                 context.Response.OutputStream.Write(reply, 0, reply.Length)
                 context.Response.Close()
             Loop

@@ -169,7 +169,9 @@ Namespace Web
                     ' The response is decoded as ASCII whatever charset the server declares. Bytes
                     ' above 127 come back as "?".
                     Dim reader As New System.IO.StreamReader(responseStream, System.Text.Encoding.ASCII)
-                    Return reader.ReadToEnd()
+                    Dim text As String = reader.ReadToEnd()
+                    response.Close()
+                    Return text
                 Else
                     Return String.Empty
                 End If
@@ -241,7 +243,9 @@ Namespace Web
                 responseStream = response.GetResponseStream()
                 If (Not responseStream Is Nothing) Then
                     Dim reader As New System.IO.StreamReader(responseStream, System.Text.Encoding.ASCII)
-                    Return reader.ReadToEnd()
+                    Dim text As String = reader.ReadToEnd()
+                    response.Close()
+                    Return text
                 Else
                     Return String.Empty
                 End If
@@ -299,7 +303,9 @@ Namespace Web
                 responseStream = response.GetResponseStream()
                 If (Not responseStream Is Nothing) Then
                     Dim reader As New System.IO.StreamReader(responseStream, System.Text.Encoding.ASCII)
-                    Return reader.ReadToEnd()
+                    Dim text As String = reader.ReadToEnd()
+                    response.Close()
+                    Return text
                 Else
                     Return String.Empty
                 End If
@@ -359,7 +365,9 @@ Namespace Web
                 Dim responseStream As System.IO.Stream = response.GetResponseStream()
                 If (Not responseStream Is Nothing) Then
                     Dim reader As New System.IO.StreamReader(responseStream, System.Text.Encoding.ASCII)
-                    Return reader.ReadToEnd()
+                    Dim text As String = reader.ReadToEnd()
+                    response.Close()
+                    Return text
                 Else
                     Return String.Empty
                 End If
@@ -434,7 +442,9 @@ Namespace Web
                 responseStream = response.GetResponseStream()
                 If (Not responseStream Is Nothing) Then
                     Dim reader As New System.IO.StreamReader(responseStream, System.Text.Encoding.ASCII)
-                    Return reader.ReadToEnd()
+                    Dim text As String = reader.ReadToEnd()
+                    response.Close()
+                    Return text
                 Else
                     Return String.Empty
                 End If

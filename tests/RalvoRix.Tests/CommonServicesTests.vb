@@ -68,6 +68,9 @@ Public Class CommonServicesTests
         Assert.Equal(1.5, DateTimeService.DiffDays(start, start.AddHours(36), Errors))
         Assert.Equal(90.0, DateTimeService.DiffMinutes(start, start.AddMinutes(90), Errors), 6)
         Assert.Equal(2.0, DateTimeService.DiffWeeks(start, start.AddDays(20)))
+        For Each seconds As Double In {10, 61, 3600}
+            Assert.Equal(seconds, DateTimeService.DiffSeconds(start, start.AddSeconds(seconds), Errors))
+        Next
         Assert.Equal(29, DateTimeService.DaysInMonth(2024, 2))
         Assert.Equal(3, DateTimeService.YearsBetweenDates(start, New Date(2027, 1, 1)))
     End Sub

@@ -87,7 +87,7 @@ Public Class DateTimeService
 
         Try
 
-            Return Math.Floor((day2.ToOADate - day1.ToOADate) * 86400)
+            Return Math.Floor((day2 - day1).TotalSeconds)
 
         Catch ex As System.Exception
 

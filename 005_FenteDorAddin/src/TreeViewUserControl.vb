@@ -285,15 +285,17 @@ Public Class TreeViewUserControl
     ''' <summary>
     ''' Works out which solution projects receive generated code. It sets exactly one of WebOnly,
     ''' WinOnly or Tier, or none of them when the solution fits no known layout. All four project
-    ''' fields and all three flags are cleared first, so nothing from an earlier command carries
-    ''' into this one. Every generator that calls this checks the three flags afterwards and does
-    ''' nothing when all are False.
+    ''' fields, both layer folders and all three flags are cleared first, so nothing from an
+    ''' earlier command carries into this one. Every generator that calls this checks the three
+    ''' flags afterwards and does nothing when all are False.
     ''' </summary>
     Public Sub CheckAppType(ByVal SolutionObject As EnvDTE80.Solution2)
         BLProj = Nothing
         DLProj = Nothing
         WinProj = Nothing
         WebProj = Nothing
+        BLFolderItem = Nothing
+        DLFolderItem = Nothing
         WebOnly = False
         WinOnly = False
         Tier = False
@@ -359,8 +361,7 @@ Public Class TreeViewUserControl
                     WebProj = SolutionObject.Projects.Item(1)
                     Dim AppCodeFolder As EnvDTE.ProjectItem
                     ' In a web site the layer folders are looked up under App_Code. When App_Code
-                    ' is not found, BLFolderItem and DLFolderItem are not assigned here and keep
-                    ' the values they had before this call.
+                    ' is not found, BLFolderItem and DLFolderItem stay Nothing.
                     If WebProj.ProjectItems.Item("App_Code") IsNot Nothing Then
                         AppCodeFolder = WebProj.ProjectItems.Item("App_Code")
                         If AppCodeFolder.ProjectItems.Item("BusinessLayer") IsNot Nothing Then

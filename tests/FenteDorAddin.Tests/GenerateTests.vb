@@ -105,12 +105,7 @@ Public Class GenerateTests
                                                      "Win\WinDataEntryFormdesigner", "Web\WebSearchForm", "Web\WebSearchFormDesigner", "Web\WebDataEntryForm", "Web\WebDataEntryFormdesigner", "Web\WebDataEntryFormDesigner"}
                 Host.Templates("\" & Lang & "\" & Name & ".XSL")
             Next
-            Host.Answer(Sub(Dialog)
-                            For Each Role As String() In New String()() {New String() {"cboBLProject", "BL"}, New String() {"cbDLProject", "DL"}, New String() {"cboWinProject", "Win"}, New String() {"cboWebProject", "Site"}}
-                                AddinHost.Find(Of ComboBox)(Dialog, Role(0)).SelectedItem = Role(1)
-                            Next
-                            AddinHost.Find(Of Button)(Dialog, "OK_Button").PerformClick()
-                        End Sub)
+            AnswerProjectSelection(Host)
             Host.SelectNode("Projects", "AddinTests", "Data Entry", "Orders")
             Host.Menu("mnuGenerateCode")
             Assert.StartsWith("Project Selection", Host.Said.Single())
@@ -121,6 +116,38 @@ Public Class GenerateTests
             Assert.EndsWith("BLChildCollectionClass.XSL Orders", Host.Text("BL/OrderLines" & Ext))
             Assert.EndsWith("WinDataEntryForm.XSL Orders", Host.Text("Win/OrdersEntry" & Ext))
             Assert.EndsWith("WebSearchForm.XSL Orders", Host.Text("Site/OrdersSearch.aspx" & Ext))
+        End Using
+    End Sub
+
+    ''' <summary>The Project Selection dialog gets the projects BL, DL, Win and Site for their layers.</summary>
+    Private Shared Sub AnswerProjectSelection(ByVal Host As AddinHost)
+        Host.Answer(Sub(Dialog)
+                        For Each Role As String() In New String()() {New String() {"cboBLProject", "BL"}, New String() {"cbDLProject", "DL"}, New String() {"cboWinProject", "Win"}, New String() {"cboWebProject", "Site"}}
+                            AddinHost.Find(Of ComboBox)(Dialog, Role(0)).SelectedItem = Role(1)
+                        Next
+                        AddinHost.Find(Of Button)(Dialog, "OK_Button").PerformClick()
+                    End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GenerateAllInTheNextSolutionWritesNoLayerIntoThePreviousOne()
+        Using Host As New AddinHost
+            For Each Name As String In New String() {"DataLayer\DLClass", "BusinessLayer\BLClass", "BusinessLayer\BLChildCollectionClass", "Win\WinSearchForm", "Win\WinSearchFormDesigner", "Win\WinDataEntryForm",
+                                                     "Win\WinDataEntryFormdesigner", "Web\WebSearchForm", "Web\WebSearchFormDesigner", "Web\WebDataEntryForm", "Web\WebDataEntryFormdesigner"}
+                Host.Templates("\VB.NET\" & Name & ".XSL")
+            Next
+            Host.Solution("Shop.vbproj")
+            Host.SelectNode("Projects", "AddinTests", "Data Entry", "Orders")
+            Host.Menu("mnuGenerateCode")
+            Assert.EndsWith("DLClass.XSL Orders", Host.Text("Shop/DataLayer/DLOrders.vb"))
+
+            Host.Solution("Win.vbproj", "Site/", "BL.vbproj", "DL.vbproj")
+            AnswerProjectSelection(Host)
+            Host.SelectNode("Projects", "AddinTests", "Data Entry", "Orders")
+            Host.Menu("mnuGenerateCode")
+            Assert.EndsWith("DLClass.XSL Orders", Host.Text("DL/DLOrders.vb"))
+            Assert.EndsWith("BLClass.XSL OrderLine", Host.Text("BL/OrderLine.vb"))
+            Assert.EndsWith("WinDataEntryForm.XSL Orders", Host.Text("Win/OrdersEntry.vb"))
         End Using
     End Sub
 

@@ -101,10 +101,7 @@ Public Class GenerateTests
     Public Sub GenerateAllLayersAsksWhichProjectIsWhichThenWritesEachLayerIntoItsProject(ByVal Lang As String, ByVal Kind As String, ByVal Ext As String, ByVal Site As String)
         Using Host As New AddinHost
             Host.Solution("Win" & Kind, "Site" & Site, "BL" & Kind, "DL" & Kind)
-            For Each Name As String In New String() {"DataLayer\DLClass", "BusinessLayer\BLClass", "BusinessLayer\BLChildCollectionClass", "Win\WinSearchForm", "Win\WinSearchFormDesigner", "Win\WinDataEntryForm",
-                                                     "Win\WinDataEntryFormdesigner", "Web\WebSearchForm", "Web\WebSearchFormDesigner", "Web\WebDataEntryForm", "Web\WebDataEntryFormdesigner", "Web\WebDataEntryFormDesigner"}
-                Host.Templates("\" & Lang & "\" & Name & ".XSL")
-            Next
+            GenerateAllTemplates(Host, Lang)
             AnswerProjectSelection(Host)
             Host.SelectNode("Projects", "AddinTests", "Data Entry", "Orders")
             Host.Menu("mnuGenerateCode")
@@ -117,6 +114,14 @@ Public Class GenerateTests
             Assert.EndsWith("WinDataEntryForm.XSL Orders", Host.Text("Win/OrdersEntry" & Ext))
             Assert.EndsWith("WebSearchForm.XSL Orders", Host.Text("Site/OrdersSearch.aspx" & Ext))
         End Using
+    End Sub
+
+    ''' <summary>The templates that Generate All reads for a data entry definition in that language.</summary>
+    Private Shared Sub GenerateAllTemplates(ByVal Host As AddinHost, ByVal Lang As String)
+        For Each Name As String In New String() {"DataLayer\DLClass", "BusinessLayer\BLClass", "BusinessLayer\BLChildCollectionClass", "Win\WinSearchForm", "Win\WinSearchFormDesigner", "Win\WinDataEntryForm",
+                                                 "Win\WinDataEntryFormdesigner", "Web\WebSearchForm", "Web\WebSearchFormDesigner", "Web\WebDataEntryForm", "Web\WebDataEntryFormdesigner", "Web\WebDataEntryFormDesigner"}
+            Host.Templates("\" & Lang & "\" & Name & ".XSL")
+        Next
     End Sub
 
     ''' <summary>The Project Selection dialog gets the projects BL, DL, Win and Site for their layers.</summary>
@@ -132,10 +137,7 @@ Public Class GenerateTests
     <Fact>
     Public Sub GenerateAllInTheNextSolutionWritesNoLayerIntoThePreviousOne()
         Using Host As New AddinHost
-            For Each Name As String In New String() {"DataLayer\DLClass", "BusinessLayer\BLClass", "BusinessLayer\BLChildCollectionClass", "Win\WinSearchForm", "Win\WinSearchFormDesigner", "Win\WinDataEntryForm",
-                                                     "Win\WinDataEntryFormdesigner", "Web\WebSearchForm", "Web\WebSearchFormDesigner", "Web\WebDataEntryForm", "Web\WebDataEntryFormdesigner"}
-                Host.Templates("\VB.NET\" & Name & ".XSL")
-            Next
+            GenerateAllTemplates(Host, "VB.NET")
             Host.Solution("Shop.vbproj")
             Host.SelectNode("Projects", "AddinTests", "Data Entry", "Orders")
             Host.Menu("mnuGenerateCode")

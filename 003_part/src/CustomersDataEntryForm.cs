@@ -153,8 +153,8 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 	}
 
 	/// <summary>
-	/// e.Cancel is never set, so the form closes whatever the answer. It also closes if SaveRecord
-	/// throws, because that exception is only published here.
+	/// e.Cancel is set only on an error, so otherwise the form closes whatever the answer. If
+	/// SaveRecord throws, the exception is published and the form stays open.
 	/// </summary>
 	private void CustomersDataEntryForm_FormClosing(System.Object sender, System.Windows.Forms.FormClosingEventArgs e)
 	{
@@ -179,6 +179,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 		catch (Exception ex)
 		{
             PublishException(ex, METHOD_NAME);
+            e.Cancel = true;
 		}
 
     }
@@ -195,7 +196,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
         {
 
             // This local hides the CustomerID field. Export of the current record and Delete read
-            // that field, and navigation never changes it.
+            // that field, which navigation sets once the record has loaded.
             string CustomerID;
             // At index 0 nothing happens and RecordNumber stays 0.
             if (this.RecordNumber > 0) {
@@ -211,6 +212,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                 // The index changes only after EditData or ViewData returns. If loading throws,
                 // RecordNumber still points at the record on screen.
                 this.RecordNumber -= 1;
+                this.CustomerID = CustomerID;
             }
 
         }
@@ -242,6 +244,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                     ViewData(CustomerID);
                 }
                 this.RecordNumber += 1;
+                this.CustomerID = CustomerID;
             }
 
         }
@@ -271,6 +274,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                 ViewData(CustomerID);
             }
             this.RecordNumber = 0;
+            this.CustomerID = CustomerID;
 
         }
         catch (Exception ex)
@@ -298,6 +302,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                 ViewData(CustomerID);
             }
             this.RecordNumber = this.SearchDataSet.Tables[0].Rows.Count - 1;
+            this.CustomerID = CustomerID;
 
         }
         catch (Exception ex)
@@ -334,7 +339,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             DialogResult = MessageBox.Show("Do you want to delete the current record?", "Delete", MessageBoxButtons.YesNo);
             if (DialogResult == DialogResult.Yes)
             {
-                // This passes the CustomerID field, not the record loaded by navigation. Nothing
+                // This passes the CustomerID field, which navigation keeps on the displayed record. Nothing
                 // is rebound afterwards, so the deleted record stays on screen.
                 BLCustomers.DeleteRecord(CustomerID);
             }

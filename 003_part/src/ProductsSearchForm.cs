@@ -36,11 +36,13 @@ public class ProductsSearchForm : Form
 
         try
         {
-            // Search runs first and shares this try block, so if it throws,
-            // ApplyAuthorizationRules is skipped and the buttons keep their designer state (all
-            // enabled).
-            Search();
+            // Authorization rules are applied first, so the buttons reflect the user's rights
+            // even if Search throws; the list is loaded only for users with read rights.
             ApplyAuthorizationRules();
+            if (BLProducts.CanGetObject())
+            {
+                Search();
+            }
         }
         catch (Exception ex)
         {

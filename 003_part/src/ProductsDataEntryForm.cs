@@ -79,8 +79,8 @@ public partial class ProductsDataEntryForm : Form
 
         try
         {
-            // Prompt only when a record is loaded and has unsaved changes. The close is never
-            // cancelled. If saving throws, the error is published and the form still closes.
+            // Prompt only when a record is loaded and has unsaved changes. If saving throws, the
+            // error is published and the close is cancelled, so the edits stay on the form.
             if (BLProductsObject != null && BLProductsObject.IsDirty)
             {
                 var result = MessageBox.Show("The record has been modified. Do you want the save the changes?",
@@ -94,6 +94,7 @@ public partial class ProductsDataEntryForm : Form
         catch (Exception ex)
         {
             PublishException(ex, MethodName);
+            e.Cancel = true;
         }
     }
 

@@ -55,13 +55,13 @@ Public Class CustomersDataEntryForm
             If Not BLCustomersObject Is Nothing AndAlso BLCustomersObject.IsDirty Then
                 result = MessageBox.Show("The record has been modified. Do you want the save the changes?", "Save", MessageBoxButtons.YesNo)
                 If result = Windows.Forms.DialogResult.Yes Then
-                    ' If the save throws, the error is shown, but e.Cancel is never set, so the
-                    ' form still closes and the edits are lost.
+                    ' If the save throws, the error is shown and the form stays open with the edits.
                     SaveRecord()
                 End If
             End If
         Catch ex As Exception
             PublishException(ex, CurrentMethodName)
+            e.Cancel = True
         End Try
 
     End Sub

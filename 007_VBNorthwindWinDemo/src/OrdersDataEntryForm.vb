@@ -49,6 +49,7 @@ Public Class OrdersDataEntryForm
             End If
         Catch ex As Exception
             PublishException(ex, CurrentMethodName)
+            e.Cancel = True
         End Try
     End Sub
 #End Region

@@ -21,6 +21,13 @@ Public Class EntryFormTests
 
             CType(Screen.Find(entry, "btnSave"), Button).PerformClick()
             Assert.Contains("CompanyName column length must be less  40", screen.Errors.Single())
+            ' Saving on close fails on the same rule: the screen stays open with the edits.
+            screen.Answer = DialogResult.Yes
+            entry.Close()
+            Assert.False(entry.IsDisposed)
+            Assert.Equal(2, screen.Errors.Count)
+            screen.Answer = DialogResult.No
+            screen.Seen.Clear()
 
             ' The orders grid offers the employees by name.
             Assert.Equal({"Davolio", "Fuller"}, CType(Screen.Find(entry, "OrdersEmployeeIDBindingSource"), BindingSource).Cast(Of Object).Select(Function(pair) pair.ToString()))

@@ -117,6 +117,7 @@ using FenteDor.Services;
         catch (Exception ex)
         {
             PublishException(ex, "<xsl:value-of select="$cls"/>_FormClosing");
+            e.Cancel = true;
         }
     }
     //&lt;end_overwrite&gt;

@@ -90,6 +90,7 @@ Public Class <xsl:value-of select="$cls"/>
             End If
         Catch ex As Exception
             PublishException(ex, "<xsl:value-of select="$cls"/>_FormClosing")
+            e.Cancel = True
         End Try
     End Sub
     '&lt;end_overwrite&gt;

@@ -49,11 +49,15 @@ public class CustomersSearchForm : System.Windows.Forms.Form
     private void CustomersSearchForm_Load(object sender, System.EventArgs e)
     {
         string MethodName = "CustomersSearchForm_Load";
-        // Search runs before the permission rules are applied to the buttons.
+        // The permission rules are applied to the buttons first; only a user who may read gets
+        // the list.
         try
         {
-            Search();
             ApplyAuthorizationRules();
+            if (BLCustomers.CanGetObject())
+            {
+                Search();
+            }
 
         }
         catch(Exception ex)

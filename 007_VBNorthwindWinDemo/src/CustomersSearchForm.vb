@@ -14,10 +14,10 @@ Public Class CustomersSearchForm
     Private Sub CustomersSearchForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Const METHOD_NAME As String = "CustomersSearchForm_Load"
         Try
-            ' The grid is filled before the permissions are applied. Both calls share one Try, so
-            ' an exception from Search skips ApplyAuthorizationRules.
-            Search()
+            ' The permissions are applied first, so the buttons follow them also when Search throws;
+            ' the grid is filled only for a user who may read.
             ApplyAuthorizationRules()
+            If BLCustomers.CanGetObject Then Search()
         Catch ex As Exception
             PublishException(ex, METHOD_NAME)
         End Try

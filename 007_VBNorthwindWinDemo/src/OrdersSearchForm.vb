@@ -15,10 +15,10 @@ Public Class OrdersSearchForm
     Private Sub OrdersSearchForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Const METHOD_NAME As String = "OrdersSearchForm_Load"
         Try
-            ' The grid is filled before the permissions are applied. Both calls share one Try, so
-            ' an exception from Search skips ApplyAuthorizationRules.
-            Search()
+            ' The permissions are applied first, so the buttons follow them also when Search throws;
+            ' the grid is filled only for a user who may read.
             ApplyAuthorizationRules()
+            If BLOrders.CanGetObject Then Search()
         Catch ex As Exception
             PublishException(ex, METHOD_NAME)
         End Try

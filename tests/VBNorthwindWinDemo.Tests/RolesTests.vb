@@ -13,9 +13,11 @@ Public Class RolesTests
     <InlineData("BROWSE", True, False)>
     <InlineData("", False, False)>
     Public Sub RolesDecideTheButtonsOfEverySearchScreen(ByVal role As String, ByVal mayView As Boolean, ByVal mayChange As Boolean)
-        Using New Screen(role)
+        Using screen As New Screen(role)
             For Each search As Form In New Form() {New CustomersSearchForm, New OrdersSearchForm, New Global.ProductsSearchForm}
-                Screen.Run(search, "ApplyAuthorizationRules")
+                ' Opening a screen applies the rules, and lists the records only for a user who may read them.
+                Screen.Run(search, If(mayView, "ApplyAuthorizationRules", search.GetType().Name & "_Load"))
+                Assert.Empty(screen.Errors)
                 For Each button As String In {"btnSearch", "btnView"}
                     Assert.Equal(mayView, CType(Screen.Find(search, button), Button).Enabled)
                 Next

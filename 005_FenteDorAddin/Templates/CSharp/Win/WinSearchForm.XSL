@@ -50,8 +50,9 @@ using FenteDor.Services;
     {
         try
         {
-            Search();
             ApplyAuthorizationRules();
+            if (<xsl:value-of select="$bl"/>.CanGetObject())
+                Search();
         }
         catch (Exception ex)
         {

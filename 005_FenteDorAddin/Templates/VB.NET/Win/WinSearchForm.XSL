@@ -34,8 +34,8 @@ Public Class <xsl:value-of select="$cls"/>
     ''' &lt;overwrite&gt;Y&lt;/overwrite&gt;
     Private Sub <xsl:value-of select="$cls"/>_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Search()
             ApplyAuthorizationRules()
+            If <xsl:value-of select="$bl"/>.CanGetObject() Then Search()
         Catch ex As Exception
             PublishException(ex, "<xsl:value-of select="$cls"/>_Load")
         End Try

@@ -1,5 +1,5 @@
 ' Stand-in for CSLA .NET's ApplicationContext: holds the current user (written from its callers in
-' 007_VBNorthwindWinDemo, which set it at login and ask it for roles).
+' VBNorthwindWinDemo, which set it at login and ask it for roles).
 Imports System.Security.Principal
 
 Public NotInheritable Class ApplicationContext

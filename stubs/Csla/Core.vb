@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's core interfaces: what an editable child must offer its list, and the
 ' undo and state hooks the data portal and parents use (written from the callers in
-' 007_VBNorthwindWinDemo).
+' VBNorthwindWinDemo).
 Namespace Core
 
   ''' <summary>

@@ -1,5 +1,5 @@
 ' Stand-in for CSLA .NET's NameValueListBase(Of K, V): a read-only list of key/value pairs for
-' lookups and combo boxes (written from its callers in 007_VBNorthwindWinDemo and 006's
+' lookups and combo boxes (written from its callers in VBNorthwindWinDemo and 006's
 ' FenteDor.Wizard.vb).
 <Serializable()> _
 Public MustInherit Class NameValueListBase(Of K, V)

@@ -1,5 +1,5 @@
 ' Stand-in for CSLA .NET's ReadOnlyBase(Of T): a business object that is only read (written from
-' its caller in 007_VBNorthwindWinDemo, ApplicationIdentity).
+' its caller in VBNorthwindWinDemo, ApplicationIdentity).
 <Serializable()> _
 Public MustInherit Class ReadOnlyBase(Of T As ReadOnlyBase(Of T))
 

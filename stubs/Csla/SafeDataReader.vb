@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's Csla.Data.SafeDataReader: reads a data reader's columns by name or
 ' position and gives a database null as "", 0, DateTime.MinValue or False (written from its callers
-' in 007_VBNorthwindWinDemo and in the code the add-in's templates generate).
+' in VBNorthwindWinDemo and in the code the add-in's templates generate).
 Namespace Data
 
   Public Class SafeDataReader

@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's Csla.Security: the principal base class the application's principal
 ' derives from, and the per-property roles a business object checks (written from their callers
-' in 007_VBNorthwindWinDemo).
+' in VBNorthwindWinDemo).
 Imports System.Security.Principal
 
 Namespace Security

@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's validation rules (Csla.Validation): rules per property, the broken ones
 ' with their messages, and the exception that refuses an invalid save (written from the rules in
-' 007_VBNorthwindWinDemo's BLCustomers, BLOrders and BLProducts).
+' VBNorthwindWinDemo's BLCustomers, BLOrders and BLProducts).
 Namespace Validation
 
   ''' <summary>

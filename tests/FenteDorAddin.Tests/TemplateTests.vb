@@ -1,5 +1,5 @@
 ''' <summary>
-''' The add-in's own templates (005_FenteDorAddin/Templates) over definitions in the wizard's format,
+''' The add-in's own templates (FenteDorAddin/Templates) over definitions in the wizard's format,
 ''' through the add-in in the Visual Studio stand-in.
 ''' </summary>
 Public Class TemplateTests

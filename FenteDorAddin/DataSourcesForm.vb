@@ -95,7 +95,7 @@ Public Class DataSourcesForm
         Try
 
             'flag to indicate if at least one data entry data source exists
-            Dim LoginSourceFound As Boolean = False
+            Dim DataEntrySourceFound As Boolean = False
             ' Rebuilt on every click, so entries from an earlier click are not generated twice.
             DataSourceCollection.Clear()
             Dim oSolution As Solution2
@@ -150,7 +150,7 @@ Public Class DataSourcesForm
                             ' The flag is set for any node inside a data entry folder. Whether
                             ' that node is checked is only read later, when the generators skip
                             ' unchecked nodes.
-                            LoginSourceFound = True
+                            DataEntrySourceFound = True
                         Next
                     End If
                 Next
@@ -158,7 +158,7 @@ Public Class DataSourcesForm
 
             Next
             'validate at least one data entry data source
-            If Not LoginSourceFound Then
+            If Not DataEntrySourceFound Then
                 MessageBox.Show("You must select at least one data entry data source")
                 ' Return inside the Try still runs the Finally block, so the wizard is closed
                 ' after this message as well and the selection cannot be corrected.
@@ -710,7 +710,7 @@ Public Class DataSourcesForm
         Dim oSolution As EnvDTE80.Solution2
         oSolution = CType(GlobalModule.ApplicationObject.Solution, EnvDTE80.Solution2)
 
-        Dim LoginDataSources As New StringCollection
+        Dim ChildDataSourceNames As New StringCollection
 
         Dim DSNode As DataSourceNode
         Dim Filename As String
@@ -756,8 +756,8 @@ Public Class DataSourcesForm
                             'call CreateSolutionNode. This will create the datalayer only
                             CreateSolutionNode(oNodeDoc, ChildPath, GlobalModule.ApplicationTypeFormInstance.AppType)
                             'remember the child data source so it can be unchecked
-                            If Not LoginDataSources.Contains(ChildName) Then
-                                LoginDataSources.Add(ChildName)
+                            If Not ChildDataSourceNames.Contains(ChildName) Then
+                                ChildDataSourceNames.Add(ChildName)
                             End If
 
                         Next
@@ -776,7 +776,7 @@ Public Class DataSourcesForm
         ' collection. Every entry with that text is unchecked, including one from another project.
         ' The generators run after this and skip unchecked nodes, but the child files were already
         ' stamped above.
-        For Each child As String In LoginDataSources
+        For Each child As String In ChildDataSourceNames
             For index As Integer = 0 To DataSourceCollection.Count - 1
 
                 dSource = DataSourceCollection.Item(index)

@@ -626,8 +626,8 @@ Partial Module GlobalModule
         Dim projPath As String
         Dim objProject As EnvDTE.Project
         Dim objText As EnvDTE.TextSelection
-        Dim bln As Boolean
-        Dim bln2 As Boolean
+        Dim OverwriteCode As Boolean
+        Dim OverwriteDesigner As Boolean
         Dim result As DialogResult
         Dim resText As String
 
@@ -640,8 +640,8 @@ Partial Module GlobalModule
         objXsltD = Nothing
         objXsltP = Nothing
 
-        bln = True
-        bln2 = True
+        OverwriteCode = True
+        OverwriteDesigner = True
 
         objArgs = New XsltArgumentList()
         ' The short date is used here, while the class generators pass the long form.
@@ -688,13 +688,13 @@ Partial Module GlobalModule
             ' Opening a form item shows the designer, so the code view is selected explicitly; the
             ' Selection taken later must belong to the form's code file.
             ApplicationObject.ExecuteCommand("View.ViewCode")
-            bln = OverwriteClass()
-            bln2 = OverwriteUI()
+            OverwriteCode = OverwriteClass()
+            OverwriteDesigner = OverwriteUI()
 
             ' Both flags True ask once for code and designer, and one True flag asks only for that
             ' part. Both False skip the prompt, merge the code and leave the designer untouched.
             ' Answering No at any prompt leaves both files unchanged.
-            If bln = True AndAlso bln2 <> False Then
+            If OverwriteCode = True AndAlso OverwriteDesigner <> False Then
 
                 resText = "Do you want to overwrite the content of " & objItem.Name & " and the designer?"
 
@@ -702,14 +702,14 @@ Partial Module GlobalModule
                 If result = DialogResult.No Then
                     Exit Sub
                 End If
-            ElseIf bln = True Then
+            ElseIf OverwriteCode = True Then
 
                 resText = "Do you want to overwrite the content of " & objItem.Name & "?"
                 result = MessageBox.Show(resText, "Overwrite?", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If result = DialogResult.No Then
                     Exit Sub
                 End If
-            ElseIf bln2 = True Then
+            ElseIf OverwriteDesigner = True Then
 
                 resText = "Do you want to overwrite the content of " & objWinForm & " designer?"
 
@@ -722,16 +722,16 @@ Partial Module GlobalModule
         Else
 
             ' A missing form means both the code file and the designer are written in full.
-            bln = True
-            bln2 = True
+            OverwriteCode = True
+            OverwriteDesigner = True
 
         End If
 
         'if the class file is not present then create the file
         If objItem Is Nothing Then
 
-            bln = True
-            bln2 = True
+            OverwriteCode = True
+            OverwriteDesigner = True
 
             templateFile = objSolution.GetProjectItemTemplate("Form.zip", ProjExt)
             ' A new form always goes to the project root; DLFolderItem and SecurityFolderItem are
@@ -753,7 +753,7 @@ Partial Module GlobalModule
         XmlManager.Transform(CommandPath, templatePath & objXsltP, projPath & "\temp.txt", objArgs)
         objText = ApplicationObject.ActiveDocument.Selection
 
-        If bln = True Then
+        If OverwriteCode = True Then
 
             objText.StartOfDocument()
             objText.SelectAll()
@@ -779,7 +779,7 @@ Partial Module GlobalModule
 
 
         'PROCESS DESIGNER ONLY
-        If bln2 = True Then
+        If OverwriteDesigner = True Then
 
             ' The designer file is a child item of the form, e.g. form CustomerSearch with FileExt
             ' ".vb" is matched against CustomerSearch.Designer.vb.

@@ -175,17 +175,17 @@ Public Class Connect
             'Add the command as a child of the menu
             NewCommand.AddControl(oCBTools.CommandBar, 1)
 
-            oFenteDorMenuStandardControl = CType(oCommandBars("Standard"), CommandBar)
+            oFenteDorMenuStandardControl = oCommandBars("Standard")
             ' Count + 1 appends the control after the last existing control of each bar.
             NewCommand.AddControl(oFenteDorMenuStandardControl, oFenteDorMenuStandardControl.Controls.Count + 1)
-            oFenteDorMenuStandardControl = CType(oCommandBars("Project"), CommandBar)
+            oFenteDorMenuStandardControl = oCommandBars("Project")
             NewCommand.AddControl(oFenteDorMenuStandardControl, oFenteDorMenuStandardControl.Controls.Count + 1)
-            oFenteDorMenuStandardControl = CType(oCommandBars("Solution"), CommandBar)
+            oFenteDorMenuStandardControl = oCommandBars("Solution")
             NewCommand.AddControl(oFenteDorMenuStandardControl, oFenteDorMenuStandardControl.Controls.Count + 1)
 
             ' The Code Window bar is fetched first, and the second command is registered after
             ' it. "Re-Generate" is only placed on that bar.
-            oFenteDorMenuStandardControl = CType(oCommandBars("Code Window"), CommandBar)
+            oFenteDorMenuStandardControl = oCommandBars("Code Window")
             NewCommand = commands.AddNamedCommand2(GlobalModule.AddInInstance, "FenteDorWindowMenu", "Re-Generate", "FenteDor Code Generator", True, 630, Nothing, vsCommandStatus.vsCommandStatusSupported + vsCommandStatus.vsCommandStatusEnabled, EnvDTE80.vsCommandStyle.vsCommandStylePictAndText, EnvDTE80.vsCommandControlType.vsCommandControlTypeButton)
             NewCommand.AddControl(oFenteDorMenuStandardControl, oFenteDorMenuStandardControl.Controls.Count + 1)
         Catch e As Exception
@@ -242,8 +242,7 @@ Public Class Connect
         Dim StartText As String = "FenteDor Information"
         Dim CodeForXml As TextSelection
         CodeForXml = ApplicationObject.ActiveDocument.Selection
-        Dim Found As Boolean = CodeForXml.FindPattern(StartText, vsFindOptions.vsFindOptionsFromStart)
-        Return Found
+        Return CodeForXml.FindPattern(StartText, vsFindOptions.vsFindOptionsFromStart)
     End Function
 
     ''' <summary>

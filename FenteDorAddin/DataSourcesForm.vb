@@ -193,8 +193,8 @@ Public Class DataSourcesForm
             Try
                 ' Open documents are closed before the rebuild. Failures of either command are
                 ' ignored, so a failed build does not stop the wizard from closing.
-                CType(oSolution.DTE, _DTE).ExecuteCommand("Window.CloseAllDocuments", "")
-                CType(oSolution.DTE, _DTE).ExecuteCommand("Build.RebuildSolution", "")
+                oSolution.DTE.ExecuteCommand("Window.CloseAllDocuments", "")
+                oSolution.DTE.ExecuteCommand("Build.RebuildSolution", "")
             Catch ex As Exception
             End Try
 

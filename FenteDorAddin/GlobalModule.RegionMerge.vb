@@ -485,11 +485,9 @@ Partial Module GlobalModule
         If StartIndex <> -1 Then
             EndIndex = Content.IndexOf("<end_overwrite>", StartIndex)
             If EndIndex <> -1 Then
-                Dim Temp As String
                 ' The extra 15 is exactly the length of "<end_overwrite>", so the marker is
                 ' included.
-                Temp = Content.Substring(StartIndex, EndIndex - StartIndex + 15)
-                Return Temp.Trim
+                Return Content.Substring(StartIndex, EndIndex - StartIndex + 15).Trim
             Else
                 Return String.Empty
             End If

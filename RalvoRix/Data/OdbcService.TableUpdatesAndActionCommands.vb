@@ -78,12 +78,12 @@ Namespace Data
                 ' Adapter insert command
                 If DBcommand.InsertCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
                     ' A custom command replaces the generated one only when BuildAdapterCommand
                     ' returns one. When it returns Nothing, the builder's command is used for that
                     ' kind of change.
-                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.InsertCommand = cmd
                     End If
@@ -93,9 +93,9 @@ Namespace Data
                 ' Adapter update command
                 If DBcommand.UpdateCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.UpdateCommand = cmd
                     End If
@@ -105,9 +105,9 @@ Namespace Data
                 ' Adapter delete command
                 If DBcommand.DeleteCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.DeleteCommand = cmd
                     End If
@@ -333,9 +333,9 @@ Namespace Data
                 ' Adapter insert command
                 If DBcommand.InsertCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.InsertCommand = cmd
                     End If
@@ -345,9 +345,9 @@ Namespace Data
                 ' Adapter update command
                 If DBcommand.UpdateCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.UpdateCommand = cmd
                     End If
@@ -357,9 +357,9 @@ Namespace Data
                 ' Adapter delete command
                 If DBcommand.DeleteCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.DeleteCommand = cmd
                     End If
@@ -502,9 +502,9 @@ Namespace Data
                 ' Adapter insert command
                 If DBcommand.InsertCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.InsertCommand = cmd
                     End If
@@ -514,9 +514,9 @@ Namespace Data
                 ' Adapter update command
                 If DBcommand.UpdateCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.UpdateCommand = cmd
                     End If
@@ -526,9 +526,9 @@ Namespace Data
                 ' Adapter delete command
                 If DBcommand.DeleteCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.DeleteCommand = cmd
                     End If
@@ -725,9 +725,9 @@ Namespace Data
                 ' Adapter insert command
                 If DBcommand.InsertCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.InsertCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.InsertCommand = cmd
                     End If
@@ -737,9 +737,9 @@ Namespace Data
                 ' Adapter update command
                 If DBcommand.UpdateCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.UpdateCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.UpdateCommand = cmd
                     End If
@@ -749,9 +749,9 @@ Namespace Data
                 ' Adapter delete command
                 If DBcommand.DeleteCommand IsNot Nothing Then
                     Dim cmd As Odbc.OdbcCommand
-                    Dim created As Boolean
+                    Dim commandUsesTransaction As Boolean
 
-                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, created, exceptions)
+                    cmd = BuildAdapterCommand(DBcommand.DeleteCommand, commandUsesTransaction, exceptions)
                     If cmd IsNot Nothing Then
                         adap.DeleteCommand = cmd
                     End If

@@ -258,7 +258,7 @@ Friend Partial Class OleDbService
                             Dim selectCommand As OleDbCommand = Nothing
                             Dim oparams As OleDbParameter = Nothing
                             Dim RecordExist As Boolean
-                            Dim agreeDataReader As OleDb.OleDbDataReader
+                            Dim dataReader As OleDb.OleDbDataReader
                             ' A separate command on the same connection checks whether the key
                             ' already exists before choosing between insert and update.
                             selectCommand = New OleDbCommand()
@@ -309,9 +309,9 @@ Friend Partial Class OleDbService
                             ' Only the presence of a matching row matters. The reader is closed
                             ' before _command runs, because the connection allows only one open
                             ' reader at a time.
-                            agreeDataReader = selectCommand.ExecuteReader(CommandBehavior.SingleRow)
-                            RecordExist = agreeDataReader.HasRows
-                            agreeDataReader.Close()
+                            dataReader = selectCommand.ExecuteReader(CommandBehavior.SingleRow)
+                            RecordExist = dataReader.HasRows
+                            dataReader.Close()
 
                             If RecordExist = False Then
 

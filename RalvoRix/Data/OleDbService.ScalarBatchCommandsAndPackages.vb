@@ -515,10 +515,10 @@ Namespace Data
 
                         If command.InsertCommand IsNot Nothing Then
                             Dim insertCmd As OleDbCommand
-                            Dim _insertCmdNaT As Boolean
+                            Dim useInsertTran As Boolean
                             ' When BuildAdapterCommand returns Nothing, the adapter keeps whatever
                             ' command it already had or the builder generates one.
-                            insertCmd = BuildAdapterCommand(command.InsertCommand, _insertCmdNaT, exceptions)
+                            insertCmd = BuildAdapterCommand(command.InsertCommand, useInsertTran, exceptions)
                             If insertCmd IsNot Nothing Then
                                 _dataAdaptor.InsertCommand = insertCmd
                             End If
@@ -526,8 +526,8 @@ Namespace Data
 
                         If command.UpdateCommand IsNot Nothing Then
                             Dim updateCmd As OleDbCommand
-                            Dim _updateCmdNaT As Boolean
-                            updateCmd = BuildAdapterCommand(command.UpdateCommand, _updateCmdNaT, exceptions)
+                            Dim useUpdateTran As Boolean
+                            updateCmd = BuildAdapterCommand(command.UpdateCommand, useUpdateTran, exceptions)
                             If updateCmd IsNot Nothing Then
                                 _dataAdaptor.UpdateCommand = updateCmd
                             End If
@@ -535,8 +535,8 @@ Namespace Data
 
                         If command.DeleteCommand IsNot Nothing Then
                             Dim deleteCmd As OleDbCommand
-                            Dim _deleteCmdNaT As Boolean
-                            deleteCmd = BuildAdapterCommand(command.DeleteCommand, _deleteCmdNaT, exceptions)
+                            Dim useDeleteTran As Boolean
+                            deleteCmd = BuildAdapterCommand(command.DeleteCommand, useDeleteTran, exceptions)
                             If deleteCmd IsNot Nothing Then
                                 _dataAdaptor.DeleteCommand = deleteCmd
                             End If

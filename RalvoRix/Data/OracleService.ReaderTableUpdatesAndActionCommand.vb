@@ -181,10 +181,10 @@ Namespace Data
                 ' InsertCommand
                 If Not DBcommand.InsertCommand Is Nothing Then
                     Dim insertCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     insertCommand = BuildAdapterCommand( _
                         DBcommand.InsertCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not insertCommand Is Nothing Then
@@ -195,10 +195,10 @@ Namespace Data
                 ' UpdateCommand
                 If Not DBcommand.UpdateCommand Is Nothing Then
                     Dim updateCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     updateCommand = BuildAdapterCommand( _
                         DBcommand.UpdateCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not updateCommand Is Nothing Then
@@ -209,10 +209,10 @@ Namespace Data
                 ' DeleteCommand
                 If Not DBcommand.DeleteCommand Is Nothing Then
                     Dim deleteCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     deleteCommand = BuildAdapterCommand( _
                         DBcommand.DeleteCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not deleteCommand Is Nothing Then
@@ -423,10 +423,10 @@ Namespace Data
                 ' InsertCommand
                 If Not DBcommand.InsertCommand Is Nothing Then
                     Dim insertCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     insertCommand = BuildAdapterCommand( _
                         DBcommand.InsertCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not insertCommand Is Nothing Then
@@ -437,10 +437,10 @@ Namespace Data
                 ' UpdateCommand
                 If Not DBcommand.UpdateCommand Is Nothing Then
                     Dim updateCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     updateCommand = BuildAdapterCommand( _
                         DBcommand.UpdateCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not updateCommand Is Nothing Then
@@ -451,10 +451,10 @@ Namespace Data
                 ' DeleteCommand
                 If Not DBcommand.DeleteCommand Is Nothing Then
                     Dim deleteCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     deleteCommand = BuildAdapterCommand( _
                         DBcommand.DeleteCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not deleteCommand Is Nothing Then
@@ -598,10 +598,10 @@ Namespace Data
                 ' InsertCommand
                 If Not DBcommand.InsertCommand Is Nothing Then
                     Dim insertCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     insertCommand = BuildAdapterCommand( _
                         DBcommand.InsertCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not insertCommand Is Nothing Then
@@ -612,10 +612,10 @@ Namespace Data
                 ' UpdateCommand
                 If Not DBcommand.UpdateCommand Is Nothing Then
                     Dim updateCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     updateCommand = BuildAdapterCommand( _
                         DBcommand.UpdateCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not updateCommand Is Nothing Then
@@ -626,10 +626,10 @@ Namespace Data
                 ' DeleteCommand
                 If Not DBcommand.DeleteCommand Is Nothing Then
                     Dim deleteCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     deleteCommand = BuildAdapterCommand( _
                         DBcommand.DeleteCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not deleteCommand Is Nothing Then
@@ -806,10 +806,10 @@ Namespace Data
                 ' InsertCommand
                 If Not DBcommand.InsertCommand Is Nothing Then
                     Dim insertCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     insertCommand = BuildAdapterCommand( _
                         DBcommand.InsertCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not insertCommand Is Nothing Then
@@ -820,10 +820,10 @@ Namespace Data
                 ' UpdateCommand
                 If Not DBcommand.UpdateCommand Is Nothing Then
                     Dim updateCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     updateCommand = BuildAdapterCommand( _
                         DBcommand.UpdateCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not updateCommand Is Nothing Then
@@ -834,10 +834,10 @@ Namespace Data
                 ' DeleteCommand
                 If Not DBcommand.DeleteCommand Is Nothing Then
                     Dim deleteCommand As OracleCommand
-                    Dim hasSpLog As Boolean
+                    Dim commandUsesTransaction As Boolean
                     deleteCommand = BuildAdapterCommand( _
                         DBcommand.DeleteCommand, _
-                        hasSpLog, _
+                        commandUsesTransaction, _
                         exceptions _
                     )
                     If Not deleteCommand Is Nothing Then
@@ -938,9 +938,9 @@ Namespace Data
             ByVal exceptions As ExceptionCollection) As Boolean
 
             Try
-                Dim hasSpLog As Boolean
-                ' hasSpLog is filled in by BuildActionCommand together with the command.
-                _command = BuildActionCommand(DBcommand, hasSpLog, exceptions)
+                Dim commandUsesTransaction As Boolean
+                ' commandUsesTransaction is filled in by BuildActionCommand together with the command.
+                _command = BuildActionCommand(DBcommand, commandUsesTransaction, exceptions)
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
@@ -956,9 +956,9 @@ Namespace Data
                 End If
                 ' The connection must be open before BeginTransaction can be called on it.
                 _command.Connection.Open()
-                ' In this method, whether a transaction is used depends on hasSpLog, which
+                ' In this method, whether a transaction is used depends on commandUsesTransaction, which
                 ' BuildActionCommand reports, not on the command's UseTransaction setting.
-                If hasSpLog Then
+                If commandUsesTransaction Then
                     ' Starts a database transaction.
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     _command.Transaction = _transaction

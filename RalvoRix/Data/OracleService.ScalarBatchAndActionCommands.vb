@@ -21,10 +21,10 @@ Namespace Data
         ''' </summary>
         Public Function ExecuteLocalActionCommand(ByVal DBcommand As DBActionCommand, ByVal exceptions As ExceptionCollection) As Boolean
             Try
-                Dim updateSingularity As Boolean
+                Dim useTransaction As Boolean
 
                 'Build the OracleCommand object based on the DBCommand object
-                _command = BuildActionCommand(DBcommand, updateSingularity, exceptions)
+                _command = BuildActionCommand(DBcommand, useTransaction, exceptions)
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
@@ -40,7 +40,7 @@ Namespace Data
                 ' the Finally block leaves that connection open for later calls.
                 If GlobalConnection Is Nothing Then
                     _command.Connection.Open()
-                    If updateSingularity Then
+                    If useTransaction Then
                         _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     End If
                     ' Assigns whatever transaction is currently held, which is Nothing when none
@@ -51,7 +51,7 @@ Namespace Data
                     GlobalConnection = _command.Connection
                 Else
                     _command.Connection = GlobalConnection
-                    If updateSingularity Then
+                    If useTransaction Then
                         ' Only one transaction is begun per shared connection. Later calls join it
                         ' instead of starting another.
                         If _transaction Is Nothing Then
@@ -262,12 +262,12 @@ Namespace Data
         ''' asks for one.
         ''' </summary>
         Public Function ExecuteBatchCommand(ByVal DBcommand As DBBatchCommand, ByVal exceptions As ExceptionCollection) As Boolean
-            Dim updateSingularity As Boolean
+            Dim useTransaction As Boolean
             Dim sqlstring As String
 
             Try
                 'Build the OracleCommand object based on the DBCommand object
-                _command = BuildBatchCommand(DBcommand, updateSingularity, exceptions)
+                _command = BuildBatchCommand(DBcommand, useTransaction, exceptions)
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
@@ -279,7 +279,7 @@ Namespace Data
                 End If
 
                 _command.Connection.Open()
-                If updateSingularity Then
+                If useTransaction Then
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     _command.Transaction = _transaction
                     _inTransaction = True
@@ -376,12 +376,12 @@ Namespace Data
         ''' held transaction when asked.
         ''' </summary>
         Public Function ExecuteLocalBatchCommand(ByVal DBcommand As DBBatchCommand, ByVal exceptions As ExceptionCollection) As Boolean
-            Dim updateSingularity As Boolean
+            Dim useTransaction As Boolean
             Dim sqlstring As String
 
             Try
                 'Build the OracleCommand object based on the DBCommand object
-                _command = BuildBatchCommand(DBcommand, updateSingularity, exceptions)
+                _command = BuildBatchCommand(DBcommand, useTransaction, exceptions)
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
@@ -394,7 +394,7 @@ Namespace Data
 
                 If GlobalConnection Is Nothing Then
                     _command.Connection.Open()
-                    If updateSingularity Then
+                    If useTransaction Then
                         _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     End If
                     _command.Transaction = _transaction
@@ -403,7 +403,7 @@ Namespace Data
                     GlobalConnection = _command.Connection
                 Else
                     _command.Connection = GlobalConnection
-                    If updateSingularity Then
+                    If useTransaction Then
                         If _transaction Is Nothing Then
                             _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                         End If
@@ -479,13 +479,13 @@ Namespace Data
             Dim connection As OracleConnection = Nothing
 
             Try
-                Dim updateSingularity As Boolean
+                Dim useTransaction As Boolean
                 ' The first command is built only to obtain the connection that the package
                 ' transaction runs on. The loop below builds it again and executes it with the
                 ' rest.
                 Dim firstCommand As DBActionCommand = package.Commands(0)
 
-                _command = BuildActionCommand(firstCommand, updateSingularity, exceptions)
+                _command = BuildActionCommand(firstCommand, useTransaction, exceptions)
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
@@ -534,7 +534,7 @@ Namespace Data
                 For Each actionCommand As DBActionCommand In package.Commands
                     Try
                         _command = Nothing
-                        _command = BuildActionCommand(actionCommand, updateSingularity, exceptions)
+                        _command = BuildActionCommand(actionCommand, useTransaction, exceptions)
 
                         If (_command Is Nothing) Then
                             Dim exception As DBExceptionService
@@ -553,7 +553,7 @@ Namespace Data
                             _command.Connection.Open()
                         End If
 
-                        If updateSingularity Then
+                        If useTransaction Then
                             ' Once a transactional command has failed, later transactional
                             ' commands are skipped without an error entry, while commands outside
                             ' the transaction still run.

@@ -245,9 +245,9 @@ Namespace Data
                                 Next
                                 ' Removes the trailing " and " (5 characters) and, on the next
                                 ' line, the trailing ", " (2 characters).
-                                Dim N As String = Where.Remove(Where.Length - 5, 5)
-                                Dim R As String = ChoiceFilds.Remove(ChoiceFilds.Length - 2, 2)
-                                Query1 = "Select " + R + " From " + DBcommand.TableName + " Where " + N
+                                Dim whereClause As String = Where.Remove(Where.Length - 5, 5)
+                                Dim fieldsClause As String = ChoiceFilds.Remove(ChoiceFilds.Length - 2, 2)
+                                Query1 = "Select " + fieldsClause + " From " + DBcommand.TableName + " Where " + whereClause
                                 Command.CommandText = Query1
                                 ' Inside a transaction the check must carry the transaction as
                                 ' well, or SqlClient refuses to run it.

@@ -250,12 +250,12 @@ Public Class CommonService
 
     '*******************************************************************************************
     Friend Shared Function CreateGUIDAsString() As String
-        Return CType(Guid.NewGuid.ToString, String)
+        Return Guid.NewGuid.ToString
     End Function
 
     '*******************************************************************************************
     Friend Shared Function CreateGUIDAsByteArray() As Byte()
-        Return CType(Guid.NewGuid.ToByteArray, Byte())
+        Return Guid.NewGuid.ToByteArray
     End Function
 
 #End Region

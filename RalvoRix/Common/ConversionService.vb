@@ -49,7 +49,7 @@ Public Class ConversionService
             strings.Add(line.ToString)
             Dim rtnStrings As String() = New String((strings.Count - 1)) {}
             For j = 0 To strings.Count - 1
-                rtnStrings(j) = CType(strings(j), String)
+                rtnStrings(j) = strings(j)
             Next j
             Return rtnStrings
 
@@ -75,7 +75,7 @@ Public Class ConversionService
 
             Dim text As New System.Text.StringBuilder
             For i = 0 To stringArray.Length - 1
-                text.Append(CType(stringArray(i), String))
+                text.Append(stringArray(i))
             Next i
             Dim rtnByteArray() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(text.ToString)
             Return rtnByteArray

@@ -295,9 +295,7 @@ Public Class ValidationService
 #Region "      ValidateEmail      "
     Public Shared Function IsEmail(ByVal emailAddress As String, ByVal exceptions As ExceptionCollection) As Boolean
         Try
-            Dim match As Boolean = Regex.IsMatch(emailAddress, "^([\w-\.]+)@((\[[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.)|(([\w-]+\.)+))([a-zA-Z]{2,4}|[0-9]{1,3})(\]?)$")
-
-            Return match
+            Return Regex.IsMatch(emailAddress, "^([\w-\.]+)@((\[[0-9]{1,3}\.[0-9]{1,3}\.[0-9]{1,3}\.)|(([\w-]+\.)+))([a-zA-Z]{2,4}|[0-9]{1,3})(\]?)$")
 
         Catch e As System.Exception
             Dim exception As ExceptionService
@@ -318,9 +316,7 @@ Public Class ValidationService
     ''' </summary>
     Public Shared Function IsMatch(ByVal stringValue As String, ByVal pattern As String, ByVal exceptions As ExceptionCollection) As Boolean
         Try
-            Dim match As Boolean = Regex.IsMatch(stringValue, pattern)
-
-            Return match
+            Return Regex.IsMatch(stringValue, pattern)
 
         Catch e As System.Exception
             Dim exception As ExceptionService
@@ -340,8 +336,7 @@ Public Class ValidationService
     ''' </summary>
     Public Shared Function IsLeapYear(ByVal year As Integer, ByVal exceptions As ExceptionCollection) As Boolean
         Try
-            Dim match As Boolean = DateTime.IsLeapYear(year)
-            Return match
+            Return DateTime.IsLeapYear(year)
 
         Catch e As System.Exception
             Dim exception As ExceptionService

@@ -282,8 +282,8 @@ Namespace Data
                                 For Each destinationColumn As DBUpdateKey In DBcommand.UpdateKeys
                                     ' For keys Id and Code this builds "Id = ? and Code = ? and ";
                                     ' the tail is trimmed below.
-                                    whereClause = CType((whereClause & destinationColumn.UpdateDestinationKey & " = ? and "), String)
-                                    selectClause = CType((selectClause & destinationColumn.UpdateDestinationKey & ", "), String)
+                                    whereClause = whereClause & destinationColumn.UpdateDestinationKey & " = ? and "
+                                    selectClause = selectClause & destinationColumn.UpdateDestinationKey & ", "
 
                                     readerParameter = New OdbcParameter("@" & destinationColumn.UpdateDestinationKey, destinationColumn.UpdateKeyDataType)
                                     readerParameter.Direction = ParameterDirection.Input
@@ -418,7 +418,7 @@ Namespace Data
 
                                         ' A key column that is also mapped appears in both SET and
                                         ' WHERE, each with its own parameter.
-                                        whereClause = CType((whereClause & destinationColumn.UpdateDestinationKey & " = ? and "), String)
+                                        whereClause = whereClause & destinationColumn.UpdateDestinationKey & " = ? and "
 
 
                                         commandParameter = New OdbcParameter("@" & destinationColumn.UpdateDestinationKey, destinationColumn.UpdateKeyDataType)

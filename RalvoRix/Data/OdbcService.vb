@@ -286,7 +286,7 @@ Namespace Data
 
                                 ' ODBC text commands ignore the "@" name. Only the order of
                                 ' Parameters.Add against the order of "?" markers matters.
-                                odbcParam = New OdbcParameter(CStr("@" & currentColumn), field.FieldDataType)
+                                odbcParam = New OdbcParameter("@" & currentColumn, field.FieldDataType)
                                 odbcParam.Value = row(currentField)
                                 odbcParam.Direction = ParameterDirection.Input
 
@@ -358,7 +358,7 @@ Namespace Data
                                 selectSqlTemp = selectSqlTemp & key.UpdateDestinationKey & ", "
 
                                 'Build parameters
-                                odbcwhParam = New OdbcParameter(CStr("@" & key.UpdateDestinationKey), key.UpdateKeyDataType)
+                                odbcwhParam = New OdbcParameter("@" & key.UpdateDestinationKey, key.UpdateKeyDataType)
                                 odbcwhParam.Direction = ParameterDirection.Input
                                 odbcwhParam.Value = row(key.UpdateSourceKey)
 
@@ -420,7 +420,7 @@ Namespace Data
                                     selectsql.Append(currentColumn & ",")
                                     strsql.Append("?,")
 
-                                    odbcParam = New OdbcParameter(CStr("@" & currentColumn), field.FieldDataType)
+                                    odbcParam = New OdbcParameter("@" & currentColumn, field.FieldDataType)
                                     odbcParam.Value = row(currentField)
                                     odbcParam.Direction = ParameterDirection.Input
 
@@ -466,7 +466,7 @@ Namespace Data
 
                                     selectsql.Append(currentColumn & "=?,")
 
-                                    odbcParam = New OdbcParameter(CStr("@" & currentColumn), field.FieldDataType)
+                                    odbcParam = New OdbcParameter("@" & currentColumn, field.FieldDataType)
                                     odbcParam.Value = row(currentField)
                                     odbcParam.Direction = ParameterDirection.Input
 
@@ -498,7 +498,7 @@ Namespace Data
                                 For Each key As DBUpdateKey In DBcommand.UpdateKeys
                                     whereSqlTemp = whereSqlTemp & key.UpdateDestinationKey & " = ? and "
                                     'Build parameters
-                                    odbcParam = New OdbcParameter(CStr("@" & key.UpdateDestinationKey), key.UpdateKeyDataType)
+                                    odbcParam = New OdbcParameter("@" & key.UpdateDestinationKey, key.UpdateKeyDataType)
                                     odbcParam.Direction = ParameterDirection.Input
                                     odbcParam.Value = row(key.UpdateSourceKey)
 

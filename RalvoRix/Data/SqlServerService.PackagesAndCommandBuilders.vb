@@ -107,7 +107,7 @@ Namespace Data
                         ' The builder creates the insert, update and delete commands that are
                         ' still unset when Update runs. This works only if the select returns a
                         ' primary key or unique column.
-                        commandBuilder = New SqlCommandBuilder(DirectCast(dataAdapter, SqlDataAdapter))
+                        commandBuilder = New SqlCommandBuilder(dataAdapter)
 
                         'attach the insert, delete and update commands if specified .
                         'BuildAdapterCommand() generates them; the command builder

@@ -41,7 +41,7 @@ Partial Friend Class OdbcService
 
 				'/ Throw rule exceptions if required command properties missing and stop execution.
 				If connectionString Is Nothing Then
-					Dim ex As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", sourceCommand, "OdbcService:BuildScalarCommand")
+					Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", sourceCommand, "OdbcService:BuildScalarCommand")
 					exceptions.Add(ex)
 					ex = Nothing
 					' On failure the method returns Nothing and records the reason in exceptions
@@ -52,7 +52,7 @@ Partial Friend Class OdbcService
 				If commandText Is Nothing Then
 					' Uses the same number 1001 as the missing connection string rule, so the
 					' message is what tells the two apart.
-					Dim ex As DBExceptionService = BuildRuleException(1001, "SQL command required", "SqlServerService Class", sourceCommand, "OdbcService:BuildScalarCommand")
+					Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "SqlServerService Class", sourceCommand, "OdbcService:BuildScalarCommand")
 					exceptions.Add(ex)
 					ex = Nothing
 					Return Nothing
@@ -142,7 +142,7 @@ Partial Friend Class OdbcService
 
 				'/ Throw rule exceptions if required command properties missing and stop execution.
 				If connectionString Is Nothing Then
-					Dim ex As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", sourceCommand, "OdbcService:BuildBatchCommand")
+					Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", sourceCommand, "OdbcService:BuildBatchCommand")
 					exceptions.Add(ex)
 					ex = Nothing
 					Return Nothing

@@ -36,7 +36,7 @@ Namespace Data
                 Dim exception As DBExceptionService
                 Dim odbcException As DBExceptionService
                 If dataTable Is Nothing Then
-                    exception = BuildRuleException(1001, "The data table supplied is null", _
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", _
                                                       "OdbcService Class", _
                                                         DBcommand, _
                                                         "OdbcService:ExecuteDTSCommand")
@@ -48,7 +48,7 @@ Namespace Data
                 'make sure the command to be executed is built correctly
                 _command = BuildDTSCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    odbcException = BuildRuleException(1001, "Failed to generate the DTS command", _
+                    odbcException = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", _
                                                   "OdbcService Class", _
                                                     DBcommand, _
                                                     "OdbcService:ExecuteDTSCommand")
@@ -195,7 +195,7 @@ Namespace Data
                             ' Checked per row inside the loop, so in a run without a transaction,
                             ' earlier rows are already written when this returns False.
                             If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                                odbcException = BuildRuleException(1001, "The primary key for updating the data must be provided", _
+                                odbcException = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", _
                                                                    "OdbcService Class", _
                                                                    DBcommand, _
                                                                    "OdbcService:ExecuteDTSCommand")

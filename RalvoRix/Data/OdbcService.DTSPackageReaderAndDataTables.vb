@@ -5,6 +5,7 @@ Imports Microsoft.Win32
 Imports RalvoRix.Common
 Imports RalvoRix.Exception
 Imports RalvoRix.Parameter
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
     Partial Friend Class OdbcService
@@ -43,7 +44,7 @@ Namespace Data
                 ' transaction. Every command, the first included, is built again inside the loop.
                 _command = BuildDTSCommand(dtsCommand, exceptions)
                 If (_command Is Nothing) Then
-                    Dim ex As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the first command object", "OdbcService Class", dtsCommand, "OdbcService:ExecuteActionPackage")
+                    Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", "OdbcService Class", dtsCommand, "OdbcService:ExecuteActionPackage")
                     exceptions.Add(ex)
                     ex = Nothing
                     Return False
@@ -81,14 +82,14 @@ Namespace Data
                         ' the remaining commands, and the return value then depends only on
                         ' _transactionFailed.
                         If ((sourceData Is Nothing) AndAlso (exceptions.Count > 0)) Then
-                            Dim ex As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the data for the source command", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
+                            Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
                             exceptions.Add(ex)
                             ex = Nothing
                             Exit For
                         End If
                         _command = BuildDTSCommand(command, exceptions)
                         If (_command Is Nothing) Then
-                            Dim ex As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the DTS command", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
+                            Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
                             exceptions.Add(ex)
                             ex = Nothing
                             Exit For
@@ -252,7 +253,7 @@ Namespace Data
                                         ' Missing update keys stop the whole package, not just
                                         ' this row.
                                         If (command.UpdateKeys Is Nothing) OrElse (command.UpdateKeys.Count = 0) Then
-                                            Dim ex As DBExceptionService = Me.BuildRuleException(1001, "The primary key for updating the data must be provided", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
+                                            Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
                                             exceptions.Add(ex)
                                             ex = Nothing
                                             ' Returns False, but the Finally block still runs
@@ -486,7 +487,7 @@ Namespace Data
             Try
                 _command = BuildReaderCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:ExecuteReader")
+                    Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:ExecuteReader")
                     exceptions.Add(ex)
                     ex = Nothing
                     Return Nothing
@@ -551,7 +552,7 @@ Namespace Data
                 ' Fill overload runs.
                 _command = BuildSelectCommand(DBcommand, sqlString, startRecord, exceptions)
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:GeterateDataTable")
+                    Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:GeterateDataTable")
                     exceptions.Add(ex)
                     ex = Nothing
                     Return False
@@ -644,7 +645,7 @@ Namespace Data
                 sqlString = Nothing
                 _command = BuildSelectCommand(DBcommand, sqlString, startRecord, exceptions)
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:GeterateDataTable")
+                    Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:GeterateDataTable")
                     exceptions.Add(ex)
                     ex = Nothing
                     Return False

@@ -40,7 +40,7 @@ Namespace Data
 
             Try
                 If dataTable Is Nothing Then
-                    exceptions.Add(Me.BuildRuleException(1001, "The data table supplied is null", "OdbcService Class", DBcommand, "OdbcService:ExecuteDTSCommand"))
+                    exceptions.Add(Me.BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", "OdbcService Class", DBcommand, "OdbcService:ExecuteDTSCommand"))
                     Return False
                 End If
 
@@ -49,7 +49,7 @@ Namespace Data
 
                 'If the command is still nothing then we need to simply return an error specifying that the DTS Command was not prepared.
                 If Me._command Is Nothing Then
-                    exceptions.Add(Me.BuildRuleException(1001, "Failed to generate the DTS command", "OdbcService Class", DBcommand, "OdbcService:ExecuteDTSCommand"))
+                    exceptions.Add(Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OdbcService Class", DBcommand, "OdbcService:ExecuteDTSCommand"))
                     ' In a Boolean function, Return Nothing yields False, so the caller sees the
                     ' same result as for any other failure here.
                     Return Nothing
@@ -258,7 +258,7 @@ Namespace Data
                             If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
 
                                 'We should write an exception to the exception collection and terminate the processing immediately.
-                                exceptions.Add(Me.BuildRuleException(1001, "The primary key for updating the data must be provided", "OdbcService Class", DBcommand, "OdbcService:ExecuteDTSCommand"))
+                                exceptions.Add(Me.BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OdbcService Class", DBcommand, "OdbcService:ExecuteDTSCommand"))
                                 ' This stops at the first row, since the keys belong to the
                                 ' command and every row would fail alike. No row is added to
                                 ' FailedRecords.

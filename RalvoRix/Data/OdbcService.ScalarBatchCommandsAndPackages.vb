@@ -31,7 +31,7 @@ Namespace Data
                 ' BuildScalarCommand may already have added its own entries; the rule error 1001
                 ' is added on top.
                 If _command Is Nothing Then
-                    Dim e As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:ExecuteScalarCommand")
+                    Dim e As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:ExecuteScalarCommand")
                     exceptions.Add(e)
                     e = Nothing
                     Return False
@@ -89,7 +89,7 @@ Namespace Data
                 '*******************************************************
                 _command = Me.BuildScalarCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    Dim e As DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:ExecuteScalarCommand")
+                    Dim e As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OdbcService:ExecuteScalarCommand")
                     exceptions.Add(e)
                     e = Nothing
                     Return False
@@ -174,7 +174,7 @@ Namespace Data
                     ' BuildBatchCommand; otherwise it stays False.
                     _command = Me.BuildBatchCommand(DBcommand, UseTransaction, exceptions)
                     If _command Is Nothing Then
-                        Dim exError As DBExceptionService = Me.BuildRuleException(1001, _
+                        Dim exError As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                                                             "Failed to generate the SQL command", _
                                                             "SqlServerService Class", _
                                                             DBcommand, _
@@ -293,7 +293,7 @@ Namespace Data
                 Try
                     _command = Me.BuildBatchCommand(DBcommand, UseTransaction, exceptions)
                     If _command Is Nothing Then
-                        Dim exError As DBExceptionService = Me.BuildRuleException(1001, _
+                        Dim exError As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                                                             "Failed to generate the SQL command", _
                                                             "SqlServerService Class", _
                                                             DBcommand, _
@@ -397,7 +397,7 @@ Namespace Data
                 '******************************************************************
                 _command = Me.BuildActionCommand(command, UseTransaction, exceptions)
                 If _command Is Nothing Then
-                    Dim exError As DBExceptionService = Me.BuildRuleException(1001, _
+                    Dim exError As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                                                        "Failed to generate the first command object", _
                                                        "OdbcService Class", _
                                                        command, _
@@ -445,7 +445,7 @@ Namespace Data
                         _command = Nothing
                         _command = Me.BuildActionCommand(command, UseTransaction, exceptions)
                         If _command Is Nothing Then
-                            Dim exError As DBExceptionService = Me.BuildRuleException(1001, _
+                            Dim exError As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                "Failed to generate the command object", _
                                                                "OdbcService Class", _
                                                                command, _
@@ -588,7 +588,7 @@ NextCommand:
                 '******************************************************************
                 _command = Me.BuildSelectCommand(command, tableName, numOfRecords, exceptions)
                 If _command Is Nothing Then
-                    Dim exError As DBExceptionService = Me.BuildRuleException(1001, _
+                    Dim exError As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                                                        "Failed to generate the first command object", _
                                                        "OdbcService Class", _
                                                        command, _
@@ -635,7 +635,7 @@ NextCommand:
                         ' command in the package overwrites them.
                         _command = Me.BuildSelectCommand(command, tableName, numOfRecords, exceptions)
                         If _command Is Nothing Then
-                            Dim exError As DBExceptionService = Me.BuildRuleException(1001, _
+                            Dim exError As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                "Failed to generate the command object", _
                                                                "OdbcService Class", _
                                                                command, _

@@ -9,6 +9,7 @@ Imports RalvoRix.Business
 Imports RalvoRix.Data
 Imports RalvoRix.Common
 Imports RalvoRix.[Enum]
+Imports RalvoRix.Enum.EnumerationService
 
 
 Namespace Data
@@ -59,7 +60,7 @@ Namespace Data
                 If _command Is Nothing Then
                     ' Error in the generation of the command
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the first command object", _
                                              "OdbcService Class", _
                                              DBcommand, _
@@ -147,7 +148,7 @@ Namespace Data
                         _command = BuildSelectCommand(obj, tableName, maxRecords, exceptions)
                         If _command Is Nothing Then
                             Dim exp As RalvoRix.Exception.DBExceptionService
-                            exp = BuildRuleException(1001, _
+                            exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                         "Failed to generate the command object", _
                                         "OdbcService Class", _
                                         obj, _
@@ -376,7 +377,7 @@ Namespace Data
                 _command = BuildSelectCommand(DBcommand, tableName, maxRecords, exceptions)
                 If _command Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the SQL command", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -463,7 +464,7 @@ Namespace Data
                 ' Only Nothing is rejected. An empty string passes this check.
                 If tableName Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Table name required", _
                                              "OdbcService Class", _
                                              DBcommand, _
@@ -476,7 +477,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                         "Connection string required", _
                         "OdbcService Class", _
                         DBcommand, _
@@ -548,7 +549,7 @@ Namespace Data
                 ' fails later, when the connection opens or the command runs.
                 If connectionString Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Connection string required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -561,7 +562,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "SQL command required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -699,7 +700,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Connection string required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -712,7 +713,7 @@ Namespace Data
 
                 If tableName Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Table name for the dataset required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -725,7 +726,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "SQL command required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -833,7 +834,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Connection string required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -846,7 +847,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "SQL command required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -947,7 +948,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Connection string required", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -960,7 +961,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim exp As RalvoRix.Exception.DBExceptionService
-                    exp = BuildRuleException(1001, _
+                    exp = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "SQL command required", _
                                              "SqlServerService Class", _
                                              DBcommand, _

@@ -14,6 +14,7 @@ Imports RalvoRix.Collection
 Imports RalvoRix.Exception
 Imports System.Data
 Imports System.Data.Odbc
+Imports RalvoRix.Enum.EnumerationService
 
 
 Namespace Data
@@ -54,7 +55,7 @@ Namespace Data
                 ' Check if the select is successful
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
-                    dbException = BuildRuleException(1001, _
+                    dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
                                 "SqlServerService Class", _
                                 DBcommand, _
@@ -267,7 +268,7 @@ Namespace Data
                 ' Check if the select is successful
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
-                    dbException = BuildRuleException(1001, _
+                    dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
                                 "SqlServerService Class", _
                                 DBcommand, _
@@ -483,7 +484,7 @@ Namespace Data
                 ' Check if the select is successful
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
-                    dbException = BuildRuleException(1001, _
+                    dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
                                 "SqlServerService Class", _
                                 DBcommand, _
@@ -664,7 +665,7 @@ Namespace Data
                 ' Check if the select is successful
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
-                    dbException = BuildRuleException(1001, _
+                    dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
                                 "SqlServerService Class", _
                                 DBcommand, _
@@ -872,7 +873,7 @@ Namespace Data
                 ' if null then push an error in the exception collection
                 If _command Is Nothing Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, _
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
                                 "SqlServerService Class", _
                                 DBcommand, _
@@ -994,7 +995,7 @@ Namespace Data
                 ' if null then push an error in the exception collection
                 If _command Is Nothing Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, _
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
                                 "SqlServerService Class", _
                                 DBcommand, _

@@ -103,7 +103,7 @@ Namespace Data
                     'Handle exceptions
                     Dim ex As Exception.DBExceptionService
                     ex = BuildRuleException( _
-                            1001, _
+                            ExceptionNumberType.GeneralException, _
                             "Failed to generate the data for the source command", _
                             Source & " Class", _
                             DBcommand, _
@@ -124,7 +124,7 @@ Namespace Data
                     'Handle exceptions
                     Dim ex As Exception.DBExceptionService
                     ex = BuildRuleException( _
-                            1001, _
+                            ExceptionNumberType.GeneralException, _
                             "Failed to generate the DTS command", _
                             Source & " Class", _
                             DBcommand, _
@@ -328,7 +328,7 @@ Namespace Data
                                 'Handle exceptions
                                 Dim ex As Exception.DBExceptionService
                                 ex = BuildRuleException( _
-                                        1001, _
+                                        ExceptionNumberType.GeneralException, _
                                         "The primary key for updating the data must be provided", _
                                         Source & " Class", _
                                         DBcommand, _

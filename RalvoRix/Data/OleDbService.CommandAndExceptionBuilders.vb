@@ -4,6 +4,7 @@ Imports System.Data.OracleClient
 Imports System.Runtime.Serialization.Formatters.Soap
 Imports RalvoRix.[Enum]
 Imports RalvoRix.Exception
+Imports RalvoRix.Enum.EnumerationService
 
 
 Namespace Data
@@ -33,7 +34,7 @@ Namespace Data
 
                 ' Only Nothing is rejected with rule 1001; an empty string passes this check.
                 If connectionString Is Nothing Then
-                    dbException = BuildRuleException(1001, "Connection string required", "SqlServerService Class", dbCmd, "OleDbService:BuildBatchCommand")
+                    dbException = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", dbCmd, "OleDbService:BuildBatchCommand")
                     exceptions.Add(dbException)
                     dbException = Nothing
                     Return Nothing

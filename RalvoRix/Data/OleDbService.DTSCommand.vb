@@ -51,7 +51,7 @@ Namespace Data
                 Dim dataService As DataService = New DataService
                 sourceDS = dataService.ExecuteSelectCommand(DBcommand.SourceCommand, exceptions)
                 If sourceDS Is Nothing AndAlso exceptions.Count > 0 Then
-                    Dim exception01 As DBExceptionService = BuildRuleException(1001, "Failed to generate the data for the source command", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
+                    Dim exception01 As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
                     exceptions.Add(exception01)
                     exception01 = Nothing
                     Return False
@@ -59,7 +59,7 @@ Namespace Data
 
                 _command = BuildDTSCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    Dim exception02 As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
+                    Dim exception02 As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
                     exceptions.Add(exception02)
                     exception02 = Nothing
                     Return False
@@ -228,7 +228,7 @@ Namespace Data
                                 'It is an update operation, first figure out whether the record exists or not
                                 'check if key is in the table
                                 If (DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0) Then
-                                    Dim exception03 As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                                    Dim exception03 As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                                     exceptions.Add(exception03)
                                     exception03 = Nothing
                                     Return False

@@ -39,7 +39,7 @@ Partial Friend Class OleDbService
             If dataTable Is Nothing Then
                 ' A null table is reported as a rule exception and returns before any connection
                 ' is opened.
-                Dim ex1 As DBExceptionService = BuildRuleException(1001, "The data table supplied is null", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
+                Dim ex1 As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
                 exceptions.Add(ex1)
                 ex1 = Nothing
                 Return False
@@ -51,7 +51,7 @@ Partial Friend Class OleDbService
             ' Next check if we need to use the command if so grab the reference
             If (_command Is Nothing) Then
                 ' Without a command there is no connection, so nothing can be written.
-                Dim ex3 As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
+                Dim ex3 As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OleDbService Class", DBcommand, "OleDbService:ExecuteDTSCommand")
                 exceptions.Add(ex3)
                 ex3 = Nothing
                 Return False
@@ -226,7 +226,7 @@ Partial Friend Class OleDbService
 
                         ' update the values so check we have a primary key value to check for
                         If DBcommand.UpdateKeys Is Nothing = True OrElse DBcommand.UpdateKeys.Count = 0 Then
-                            Dim ex1 As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                            Dim ex1 As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                             exceptions.Add(ex1)
                             ex1 = Nothing
                             Return False

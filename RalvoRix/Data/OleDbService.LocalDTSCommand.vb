@@ -4,6 +4,7 @@ Imports System.Text
 Imports RalvoRix.Common
 Imports RalvoRix.Enum
 Imports RalvoRix.Exception
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
 Friend Partial Class OleDbService
@@ -47,7 +48,7 @@ Friend Partial Class OleDbService
             ' collection.
             If records Is Nothing Then
                 If exceptions.Count > 0 Then
-                    dbError = BuildRuleException(1001, "Failed to generate the data for the source command", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                    dbError = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                     exceptions.Add(dbError)
                     dbError = Nothing
                     Return False
@@ -57,7 +58,7 @@ Friend Partial Class OleDbService
             _command = BuildDTSCommand(DBcommand, exceptions)
 
             If _command Is Nothing Then
-                dbError = BuildRuleException(1001, "Failed to generate the DTS command", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                dbError = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                 exceptions.Add(dbError)
                 dbError = Nothing
                 Return False
@@ -245,7 +246,7 @@ Friend Partial Class OleDbService
                             ' This check runs for each row, and a missing key ends the whole run
                             ' with False.
                             If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                                dbError = BuildRuleException(1001, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                                dbError = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                                 exceptions.Add(dbError)
                                 dbError = Nothing
                                 Return False

@@ -2,6 +2,7 @@ Imports System.Data.OleDb
 Imports RalvoRix.Config
 Imports RalvoRix.Exception
 Imports RalvoRix.Enum
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
     Partial Friend Class OleDbService
@@ -15,7 +16,7 @@ Namespace Data
             Try
                 _command = BuildScalarCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    exceptions.Add(BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OleDbService:BuildScalarCommand"))
+                    exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OleDbService:BuildScalarCommand"))
                     ' A build failure returns the boxed Boolean False, while an execution failure
                     ' returns Nothing. A caller that checks only for Nothing will take False as a
                     ' result.
@@ -69,7 +70,7 @@ Namespace Data
             Try
                 _command = BuildScalarCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    exceptions.Add(BuildRuleException(1001, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OleDbService:BuildScalarCommand"))
+                    exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "SqlServerService Class", DBcommand, "OleDbService:BuildScalarCommand"))
                     Return False
                 End If
 
@@ -143,7 +144,7 @@ Namespace Data
                 ' the statements run inside a transaction.
                 _command = BuildBatchCommand(DBcommand, _transCommand, exceptions)
                 If _command Is Nothing Then
-                    exceptions.Add(BuildRuleException(1001, "Failed to generate the SQL command", _
+                    exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", _
                     "SqlServerService Class", DBcommand, "ExecuteBatchCommand"))
                     Return False
                 End If
@@ -231,7 +232,7 @@ Namespace Data
 
                 _command = BuildBatchCommand(DBcommand, _transCommand, exceptions)
                 If _command Is Nothing Then
-                    exceptions.Add(BuildRuleException(1001, "Failed to generate the SQL command", _
+                    exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", _
                     "SqlServerService Class", DBcommand, "ExecuteBatchCommand"))
                     Return False
                 End If
@@ -306,7 +307,7 @@ Namespace Data
 
                 _command = BuildActionCommand(command, _transCommand, exceptions)
                 If _command Is Nothing Then
-                    exceptions.Add(BuildRuleException(1001, "Failed to generate the first command object", _
+                    exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", _
                     "OledbService Class", command, "OledbService:ExecuteActionPackage"))
                     Return False
                 End If
@@ -339,7 +340,7 @@ Namespace Data
                         _command = Nothing
                         _command = BuildActionCommand(command, _transCommand, exceptions)
                         If _command Is Nothing Then
-                            exceptions.Add(BuildRuleException(1001, "Failed to generate the command object", _
+                            exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", _
                             "OledbService Class", command, "OledbService:ExecuteActionPackage"))
                             ' Returning here still runs the Finally, which commits the earlier
                             ' commands' work, because _transactionFailed is still False at this
@@ -464,7 +465,7 @@ Namespace Data
                 ' passed to Update and scanned for row errors.
                 _command = BuildSelectCommand(command, _tableName, _commandIndex, exceptions)
                 If _command Is Nothing Then
-                    exceptions.Add(BuildRuleException(1001, "Failed to generate the first command object", _
+                    exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", _
                     "OledbService Class", command, "OledbService:ExecuteActionPackage"))
                     Return False
                 End If
@@ -493,7 +494,7 @@ Namespace Data
                         _command = Nothing
                         _command = BuildSelectCommand(command, _tableName, _commandIndex, exceptions)
                         If _command Is Nothing Then
-                            exceptions.Add(BuildRuleException(1001, "Failed to generate the command object", _
+                            exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", _
                             "OledbService Class", command, "OledbService:ExecuteActionPackage"))
                             ' Returning here still runs the Finally, which commits the earlier
                             ' work, because _transactionFailed is still False at this point.

@@ -39,7 +39,7 @@ Namespace Data
                 _command = BuildSelectCommand(firstCommand, tableName, maxRecords, exceptions)
                 If _command Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Failed to generate the first command object", _
                                        "OledbService Class", _
                                        firstCommand, _
@@ -101,7 +101,7 @@ Namespace Data
                         _command = BuildSelectCommand(command, tableName, maxRecords, exceptions)
                         If _command Is Nothing Then
                             Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                               1001, _
+                                               ExceptionNumberType.GeneralException, _
                                                "Failed to generate the command object", _
                                                "OledbService Class", _
                                                command, _
@@ -264,7 +264,7 @@ Namespace Data
 
                 If tableName Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Table name required", _
                                        "OledbService Class", _
                                        DBcommand, _
@@ -276,7 +276,7 @@ Namespace Data
 
                 If oConnectionString Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Connection string required", _
                                        "OledbService Class", _
                                        DBcommand, _
@@ -345,7 +345,7 @@ Namespace Data
                 ' Checks run in order, and only the first missing field is reported.
                 If connectionString Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Connection string required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -357,7 +357,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "SQL command required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -474,7 +474,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Connection string required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -488,7 +488,7 @@ Namespace Data
                 ' DataSet table key.
                 If tableName Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Table name for the dataset required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -500,7 +500,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "SQL command required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -599,7 +599,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Connection string required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -611,7 +611,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "SQL command required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -712,7 +712,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Connection string required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -724,7 +724,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "SQL command required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -823,7 +823,7 @@ Namespace Data
 
                 If connectionString Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "Connection string required", _
                                        "SqlServerService Class", _
                                        DBcommand, _
@@ -835,7 +835,7 @@ Namespace Data
 
                 If commandText Is Nothing Then
                     Dim ruleEx As DBExceptionService = BuildRuleException( _
-                                       1001, _
+                                       ExceptionNumberType.GeneralException, _
                                        "SQL command required", _
                                        "SqlServerService Class", _
                                        DBcommand, _

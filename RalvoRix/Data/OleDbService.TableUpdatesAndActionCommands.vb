@@ -2,6 +2,7 @@ Imports RalvoRix.Ins
 Imports RalvoRix.Exception
 Imports RalvoRix.Enum
 Imports System.Data.OleDb
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
 
@@ -29,7 +30,7 @@ Namespace Data
                 If _command Is Nothing Then
                     ' A failed build is reported as a rule exception and
                     ' DBcommand.TransactionStatus is left unchanged. The Finally block still runs.
-                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
                                                                       DBcommand, "OleDbService:UpdateDataTable")
@@ -213,7 +214,7 @@ Namespace Data
 
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
                                                                       DBcommand, "OleDbService:UpdateDataTable")
@@ -370,7 +371,7 @@ Namespace Data
 
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
                                                                       DBcommand, "OleDbService:UpdateDataTable")
@@ -544,7 +545,7 @@ Namespace Data
 
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
                                                                       DBcommand, "OleDbService:UpdateDataTable")
@@ -703,7 +704,7 @@ Namespace Data
 
                 ' If build ActionCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
                                                                       DBcommand, "OleDbService:BuildActionCommand")
@@ -791,7 +792,7 @@ Namespace Data
 
                 ' If build ActionCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
-                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
                                                                       DBcommand, "OleDbService:BuildActionCommand")

@@ -136,7 +136,7 @@ Namespace Data
             Try
                 'validate the datatable
                 If dataTable Is Nothing Then
-                    Dim dataToTransferException As DBExceptionService = BuildRuleException(1001, "The data table supplied is null", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                    Dim dataToTransferException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                     exceptions.Add(dataToTransferException)
                     dataToTransferException = Nothing
                     ' No connection has been opened at this point.
@@ -146,7 +146,7 @@ Namespace Data
                 'Generate the oleDB command
                 _command = BuildDTSCommand(DBcommand, exceptions)
                 If _command Is Nothing Then
-                    Dim dtsCommandException As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                    Dim dtsCommandException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                     exceptions.Add(dtsCommandException)
                     dtsCommandException = Nothing
                     ' Without a command there is no connection to open, so the call ends here.
@@ -321,7 +321,7 @@ Namespace Data
                             ' validate that there is an update key 
                             If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
                                 'DTS command failure
-                                Dim dtsCommandException As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
+                                Dim dtsCommandException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OledbService Class", DBcommand, "OledbService:ExecuteDTSCommand")
                                 exceptions.Add(dtsCommandException)
                                 dtsCommandException = Nothing
                                 Return False

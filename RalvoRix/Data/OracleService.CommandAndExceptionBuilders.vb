@@ -1,5 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports RalvoRix.Enum
+Imports RalvoRix.Enum.EnumerationService
 
 
 Namespace Data
@@ -50,7 +51,7 @@ Namespace Data
                 If (ConnectionString Is Nothing) Then
 
                     Dim dbEx_1 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "Connection string required", _
                            "OracleService Class", _
                            DBcommand, _
@@ -65,7 +66,7 @@ Namespace Data
 
                     ' Both rule entries use number 1001; only the message tells them apart.
                     Dim dbEx_2 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "SQL command required", _
                            "OracleService Class", _
                            DBcommand, _
@@ -201,7 +202,7 @@ Namespace Data
                 If (ConnectionString Is Nothing) Then
 
                     Dim dbEx_1 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "Connection string required", _
                            "OracleService Class", _
                            DBcommand, _
@@ -215,7 +216,7 @@ Namespace Data
                 ElseIf (CommandText Is Nothing) Then
 
                     Dim dbEx_2 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "SQL command required", _
                            "OracleService Class", _
                            DBcommand, _
@@ -343,7 +344,7 @@ Namespace Data
                 If (ConnectionString Is Nothing) Then
 
                     Dim dbEx_1 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "Connection string required", _
                            "OracleService Class", _
                            DBcommand, _
@@ -357,7 +358,7 @@ Namespace Data
                 ElseIf (CommandText Is Nothing) Then
 
                     Dim dbEx_2 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "SQL command required", _
                            "OracleService Class", _
                            DBcommand, _
@@ -474,7 +475,7 @@ Namespace Data
                 If (ConnectionString Is Nothing) Then
 
                     Dim dbEx_1 As Exception.DBExceptionService = BuildRuleException( _
-                           1001, _
+                           ExceptionNumberType.GeneralException, _
                            "Connection string required", _
                            "OracleService Class", _
                            DBcommand, _

@@ -5,6 +5,7 @@ Imports System.Text
 Imports RalvoRix.Common
 Imports RalvoRix.[Enum]
 Imports RalvoRix.Exception
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
    Partial Friend Class OracleService
@@ -39,7 +40,7 @@ Namespace Data
                If exceptions.Count > 0 Then
                   Dim ex As DBExceptionService
 
-                  ex = BuildRuleException(1001, "Failed to generate the data for the source command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                  ex = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                   exceptions.Add(ex)
                   ex = Nothing
                   Return False
@@ -48,7 +49,7 @@ Namespace Data
 
             _command = BuildDTSCommand(DBcommand, exceptions)
             If _command Is Nothing Then
-               Dim ex As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+               Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                exceptions.Add(ex)
                ex = Nothing
                Return False
@@ -197,7 +198,7 @@ Namespace Data
                      ' A missing key list stops the run even outside a transaction. Rows written
                      ' before this point stay written.
                      If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                        Dim ex As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                        Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                         exceptions.Add(ex)
                         ex = Nothing
                         Return False

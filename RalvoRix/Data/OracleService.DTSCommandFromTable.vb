@@ -4,6 +4,7 @@ Imports System.Data.OracleClient
 Imports System.Array
 Imports RalvoRix.DataSet
 Imports Microsoft.VisualBasic
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
 Partial Friend Class OracleService
@@ -38,7 +39,7 @@ Partial Friend Class OracleService
 		Try
 			If dataTable Is Nothing Then
 				Dim dbException As RalvoRix.Exception.DBExceptionService
-				dbException = BuildRuleException(1001, "The data table supplied is null", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+				dbException = BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
 				exceptions.Add(dbException)
 				dbException = Nothing
 				Return False
@@ -47,7 +48,7 @@ Partial Friend Class OracleService
 			_command = BuildDTSCommand(DBcommand, exceptions)
 			If _command Is Nothing Then
 				Dim dbException As RalvoRix.Exception.DBExceptionService
-				dbException = BuildRuleException(1001, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+				dbException = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
 				exceptions.Add(dbException)
 				dbException = Nothing
 				Return False
@@ -180,7 +181,7 @@ Partial Friend Class OracleService
 							' rows written before it stay written.
 							If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
 								Dim dbException As RalvoRix.Exception.DBExceptionService
-								dbException = BuildRuleException(1001, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+								dbException = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
 								exceptions.Add(dbException)
 								dbException = Nothing
 								Return False

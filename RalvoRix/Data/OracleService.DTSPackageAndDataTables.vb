@@ -3,6 +3,7 @@ Imports System.Web
 Imports System.Runtime.Serialization.Formatters.Soap
 Imports RalvoRix.Enum
 Imports RalvoRix.Exception
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
 
@@ -32,7 +33,7 @@ Namespace Data
                 _command = BuildDTSCommand(tempCommand, exceptions)
 
                 If _command Is Nothing Then
-                    Dim exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the first command object", "OracleService Class", tempCommand, "OracleService:ExecuteActionPackage")
+                    Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", "OracleService Class", tempCommand, "OracleService:ExecuteActionPackage")
                     exceptions.Add(exception)
                     exception = Nothing
                     ExecuteDTSPackage = False
@@ -87,7 +88,7 @@ Namespace Data
                     ' jump skips the remaining commands, but the result and the commit still
                     ' depend only on _transactionFailed.
                     If sourceDataSet Is Nothing AndAlso exceptions.Count > 0 Then
-                        Dim exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the data for the source command", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
+                        Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
                         exceptions.Add(exception)
                         exception = Nothing
                         GoTo exitPoint
@@ -97,7 +98,7 @@ Namespace Data
                     _command = BuildDTSCommand(DBTransferCommand, exceptions)
 
                     If _command Is Nothing Then
-                        Dim exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
+                        Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
                         exceptions.Add(exception)
                         exception = Nothing
                         GoTo exitPoint
@@ -295,7 +296,7 @@ Namespace Data
                                 ' Exit Function still runs the Finally block. That block commits
                                 ' the earlier rows if no row has failed so far.
                                 If DBTransferCommand.UpdateKeys Is Nothing OrElse DBTransferCommand.UpdateKeys.Count = 0 Then
-                                    Dim exception As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
+                                    Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
                                     exceptions.Add(exception)
                                     exception = Nothing
                                     ExecuteDTSPackage = False
@@ -603,7 +604,7 @@ exitPoint:
                 _command = BuildSelectCommand(DBcommand, tableName, recordCount, exceptions)
 
                 If _command Is Nothing Then
-                    Dim exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:GeterateDataTable")
+                    Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:GeterateDataTable")
                     exceptions.Add(exception)
                     exception = Nothing
                     Return False
@@ -697,7 +698,7 @@ exitPoint:
                 _command = BuildSelectCommand(DBcommand, tableName, recordCount, exceptions)
 
                 If _command Is Nothing Then
-                    Dim exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:GeterateDataTable")
+                    Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:GeterateDataTable")
                     exceptions.Add(exception)
                     exception = Nothing
                     Return False

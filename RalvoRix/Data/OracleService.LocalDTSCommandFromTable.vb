@@ -3,6 +3,7 @@ Option Explicit On
 Imports RalvoRix.Common
 Imports RalvoRix.Exception
 Imports RalvoRix.[Enum]
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
     Partial Friend Class OracleService
@@ -29,7 +30,7 @@ Namespace Data
 
             Try
                 If IsNothing(dataTable) Then
-                    Dim exception As DBExceptionService = BuildRuleException(1001, "The data table supplied is null", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                    Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                     exceptions.Add(exception)
                     exception = Nothing
                     Return False
@@ -37,7 +38,7 @@ Namespace Data
 
                 _command = BuildDTSCommand(DBcommand, exceptions)
                 If IsNothing(_command) Then
-                    Dim exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                    Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                     exceptions.Add(exception)
                     exception = Nothing
                     Return False
@@ -203,7 +204,7 @@ Namespace Data
                             ' Missing keys end the whole call, not just this row, whether or not a
                             ' transaction is open.
                             If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                                Dim exception As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                                Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                                 exceptions.Add(exception)
                                 exception = Nothing
                                 Return False

@@ -3,6 +3,7 @@ Imports System.Text
 Imports RalvoRix.Common
 Imports RalvoRix.Enum
 Imports RalvoRix.Exception
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
 
@@ -43,7 +44,7 @@ Namespace Data
                 ' block has no connection to commit or close.
                 If _command Is Nothing Then
                     'exception must be thrown
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Failed to generate the first command object", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", _
                                                                        "OracleService Class", DBcommand, "OracleService:ExecuteUpdatePackage")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -96,7 +97,7 @@ Namespace Data
 
                         If (_command Is Nothing) Then
                             'exception must be thrown
-                            Dim ex As DBExceptionService = BuildRuleException(1001, "Failed to generate the command object", _
+                            Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", _
                                                                                "OracleService Class", DBcommand, "OracleService:ExecuteUpdatePackage")
                             exceptions.Add(ex)
                             ex = Nothing
@@ -380,7 +381,7 @@ Namespace Data
                 ' block has nothing to commit or close.
                 If _command Is Nothing Then
                     'exception must be thrown
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Failed to generate the first command object", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", _
                                                                        "OracleService Class", DBcommand, "OracleService:ExecuteUpdatePackage")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -438,7 +439,7 @@ Namespace Data
 
                         If (_command Is Nothing) Then
                             'exception must be thrown
-                            Dim ex As DBExceptionService = BuildRuleException(1001, "Failed to generate the command object", _
+                            Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", _
                                                                                "OracleService Class", DBcommand, "OracleService:ExecuteSelectPackage")
                             exceptions.Add(ex)
                             ex = Nothing
@@ -685,7 +686,7 @@ Namespace Data
                 'validate
                 If (strTable Is Nothing) Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Table name required", "OracleService Class", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Table name required", "OracleService Class", _
                      DBcommand, "OracleService:BuildDTSCommand")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -695,7 +696,7 @@ Namespace Data
                 'validate
                 If strConnection Is Nothing Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Connection string required", "OracleService Class", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "OracleService Class", _
                      DBcommand, "OracleService:BuildDTSCommand")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -767,7 +768,7 @@ Namespace Data
                 'validate
                 If connectionString Is Nothing Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Connection string required", "OracleService Class", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "OracleService Class", _
                      DBcommand, "OracleService:BuildReaderCommand")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -777,7 +778,7 @@ Namespace Data
                 'validate
                 If strSql Is Nothing Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "SQL command required", "OracleService Class", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "OracleService Class", _
                      DBcommand, "OracleService:BuildReaderCommand")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -916,7 +917,7 @@ Namespace Data
                 'validate
                 If connectionString Is Nothing Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Connection string required", "OracleService Class", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "OracleService Class", _
                      DBcommand, "OracleService:BuildSelectCommand")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -926,7 +927,7 @@ Namespace Data
                 'validate
                 If tableName Is Nothing Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "Table name for the dataset required", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Table name for the dataset required", _
                      "OracleService Class", DBcommand, "OracleService:BuildSelectCommand")
                     exceptions.Add(ex)
                     ex = Nothing
@@ -936,7 +937,7 @@ Namespace Data
                 'validate
                 If strSql Is Nothing Then
                     'exception
-                    Dim ex As DBExceptionService = BuildRuleException(1001, "SQL command required", "OracleService Class", _
+                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "OracleService Class", _
                      DBcommand, "OracleService:BuildSelectCommand")
                     exceptions.Add(ex)
                     ex = Nothing

@@ -49,7 +49,7 @@ Namespace Data
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
-                        1001, _
+                        ExceptionNumberType.GeneralException, _
                         "Failed to generate the SQL command", _
                         "OracleService Class", _
                         DBcommand, _
@@ -155,7 +155,7 @@ Namespace Data
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
-                        1001, _
+                        ExceptionNumberType.GeneralException, _
                         "Failed to generate the SQL command", _
                         "OracleService Class", _
                         DBcommand, _
@@ -365,7 +365,7 @@ Namespace Data
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
-                        1001, _
+                        ExceptionNumberType.GeneralException, _
                         "Failed to generate the SQL command", _
                         "OracleService Class", _
                         DBcommand, _
@@ -574,7 +574,7 @@ Namespace Data
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
-                        1001, _
+                        ExceptionNumberType.GeneralException, _
                         "Failed to generate the SQL command", _
                         "OracleService Class", _
                         DBcommand, _
@@ -758,7 +758,7 @@ Namespace Data
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
-                        1001, _
+                        ExceptionNumberType.GeneralException, _
                         "Failed to generate the SQL command", _
                         "OracleService Class", _
                         DBcommand, _
@@ -944,7 +944,7 @@ Namespace Data
                 If _command Is Nothing Then
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
-                        1001, _
+                        ExceptionNumberType.GeneralException, _
                         "Failed to generate the SQL command", _
                         "OracleService Class", _
                         DBcommand, _

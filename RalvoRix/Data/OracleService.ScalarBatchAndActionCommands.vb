@@ -28,7 +28,7 @@ Namespace Data
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:BuildActionCommand")
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:BuildActionCommand")
                     exceptions.Add(exception)
                     exception = Nothing
 
@@ -131,7 +131,7 @@ Namespace Data
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "BuildScalarCommand")
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "BuildScalarCommand")
                     exceptions.Add(exception)
                     exception = Nothing
 
@@ -190,7 +190,7 @@ Namespace Data
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "BuildScalarCommand")
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "BuildScalarCommand")
                     exceptions.Add(exception)
                     exception = Nothing
 
@@ -271,7 +271,7 @@ Namespace Data
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:ExecuteBatchCommand")
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:ExecuteBatchCommand")
                     exceptions.Add(exception)
                     exception = Nothing
 
@@ -385,7 +385,7 @@ Namespace Data
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:ExecuteBatchCommand")
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the SQL command", "OracleService Class", DBcommand, "OracleService:ExecuteBatchCommand")
                     exceptions.Add(exception)
                     exception = Nothing
 
@@ -489,7 +489,7 @@ Namespace Data
 
                 If (_command Is Nothing) Then
                     Dim exception As DBExceptionService
-                    exception = BuildRuleException(1001, "Failed to generate the first command object", "OracleService Class", firstCommand, "OracleService:ExecuteActionPackage")
+                    exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", "OracleService Class", firstCommand, "OracleService:ExecuteActionPackage")
                     exceptions.Add(exception)
                     exception = Nothing
 
@@ -538,7 +538,7 @@ Namespace Data
 
                         If (_command Is Nothing) Then
                             Dim exception As DBExceptionService
-                            exception = BuildRuleException(1001, "Failed to generate the command object", "OracleService Class", actionCommand, "OracleService:ExecuteActionPackage")
+                            exception = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", "OracleService Class", actionCommand, "OracleService:ExecuteActionPackage")
                             exceptions.Add(exception)
                             exception = Nothing
 

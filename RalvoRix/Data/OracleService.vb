@@ -1,5 +1,6 @@
 Imports RalvoRix.Data
 Imports System.Text
+Imports RalvoRix.Enum.EnumerationService
 
 #Region "Exported class functions"
 Namespace Data
@@ -97,7 +98,7 @@ Partial Class OracleService
             ' A missing result is reported only when the select call has already added exceptions.
             If UpdateValues Is Nothing Then
                 If exceptions.Count > 0 Then
-                    Dim ex As Exception.DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the data for the source command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                    Dim ex As Exception.DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                     exceptions.Add(ex) : ex = Nothing
                     Return False
                 End If
@@ -105,7 +106,7 @@ Partial Class OracleService
 
             _command = Me.BuildDTSCommand(DBcommand, exceptions)
             If _command Is Nothing Then
-                Dim ex As Exception.DBExceptionService = Me.BuildRuleException(1001, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                Dim ex As Exception.DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                 exceptions.Add(ex) : ex = Nothing
                 Return False
             End If
@@ -275,7 +276,7 @@ Partial Class OracleService
                         ' Missing update keys end the whole run, not just this row, because every
                         ' row would need them.
                         If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                            Dim ex As Exception.DBExceptionService = Me.BuildRuleException(1001, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
+                            Dim ex As Exception.DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OracleService Class", DBcommand, "OracleService:ExecuteDTSCommand")
                             exceptions.Add(ex) : ex = Nothing
                             Return False
                         End If

@@ -53,12 +53,12 @@ Partial Friend Class SqlServerService
                 ' Only Nothing is rejected here. An empty connection string or command text passes
                 ' and fails later, when the connection is opened or the command runs. Both checks
                 ' use error number 1001 and differ only by message.
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "BuildActionCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "BuildActionCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing
             ElseIf commandText Is Nothing Then
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "SQL command required", "SqlServerService Class", DBcommand, "BuildActionCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "SqlServerService Class", DBcommand, "BuildActionCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing
@@ -154,12 +154,12 @@ Partial Friend Class SqlServerService
 
             'Check that a connection and command has been supplied
             If connectionString Is Nothing Then
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildActionCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildActionCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing
             ElseIf commandText Is Nothing Then
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildActionCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildActionCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing
@@ -242,12 +242,12 @@ Partial Friend Class SqlServerService
 
             'Check that a connection and command has been supplied
             If connectionString Is Nothing Then
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildScalarCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildScalarCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing
             ElseIf commandText Is Nothing Then
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildScalarCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildScalarCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing
@@ -327,7 +327,7 @@ Partial Friend Class SqlServerService
             If connectionString Is Nothing Then
                 ' Only the connection string is checked, because a batch carries no single command
                 ' text to validate.
-                Dim RalvoRixException As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildBatchCommand")
+                Dim RalvoRixException As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildBatchCommand")
                 exceptions.Add(RalvoRixException)
                 RalvoRixException = Nothing
                 Return Nothing

@@ -45,7 +45,7 @@ Namespace Data
                     ' A missing dataset only counts as a failure here when errors were also
                     ' reported.
                     If sourceDataSet Is Nothing AndAlso exceptions.Count > 0 Then
-                        Dim ex As DBExceptionService = BuildRuleException(1001, _
+                        Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                "Failed to generate the data for the source command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                         exceptions.Add(ex)
                         ex = Nothing
@@ -53,7 +53,7 @@ Namespace Data
                     End If
                     Me._command = Me.BuildDTSCommand(DBcommand, exceptions)
                     If _command Is Nothing Then
-                        Dim ex As DBExceptionService = BuildRuleException(1001, _
+                        Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                 "Failed to generate the DTS command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                         exceptions.Add(ex)
                         ex = Nothing
@@ -209,7 +209,7 @@ Namespace Data
                                 ' Update mode cannot match rows without keys. This returns before
                                 ' any row is recorded in FailedRecords.
                                 If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                                    Dim ex As DBExceptionService = BuildRuleException(1001, _
+                                    Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                             "The primary key for updating the data must be provided", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                                     exceptions.Add(ex)
                                     ex = Nothing

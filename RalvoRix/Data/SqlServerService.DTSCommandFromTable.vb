@@ -4,6 +4,7 @@ Imports RalvoRix.Common
 Imports RalvoRix.Enum
 Imports RalvoRix.Data
 Imports RalvoRix.Exception
+Imports RalvoRix.Enum.EnumerationService
 
 Namespace Data
 Partial Friend Class SqlServerService
@@ -50,7 +51,7 @@ Partial Friend Class SqlServerService
 
         Try
             If dataTable Is Nothing Then
-                _exceptionService = BuildRuleException(1001, _
+                _exceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "The data table supplied is null", _
                 "OleDbService Class", _
                 DBcommand, _
@@ -62,7 +63,7 @@ Partial Friend Class SqlServerService
                 _command = BuildDTSCommand(DBcommand, exceptions)
 
                 If _command Is Nothing Then
-                    _exceptionService = Me.BuildRuleException(1001, _
+                    _exceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, _
                     "Failed to generate the DTS command", _
                     "SqlServerService Class", _
                     DBcommand, _
@@ -204,7 +205,7 @@ Partial Friend Class SqlServerService
                                 ' Update mode needs at least one key to find the existing row.
                                 ' Without keys, the run stops and returns False.
                                 If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
-                                    _exceptionService = BuildRuleException(1001, _
+                                    _exceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                     "The primary key for updating the data must be provided", _
                                     "SqlServerService Class", _
                                     DBcommand, _

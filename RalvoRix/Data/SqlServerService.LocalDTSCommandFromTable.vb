@@ -41,7 +41,7 @@ Partial Friend Class SqlServerService
             'Check if a table is available.
             If dataTable Is Nothing Then
                 ' Returns before any connection or transaction is touched.
-                Dim Exception As DBExceptionService = BuildRuleException(1001, "The data table supplied is null", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
+                Dim Exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The data table supplied is null", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                 exceptions.Add(Exception)
                 Exception = Nothing
                 Return False
@@ -52,7 +52,7 @@ Partial Friend Class SqlServerService
 
             'Check if the DTS Command was generated correctly.
             If _command Is Nothing Then
-                Dim Exception As DBExceptionService = BuildRuleException(1001, "Failed to generate the DTS command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
+                Dim Exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                 exceptions.Add(Exception)
                 Exception = Nothing
                 Return False
@@ -265,7 +265,7 @@ Partial Friend Class SqlServerService
                         If DBcommand.UpdateKeys Is Nothing = True OrElse DBcommand.UpdateKeys.Count = 0 Then
                             ' This check runs for each row, but it ends the whole call on the
                             ' first one without adding that row to FailedRecords.
-                            Dim Exception As DBExceptionService = BuildRuleException(1001, "The primary key for updating the data must be provided", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
+                            Dim Exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                             exceptions.Add(Exception)
                             Exception = Nothing
                             Return False

@@ -31,7 +31,7 @@ Namespace Data
                 'set the database command and open the connection .
                 _command = BuildSelectCommand(DBcommand, tableName, maxRecords, exceptions)
                 If _command Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Failed to generate the first command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
                     exceptions.Add(err)
                     err = Nothing
                     Return False
@@ -72,7 +72,7 @@ Namespace Data
                         _command = BuildSelectCommand(DBcommand, tableName, maxRecords, exceptions)
 
                         If _command Is Nothing Then
-                            Dim err As DBExceptionService = BuildRuleException(1001, "Failed to generate the command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
+                            Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
                             exceptions.Add(err)
                             err = Nothing
                             ' Returning here still runs Finally, which commits the work done so
@@ -308,7 +308,7 @@ Namespace Data
                 'set the database command and open the connection .
                 _command = BuildSelectCommand(DBcommand, tableName, maxRecords, exceptions)
                 If _command Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Failed to generate the first command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the first command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
                     exceptions.Add(err)
                     err = Nothing
                     Return False
@@ -350,7 +350,7 @@ Namespace Data
                         _command = BuildSelectCommand(DBcommand, tableName, maxRecords, exceptions)
 
                         If _command Is Nothing Then
-                            Dim err As DBExceptionService = BuildRuleException(1001, "Failed to generate the command object", "SqlService Class", DBcommand, "SqlService:ExecuteSelectPackage")
+                            Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", "SqlService Class", DBcommand, "SqlService:ExecuteSelectPackage")
                             exceptions.Add(err)
                             err = Nothing
                             Return False
@@ -539,7 +539,7 @@ Namespace Data
             Try
                 ' Only Nothing is rejected here; an empty table name passes this check.
                 If tableName Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Table name required", "SqlServerService Class", DBcommand, "SqlServerService:BuildDTSCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Table name required", "SqlServerService Class", DBcommand, "SqlServerService:BuildDTSCommand")
                     exceptions.Add(err)
                     err = Nothing
 
@@ -547,7 +547,7 @@ Namespace Data
                 End If
 
                 If connectionString Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildDTSCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildDTSCommand")
                     exceptions.Add(err)
                     err = Nothing
 
@@ -617,20 +617,20 @@ Namespace Data
                 ' These checks reject only Nothing; empty strings pass and fail later, at open or
                 ' execute time.
                 If connectionString Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildSelectCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildSelectCommand")
                     exceptions.Add(err)
                     err = Nothing
                     Return Nothing
                 End If
                 If tableName Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Table name for the dataset required", "SqlServerService Class", DBcommand, "SqlServerService:BuildSelectCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Table name for the dataset required", "SqlServerService Class", DBcommand, "SqlServerService:BuildSelectCommand")
                     exceptions.Add(err)
                     err = Nothing
                     Return Nothing
                 End If
 
                 If commandText Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildSelectCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildSelectCommand")
                     exceptions.Add(err)
                     err = Nothing
                     Return Nothing
@@ -722,13 +722,13 @@ Namespace Data
                 parameterList = DBcommand.Parameters
 
                 If connectionString Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildReaderCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Connection string required", "SqlServerService Class", DBcommand, "SqlServerService:BuildReaderCommand")
                     exceptions.Add(err)
                     err = Nothing
                     Return Nothing
                 End If
                 If commandText Is Nothing Then
-                    Dim err As DBExceptionService = BuildRuleException(1001, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildReaderCommand")
+                    Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "SQL command required", "SqlServerService Class", DBcommand, "SqlServerService:BuildReaderCommand")
                     exceptions.Add(err)
                     err = Nothing
                     Return Nothing

@@ -9,6 +9,7 @@ Imports System.Web.Mail
 Imports RalvoRix.Data
 Imports RalvoRix.Exception
 Imports RalvoRix.Enum
+Imports RalvoRix.Enum.EnumerationService
 Namespace Data
 
 Partial Friend Class SqlServerService
@@ -28,7 +29,7 @@ Partial Friend Class SqlServerService
             ' The builders signal failure by returning Nothing. The caller then gets Nothing plus
             ' an entry in exceptions.
             If _command Is Nothing Then
-                Dim ex As DBExceptionService = BuildRuleException(1001, _
+                Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:ExecuteReader")
                 exceptions.Add(ex)
@@ -95,7 +96,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
-                Dim ex As DBExceptionService = BuildRuleException(1001, _
+                Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
                 exceptions.Add(ex)
@@ -249,7 +250,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
-                Dim ex As DBExceptionService = BuildRuleException(1001, _
+                Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
                 exceptions.Add(ex)
@@ -409,7 +410,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
-                Dim ex As DBExceptionService = BuildRuleException(1001, _
+                Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
                 exceptions.Add(ex)
@@ -547,7 +548,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
-                Dim ex As DBExceptionService = BuildRuleException(1001, _
+                Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
                 exceptions.Add(ex)
@@ -688,7 +689,7 @@ Partial Friend Class SqlServerService
             Dim UseTransaction As Boolean
             _command = BuildActionCommand(DBcommand, UseTransaction, exceptions)
             If _command Is Nothing Then
-                Dim ex As DBExceptionService = BuildRuleException(1001, _
+                Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:ExecuteActionCommand")
                 exceptions.Add(ex)

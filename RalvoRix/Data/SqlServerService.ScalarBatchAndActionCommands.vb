@@ -40,7 +40,7 @@ Namespace Data
                     ' just return false
 
                     Dim rex2 As DBExceptionService
-                    rex2 = BuildRuleException(1001, _
+                    rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the SQL command", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -197,7 +197,7 @@ Namespace Data
 
 
                     Dim rex2 As DBExceptionService
-                    rex2 = BuildRuleException(1001, _
+                    rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the SQL command", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -282,7 +282,7 @@ Namespace Data
                     ' just return false
 
                     Dim rex2 As DBExceptionService
-                    rex2 = BuildRuleException(1001, _
+                    rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the SQL command", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -404,7 +404,7 @@ Namespace Data
                     ' just return false
 
                     Dim rex2 As DBExceptionService
-                    rex2 = BuildRuleException(1001, _
+                    rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the SQL command", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -567,7 +567,7 @@ Namespace Data
                     ' just return false
 
                     Dim rex2 As DBExceptionService
-                    rex2 = BuildRuleException(1001, _
+                    rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the SQL command", _
                                              "SqlServerService Class", _
                                              DBcommand, _
@@ -708,7 +708,7 @@ Namespace Data
                     ' just return false
 
                     Dim rex2 As DBExceptionService
-                    rex2 = BuildRuleException(1001, _
+                    rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                              "Failed to generate the first command object", _
                                              "SqlService Class", _
                                              command, _
@@ -777,7 +777,7 @@ Namespace Data
 
 
                             Dim rex2 As DBExceptionService
-                            rex2 = BuildRuleException(1001, _
+                            rex2 = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                      "Failed to generate the command object", _
                                                      "SqlService Class", _
                                                      dbcommand, _

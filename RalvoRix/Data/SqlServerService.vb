@@ -122,7 +122,7 @@ Partial Friend Class SqlServerService
                     If exceptions.Count > 0 Then
                         'means problem connecting to the source DB to get DB data
                         'so raise exception
-                        validationException = BuildRuleException(1001, "Failed to generate the data for the source command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
+                        validationException = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                         exceptions.Add(validationException)
                         validationException = Nothing
                         Return False
@@ -136,7 +136,7 @@ Partial Friend Class SqlServerService
 
                 'if the command is not generated do not process
                 If _command Is Nothing Then
-                    myException = BuildRuleException(1001, "Failed to generate the DTS command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
+                    myException = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                     exceptions.Add(myException)
                     myException = Nothing
                     Return False
@@ -346,7 +346,7 @@ Partial Friend Class SqlServerService
                             ' already been written.
                             If DBcommand.UpdateKeys Is Nothing OrElse DBcommand.UpdateKeys.Count = 0 Then
                                 'if the update keys is null when update = true. ' error to be thrown
-                                myException = BuildRuleException(1001, "The primary key for updating the data must be provided", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
+                                myException = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "SqlServerService Class", DBcommand, "SqlServerService:ExecuteDTSCommand")
                                 exceptions.Add(myException)
                                 myException = Nothing
                                 Return False

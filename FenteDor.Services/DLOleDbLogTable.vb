@@ -15,12 +15,12 @@ Public Class DLOleDbLogTable
     ''' </summary>
     Public Shared Function GetConnectionString() As String
 
-        Dim Dst As New FenteDor.Services.ExceptionLogHandler
+        Dim handler As New FenteDor.Services.ExceptionLogHandler
         ' A missing DatabaseLog element still yields an element object, and an omitted
         ' ConnectionString attribute reads as an empty string rather than Nothing.
-        Dst = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
-        Return Dst.DatabaseLog.ConnectionString
+        Return handler.DatabaseLog.ConnectionString
 
     End Function
 
@@ -30,10 +30,10 @@ Public Class DLOleDbLogTable
     ''' </summary>
     Public Shared Function GetLogTable() As String
 
-        Dim Dst As New FenteDor.Services.ExceptionLogHandler
-        Dst = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As New FenteDor.Services.ExceptionLogHandler
+        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
-        Return Dst.DatabaseLog.LogTable
+        Return handler.DatabaseLog.LogTable
 
     End Function
 

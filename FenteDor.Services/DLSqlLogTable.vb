@@ -13,10 +13,10 @@ Public Class DLSqlLogTable
     ''' </summary>
     Public Shared Function GetConnectionString() As String
 
-        Dim Dst As New FenteDor.Services.ExceptionLogHandler
-        Dst = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As New FenteDor.Services.ExceptionLogHandler
+        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
-        Return Dst.DatabaseLog.ConnectionString
+        Return handler.DatabaseLog.ConnectionString
 
     End Function
 
@@ -26,10 +26,10 @@ Public Class DLSqlLogTable
     ''' </summary>
     Public Shared Function GetLogTable() As String
 
-        Dim Dst As New FenteDor.Services.ExceptionLogHandler
-        Dst = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As New FenteDor.Services.ExceptionLogHandler
+        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
-        Return Dst.DatabaseLog.LogTable
+        Return handler.DatabaseLog.LogTable
 
     End Function
 

@@ -74,16 +74,16 @@ Public Class ExportManager
         Dim row, column As Integer
         Dim pageFieldPosition, rowFieldPosition As Integer
         Dim First, Last As Object
-        Dim WSD As Excel.Worksheet
+        Dim dataSheet As Excel.Worksheet
         'Build the data range that will be the source for the Pivot Table
         'Add new worksheet to hold Pivot Table
-        WSD = CType(ExcelApp.ActiveWorkbook.Worksheets.Add( _
+        dataSheet = CType(ExcelApp.ActiveWorkbook.Worksheets.Add( _
         Reflection.Missing.Value, Reflection.Missing.Value, _
         Reflection.Missing.Value, Reflection.Missing.Value), Excel.Worksheet)
 
         ' Excel sheet names must be unique in the workbook and at most 31 characters long, so the
         ' table name plus "Data" must fit both rules.
-        WSD.Name = PivotTableName & "Data"
+        dataSheet.Name = PivotTableName & "Data"
         For column = 0 To TableSource.Columns.Count - 1
             ' ExcelApp.Cells addresses the active sheet. The sheet just added is active at this
             ' point, so no other sheet may be activated before the data is filled.
@@ -107,11 +107,11 @@ Public Class ExportManager
 
         ' The address is in R1C1 notation and is prefixed with the data sheet name, so the cache
         ' reads that sheet whatever sheet is active.
-        Dim PivotSource As String = WSD.Name + "!R1C1:R" + _
+        Dim PivotSource As String = dataSheet.Name + "!R1C1:R" + _
         CStr(row + 1) + "C" + CStr(column)
 
         'Select the range that makes up the source data
-        WSD.Range(First, Last).Select()
+        dataSheet.Range(First, Last).Select()
 
         'Create the cache that holds the data for the pivot table
         ExcelApp.ActiveWorkbook.PivotCaches.Add(Excel.XlPivotTableSourceType.xlDatabase, _
@@ -660,16 +660,16 @@ Public Class ExportManager
             Throw New Exception("Data source is empty")
         End If
         flatDataSet = CreateFlatDataSet(DataSource)
-        Dim detailTame As DataTable
-        detailTame = DataSource.Tables(0)
+        Dim detailTable As DataTable
+        detailTable = DataSource.Tables(0)
         Dim stringBuilder As StringBuilder = New StringBuilder()
 
-        ' The loop reassigns detailTame, so the flat tables are used, not DataSource.Tables(0).
-        For Each detailTame In flatDataSet.Tables
+        ' The loop reassigns detailTable, so the flat tables are used, not DataSource.Tables(0).
+        For Each detailTable In flatDataSet.Tables
             'create header columns
-            columnCount = detailTame.Columns.Count
+            columnCount = detailTable.Columns.Count
             For column = 0 To columnCount - 1
-                stringBuilder.Append(detailTame.Columns(column))
+                stringBuilder.Append(detailTable.Columns(column))
                 If (column < (columnCount - 1)) Then
                     If (Format = TextExportFormat.COMMA) Then
                         stringBuilder.Append(",")
@@ -683,7 +683,7 @@ Public Class ExportManager
             stringBuilder.Append(Environment.NewLine)
 
             'now write the text content
-            For Each detailrow As DataRow In detailTame.Rows
+            For Each detailrow As DataRow In detailTable.Rows
                 For column = 0 To columnCount - 1
                     If (Not Convert.IsDBNull(detailrow(column))) Then
                         stringBuilder.Append((detailrow(column).ToString))
@@ -700,7 +700,7 @@ Public Class ExportManager
 
                 stringBuilder.Append(Environment.NewLine)
             Next detailrow
-        Next detailTame
+        Next detailTable
         Return stringBuilder.ToString()
     End Function
 

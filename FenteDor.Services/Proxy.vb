@@ -21,10 +21,10 @@ Public Class Proxy
 		_address = String.Empty
 	End Sub
 
-	Sub New(ByVal address_Renamed As String, ByVal username_Renamed As String, ByVal password_Renamed As String)
-		_username = username_Renamed
-		_password = password_Renamed
-		_address = address_Renamed
+	Sub New(ByVal address As String, ByVal username As String, ByVal password As String)
+		_username = username
+		_password = password
+		_address = address
 	End Sub
 
 	Public Property Address() As String

@@ -447,9 +447,9 @@ Public Class CustomersDataEntryForm
         Try
             ' Saving a clone keeps BLCustomersObject, with the user's edits, intact if Save
             ' throws. The exception then goes to the caller.
-            Dim tempObject As BLCustomers = BLCustomersObject.Clone
+            Dim clone As BLCustomers = BLCustomersObject.Clone
             ' Save returns the persisted object, which must replace the old reference.
-            BLCustomersObject = tempObject.Save()
+            BLCustomersObject = clone.Save()
             ' This re-opens an edit level, so Cancel rolls back to the saved state.
             BLCustomersObject.BeginEdit()
             ' Clearing the source first forces the binding source to rebind to the new instance

@@ -267,8 +267,8 @@ Public Class OrdersDataEntryForm
         BLOrdersBindingSource.EndEdit()
         Try
             ' Saving a clone keeps the user's edits if Save throws.
-            Dim tempObject As BLOrders = BLOrdersObject.Clone
-            BLOrdersObject = tempObject.Save()
+            Dim clone As BLOrders = BLOrdersObject.Clone
+            BLOrdersObject = clone.Save()
             BLOrdersObject.BeginEdit()
             OrderID = BLOrdersObject.OrderID
             BLOrdersBindingSource.DataSource = Nothing

@@ -237,12 +237,12 @@ namespace CNorthwindTierDemo.DataLayer
 					ResultSet.Tables ["Customers"].Rows.Add(dr.ItemArray);
 				} /* foreach */
 			} /* for CustomerID = 0 to CustomerID.GetUpperBound(0) */
-			System.Data.DataSet tmpDataset = GetOrdersDataset (CustomerID);
+			System.Data.DataSet ordersDataset = GetOrdersDataset (CustomerID);
 			// The orders data set has no tables when none of the customers has an order, and then
 			// no relation is added.
-			if (tmpDataset.Tables.Count > 0) 
+			if (ordersDataset.Tables.Count > 0) 
 			{
-				dt = tmpDataset.Tables[0];
+				dt = ordersDataset.Tables[0];
 				ResultSet.Tables.Add (dt.Copy ());
 				System.Data.DataColumn[] pk, fk;
 				// The relation links the two tables on CustomerID. Every order row must belong to
@@ -254,7 +254,7 @@ namespace CNorthwindTierDemo.DataLayer
 				// inside its customer element.
 				dtr.Nested = true;
 				ResultSet.Relations.Add (dtr);
-			} /* if (tmpDataset.Tables.Count > 0) */
+			} /* if (ordersDataset.Tables.Count > 0) */
 			return ResultSet;
 		}
 		public static OleDbDataReader GetOrdersCollectionReader(string CustomerID ) 

@@ -790,10 +790,10 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 		try
 		{
 			// Save the current object 
-			BLCustomers TempCustomers = BLCustomersObject.Clone();
+			BLCustomers clone = BLCustomersObject.Clone();
 			// Save returns a new instance, which must replace the reference. The clone and the old
 			// object are stale after this.
-			BLCustomersObject = TempCustomers.Save();
+			BLCustomersObject = clone.Save();
 			// This starts a new edit level on the saved object, so a later CancelEdit rolls back
 			// only to the saved state.
 			BLCustomersObject.BeginEdit();

@@ -231,13 +231,13 @@ public class ProductsSearchForm : Form
         try
         {
 
-            DialogResult DeleteRecord;
+            DialogResult result;
 
             if (SearchResultDataGridView.SelectedRows.Count > 0)
             {
-                DeleteRecord = MessageBox.Show("Do you want the record?", "Delete", MessageBoxButtons.YesNo);
+                result = MessageBox.Show("Do you want the record?", "Delete", MessageBoxButtons.YesNo);
 
-                if (DeleteRecord == DialogResult.Yes)
+                if (result == DialogResult.Yes)
                 {
                     // The ID is read only after the user confirms, from the row that is still
                     // selected.

@@ -15,10 +15,9 @@ Public Class DLOleDbLogTable
     ''' </summary>
     Public Shared Function GetConnectionString() As String
 
-        Dim handler As New FenteDor.Services.ExceptionLogHandler
         ' A missing DatabaseLog element still yields an element object, and an omitted
         ' ConnectionString attribute reads as an empty string rather than Nothing.
-        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As FenteDor.Services.ExceptionLogHandler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
         Return handler.DatabaseLog.ConnectionString
 
@@ -30,8 +29,7 @@ Public Class DLOleDbLogTable
     ''' </summary>
     Public Shared Function GetLogTable() As String
 
-        Dim handler As New FenteDor.Services.ExceptionLogHandler
-        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As FenteDor.Services.ExceptionLogHandler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
         Return handler.DatabaseLog.LogTable
 

@@ -13,8 +13,7 @@ Public Class DLSqlLogTable
     ''' </summary>
     Public Shared Function GetConnectionString() As String
 
-        Dim handler As New FenteDor.Services.ExceptionLogHandler
-        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As FenteDor.Services.ExceptionLogHandler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
         Return handler.DatabaseLog.ConnectionString
 
@@ -26,8 +25,7 @@ Public Class DLSqlLogTable
     ''' </summary>
     Public Shared Function GetLogTable() As String
 
-        Dim handler As New FenteDor.Services.ExceptionLogHandler
-        handler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
+        Dim handler As FenteDor.Services.ExceptionLogHandler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), FenteDor.Services.ExceptionLogHandler)
 
         Return handler.DatabaseLog.LogTable
 

@@ -11,10 +11,9 @@ Public Class ExceptionLogViewer
 
     Private Sub ExceptionLogViewer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
-            Dim objExceptionLogHandler As New ExceptionLogHandler
             ' If the section is missing this yields Nothing, and the next line throws into the
             ' handler below.
-            objExceptionLogHandler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), ExceptionLogHandler)
+            Dim objExceptionLogHandler As ExceptionLogHandler = CType(ConfigurationManager.GetSection("FenteDor/ExceptionLog"), ExceptionLogHandler)
             ' Only an exact "OLEDB" selects the Access path; any other value goes to SQL Server.
             Select Case objExceptionLogHandler.DatabaseLog.Provider
                 Case "OLEDB"

@@ -486,7 +486,7 @@ Public Class BLCustomers
     ''' </summary>
     Private Sub DataPortal_Fetch(ByVal criteria As Criteria)
         Using dr As SafeDataReader = New SafeDataReader( _
-            CType(DLCustomers.GetSelectOneReader(criteria.CustomerID), IDataReader))
+            DLCustomers.GetSelectOneReader(criteria.CustomerID))
             dr.Read()
             With dr
                 mCustomerID = .GetString("CustomerID")

@@ -223,12 +223,9 @@ Public Class BLProducts
   Private Shared Function ValidateProductID(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check ProductID
     If Not Services.ValidationManager.IsNumeric(target.mProductID) Then
-      mMsg = "ProductID must be numeric value"
-      e.Description = mMsg
+      e.Description = "ProductID must be numeric value"
       Return False
     End If
     Return True
@@ -239,12 +236,9 @@ Public Class BLProducts
   Private Shared Function ValidateProductName(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check ProductName
     If Not Services.ValidationManager.IsMaxLength(target.mProductName, 40) Then
-      mMsg = "ProductName column length must be less  40"
-      e.Description = mMsg
+      e.Description = "ProductName column length must be less  40"
       Return False
     End If
     Return True
@@ -255,12 +249,9 @@ Public Class BLProducts
   Private Shared Function ValidateSupplierID(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check SupplierID
     If Not Services.ValidationManager.IsNumeric(target.mSupplierID) Then
-      mMsg = "SupplierID must be numeric value"
-      e.Description = mMsg
+      e.Description = "SupplierID must be numeric value"
       Return False
     End If
     Return True
@@ -271,12 +262,9 @@ Public Class BLProducts
   Private Shared Function ValidateCategoryID(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check CategoryID
     If Not Services.ValidationManager.IsNumeric(target.mCategoryID) Then
-      mMsg = "CategoryID must be numeric value"
-      e.Description = mMsg
+      e.Description = "CategoryID must be numeric value"
       Return False
     End If
     Return True
@@ -287,12 +275,9 @@ Public Class BLProducts
   Private Shared Function ValidateQuantityPerUnit(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check QuantityPerUnit
     If Not Services.ValidationManager.IsMaxLength(target.mQuantityPerUnit, 20) Then
-      mMsg = "QuantityPerUnit column length must be less  20"
-      e.Description = mMsg
+      e.Description = "QuantityPerUnit column length must be less  20"
       Return False
     End If
     Return True
@@ -303,8 +288,6 @@ Public Class BLProducts
   Private Shared Function ValidateUnitPrice(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Always passes, so UnitPrice gets no check beyond being registered.
     Return True
   End Function
@@ -314,12 +297,9 @@ Public Class BLProducts
   Private Shared Function ValidateUnitsInStock(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check UnitsInStock
     If Not Services.ValidationManager.IsNumeric(target.mUnitsInStock) Then
-      mMsg = "UnitsInStock must be numeric value"
-      e.Description = mMsg
+      e.Description = "UnitsInStock must be numeric value"
       Return False
     End If
     Return True
@@ -330,12 +310,9 @@ Public Class BLProducts
   Private Shared Function ValidateUnitsOnOrder(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check UnitsOnOrder
     If Not Services.ValidationManager.IsNumeric(target.mUnitsOnOrder) Then
-      mMsg = "UnitsOnOrder must be numeric value"
-      e.Description = mMsg
+      e.Description = "UnitsOnOrder must be numeric value"
       Return False
     End If
     Return True
@@ -346,12 +323,9 @@ Public Class BLProducts
   Private Shared Function ValidateReorderLevel(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
 
-    Dim mMsg As String = String.Empty
-
     ' Check ReorderLevel
     If Not Services.ValidationManager.IsNumeric(target.mReorderLevel) Then
-      mMsg = "ReorderLevel must be numeric value"
-      e.Description = mMsg
+      e.Description = "ReorderLevel must be numeric value"
       Return False
     End If
     Return True
@@ -361,8 +335,6 @@ Public Class BLProducts
 #Region " Validate Discontinued Property "
   Private Shared Function ValidateDiscontinued(Of T As BLProducts) _
           (ByVal target As T, ByVal e As Csla.Validation.RuleArgs) As Boolean
-
-    Dim mMsg As String = String.Empty
 
     Return True
   End Function

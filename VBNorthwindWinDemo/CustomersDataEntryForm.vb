@@ -220,9 +220,7 @@ Public Class CustomersDataEntryForm
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             Else
                 ' A single-element array that holds the key in the CustomerID field.
-                Dim PrimaryKeyValue(0) As String
-                PrimaryKeyValue(0) = CustomerID
-                CustomerIDs = PrimaryKeyValue
+                CustomerIDs = New String() {CustomerID}
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             End If
 
@@ -258,9 +256,7 @@ Public Class CustomersDataEntryForm
                 Next
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             Else
-                Dim PrimaryKeyValue(0) As String
-                PrimaryKeyValue(0) = CustomerID
-                CustomerIDs = PrimaryKeyValue
+                CustomerIDs = New String() {CustomerID}
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             End If
 
@@ -292,9 +288,7 @@ Public Class CustomersDataEntryForm
                 Next
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             Else
-                Dim PrimaryKeyValue(0) As String
-                PrimaryKeyValue(0) = CustomerID
-                CustomerIDs = PrimaryKeyValue
+                CustomerIDs = New String() {CustomerID}
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             End If
 
@@ -326,9 +320,7 @@ Public Class CustomersDataEntryForm
                 Next
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             Else
-                Dim PrimaryKeyValue(0) As String
-                PrimaryKeyValue(0) = CustomerID
-                CustomerIDs = PrimaryKeyValue
+                CustomerIDs = New String() {CustomerID}
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             End If
 
@@ -361,9 +353,7 @@ Public Class CustomersDataEntryForm
                 Next
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             Else
-                Dim PrimaryKeyValue(0) As String
-                PrimaryKeyValue(0) = CustomerID
-                CustomerIDs = PrimaryKeyValue
+                CustomerIDs = New String() {CustomerID}
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             End If
 
@@ -394,9 +384,7 @@ Public Class CustomersDataEntryForm
                 Next
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             Else
-                Dim PrimaryKeyValue(0) As String
-                PrimaryKeyValue(0) = CustomerID
-                CustomerIDs = PrimaryKeyValue
+                CustomerIDs = New String() {CustomerID}
                 ExportDataSet = DLCustomers.GetExportDataset(CustomerIDs)
             End If
 

@@ -27,7 +27,7 @@ namespace CNorthwindTierDemo.DataLayer
     {
       CategoriesList list = GetList();
       if (list.Count > 0)
-        return ((CategoriesList)list).Items[0].Key;
+        return list.Items[0].Key;
       else
         throw new System.NullReferenceException("No items available; default item can not be returned");
     }

@@ -201,20 +201,17 @@ namespace CNorthwindTierDemo.DataLayer
 		public static int InsertRecord(string CustomerID, string CompanyName, string ContactName, string ContactTitle, string Address, string City, string Region, string PostalCode, string Country, string Phone, string Fax ) 
 		{
 			OleDbCommand cmd = GetInsertCommand( CustomerID, CompanyName, ContactName, ContactTitle, Address, City, Region, PostalCode, Country, Phone, Fax  );
-			int i= DataManager.ExecuteNonQuery(cmd); 
-			return i;
+			return DataManager.ExecuteNonQuery(cmd);
 		}
 		public static int UpdateRecord( string CompanyName, string ContactName, string ContactTitle, string Address, string City, string Region, string PostalCode, string Country, string Phone, string Fax, string CustomerID ) 
 		{
 			OleDbCommand cmd = GetUpdateCommand(CompanyName, ContactName, ContactTitle, Address, City, Region, PostalCode, Country, Phone, Fax, CustomerID	);    
-			int i = DataManager.ExecuteNonQuery(cmd);  
-			return i;
+			return DataManager.ExecuteNonQuery(cmd);
 		}
 		public static int DeleteRecord( string CustomerID) 
 		{  
 			OleDbCommand cmd = GetDeleteCommand(CustomerID);
-			int i = DataManager.ExecuteNonQuery(cmd);
-			return i;
+			return DataManager.ExecuteNonQuery(cmd);
 		}
 		/// <summary>
 		/// GetExportDataset

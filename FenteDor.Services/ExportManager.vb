@@ -851,10 +851,10 @@ Public Class ExportManager
                         For Each column In DataSource.Tables(0).Columns
                             buffer.Append("<tr>")
                             buffer.Append("<td>" & EncodeHtml(UtilityManager.SplitCamelCaseWord(column.ColumnName)) & "</td>")
-                            ' Chr(34) closes the Value attribute. HtmlEncode turns double quotes
+                            ' ControlChars.Quote closes the Value attribute. HtmlEncode turns double quotes
                             ' in the value into entities, so the value cannot end the attribute
                             ' early.
-                            buffer.Append("<td><INPUT Type="" Text="" Readonly=""readOnly"" Value=""" & EncodeHtml(detailRow(column.ColumnName)) & Chr(34) & "/></td>")
+                            buffer.Append("<td><INPUT Type="" Text="" Readonly=""readOnly"" Value=""" & EncodeHtml(detailRow(column.ColumnName)) & ControlChars.Quote & "/></td>")
                             buffer.Append("</tr>")
                         Next column
                     Next detailRow
@@ -891,7 +891,7 @@ Public Class ExportManager
                         For Each parentcolumn As DataColumn In DataSource.Tables(0).Columns
                             buffer.Append("<tr>")
                             buffer.Append("<td>" & EncodeHtml(UtilityManager.SplitCamelCaseWord(parentcolumn.ColumnName)) & "</td>")
-                            buffer.Append("<td><INPUT Type="" Text="" Readonly=""readOnly"" Value=""" & EncodeHtml(detailRow(parentcolumn.ColumnName)) & Chr(34) & "/></td>")
+                            buffer.Append("<td><INPUT Type="" Text="" Readonly=""readOnly"" Value=""" & EncodeHtml(detailRow(parentcolumn.ColumnName)) & ControlChars.Quote & "/></td>")
                             buffer.Append("</tr>")
                         Next parentcolumn
                         buffer.Append("</table>")

@@ -249,7 +249,7 @@ Public Class LoginBuilderForm
         Dim analysehaspk As Boolean = False
         Dim analysehasfk As Boolean = False
 
-        Dim columnmanaressult As ColumnManager
+        Dim columnInfo As ColumnManager
         Dim objNode As TreeNode
         Dim hasPK As Boolean = False
         Dim hasFK As Boolean = False
@@ -290,14 +290,14 @@ Public Class LoginBuilderForm
                     ' Finally then skips a second Close.
                     objSConn.Close()
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
                         ' ProviderType is a provider-specific code. That is why each provider
                         ' casts it to its own enum and maps it to a .NET type with its own helper.
-                        columnmanaressult.SqlDataType = CType(objRow.Item("ProviderType"), SqlDbType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromSQLType(columnmanaressult.SqlDataType.ToString())
+                        columnInfo.SqlDataType = CType(objRow.Item("ProviderType"), SqlDbType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromSQLType(columnInfo.SqlDataType.ToString())
                         ' Key lookups always use OledbConnectionString and the unbracketed table
                         ' name from tvwTables. They are not wrapped per column here, so one
                         ' failing lookup ends the whole list through the outer Catch.
@@ -307,12 +307,12 @@ Public Class LoginBuilderForm
                             ' KEY.BMP for foreign keys and 3 is FIELD.ICO for other columns.
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         Else
                             hasFK = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             If hasFK = True Then
                                 objNode.ImageIndex = 4
-                                columnmanaressult.IsForeignKey = True
+                                columnInfo.IsForeignKey = True
                             Else
                                 objNode.ImageIndex = 3
                             End If
@@ -321,7 +321,7 @@ Public Class LoginBuilderForm
 
                         ' GetLogonSelectCommand casts this Tag back to ColumnManager in table
                         ' mode, so table columns must always carry a ColumnManager.
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
 
                         tvwColumns.Nodes.Add(objNode)
 
@@ -350,12 +350,12 @@ Public Class LoginBuilderForm
                     objOCDr.Close()
 
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.OracleDataType = CType(objRow.Item("ProviderType"), OracleType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromOracleType(columnmanaressult.OracleDataType.ToString())
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.OracleDataType = CType(objRow.Item("ProviderType"), OracleType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromOracleType(columnInfo.OracleDataType.ToString())
                         Try
                             ' A failing key lookup is ignored so the column is still listed.
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -365,15 +365,15 @@ Public Class LoginBuilderForm
                         If analysehaspk = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         ElseIf analysehasfk = True Then
                             objNode.ImageIndex = 4
-                            columnmanaressult.IsForeignKey = True
+                            columnInfo.IsForeignKey = True
                         Else
                             objNode.ImageIndex = 3
                         End If
 
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
 
                     Next
@@ -404,13 +404,13 @@ Public Class LoginBuilderForm
                     objODDr.Close()
 
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.OdbcDataType = CType(objRow.Item("ProviderType"), OdbcType)
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.OdbcDataType = CType(objRow.Item("ProviderType"), OdbcType)
 
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromOdbcType(columnmanaressult.OdbcDataType.ToString())
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromOdbcType(columnInfo.OdbcDataType.ToString())
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -419,15 +419,15 @@ Public Class LoginBuilderForm
                         If analysehaspk = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         ElseIf analysehasfk = True Then
                             objNode.ImageIndex = 4
-                            columnmanaressult.IsForeignKey = True
+                            columnInfo.IsForeignKey = True
                         Else
                             objNode.ImageIndex = 3
                         End If
 
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
                     Next
                     tvwColumns.EndUpdate()
@@ -456,13 +456,13 @@ Public Class LoginBuilderForm
                     tvwColumns.Nodes.Clear()
                     tvwColumns.BeginUpdate()
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnSize = objRow("ColumnSize").ToString
-                        columnmanaressult.OleDbDataType = CType(objRow.Item("ProviderType"), OleDbType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromOleDbType(columnmanaressult.OleDbDataType.ToString)
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.ColumnSize = objRow("ColumnSize").ToString
+                        columnInfo.OleDbDataType = CType(objRow.Item("ProviderType"), OleDbType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromOleDbType(columnInfo.OleDbDataType.ToString)
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -471,14 +471,14 @@ Public Class LoginBuilderForm
                         If analysehaspk = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         ElseIf analysehasfk = True Then
                             objNode.ImageIndex = 4
-                            columnmanaressult.IsForeignKey = True
+                            columnInfo.IsForeignKey = True
                         Else
                             objNode.ImageIndex = 3
                         End If
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
 
                     Next
@@ -497,7 +497,7 @@ Public Class LoginBuilderForm
     Private Sub ViewSPParameters(ByVal StoredProcedure As String, ByVal tvwColumns As TreeView)
         ' Lists the parameters of StoredProcedure in tvwColumns. Each node's Tag is a
         ' ParameterManager carrying the provider type.
-        Dim columnmanaressult As ParameterManager
+        Dim parameterInfo As ParameterManager
         Dim objNode As TreeNode
         Dim ParameterDataset As New SPParameters
         Try
@@ -513,11 +513,11 @@ Public Class LoginBuilderForm
             tvwColumns.EndUpdate()
             For Each row As SPParameters.ParameterTableRow In ParameterDataset.ParameterTable.Rows
 
-                columnmanaressult = New ParameterManager
+                parameterInfo = New ParameterManager
                 objNode = New TreeNode
                 objNode.Text = row.Name
-                columnmanaressult.Name = row.Name
-                columnmanaressult.NetDataType = row.NetDataType
+                parameterInfo.Name = row.Name
+                parameterInfo.NetDataType = row.NetDataType
                 ' Excel and Text have no case here, so their parameters carry only the name and
                 ' .NET type.
                 Select Case Program.ConnectionBuilderInstance.Login.DLClass.Connection.Provider
@@ -525,19 +525,19 @@ Public Class LoginBuilderForm
                         ' The stored type name is parsed back to the provider enum, ignoring case.
                         ' A name that is not a member makes Enum.Parse throw. The Catch below then
                         ' shows the error, and the list keeps only the parameters added so far.
-                        columnmanaressult.SqlDataType = CType([Enum].Parse(GetType(SqlDbType), row.DataType, True), SqlDbType)
+                        parameterInfo.SqlDataType = CType([Enum].Parse(GetType(SqlDbType), row.DataType, True), SqlDbType)
                     Case EnumerationManager.ProviderType.Oracle
-                        columnmanaressult.OracleDataType = CType([Enum].Parse(GetType(OracleType), row.DataType, True), OracleType)
+                        parameterInfo.OracleDataType = CType([Enum].Parse(GetType(OracleType), row.DataType, True), OracleType)
                     Case EnumerationManager.ProviderType.ODBC
-                        columnmanaressult.OdbcDataType = CType([Enum].Parse(GetType(OdbcType), row.DataType, True), OdbcType)
+                        parameterInfo.OdbcDataType = CType([Enum].Parse(GetType(OdbcType), row.DataType, True), OdbcType)
                     Case EnumerationManager.ProviderType.OLEDB, EnumerationManager.ProviderType.Access
-                        columnmanaressult.OleDbDataType = CType([Enum].Parse(GetType(OleDbType), row.DataType, True), OleDbType)
+                        parameterInfo.OleDbDataType = CType([Enum].Parse(GetType(OleDbType), row.DataType, True), OleDbType)
                 End Select
 
                 objNode.ImageIndex = 3
                 ' GetLogonSelectCommand casts this Tag back to ParameterManager in
                 ' stored-procedure mode.
-                objNode.Tag = columnmanaressult
+                objNode.Tag = parameterInfo
                 tvwColumns.Nodes.Add(objNode)
             Next
             tvwColumns.EndUpdate()
@@ -554,7 +554,7 @@ Public Class LoginBuilderForm
     ''' </summary>
     Private Sub GenerateSPColumns(ByVal ProcedureName As String, ByVal tvwTabes As TreeView, ByVal tvwColumns As TreeView)
 
-        Dim columnmanaressult As ColumnManager
+        Dim columnInfo As ColumnManager
         Dim objNode As TreeNode
         Dim objTableSource As String
         Dim analysehaspk As Boolean = False
@@ -591,28 +591,28 @@ Public Class LoginBuilderForm
                     objSConn.Close()
 
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.SqlDataType = CType(objRow.Item("ProviderType"), SqlDbType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromSQLType(columnmanaressult.SqlDataType.ToString())
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.SqlDataType = CType(objRow.Item("ProviderType"), SqlDbType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromSQLType(columnInfo.SqlDataType.ToString())
 
                         hasPK = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                         If hasPK = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         Else
                             hasFK = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             If hasFK = True Then
                                 objNode.ImageIndex = 4
-                                columnmanaressult.IsForeignKey = True
+                                columnInfo.IsForeignKey = True
                             Else
                                 objNode.ImageIndex = 3
                             End If
                         End If
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
 
                     Next
@@ -642,12 +642,12 @@ Public Class LoginBuilderForm
                     Dim schemaTable As DataTable = objOCDr.GetSchemaTable()
                     objOCDr.Close()
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.OracleDataType = CType(objRow.Item("ProviderType"), OracleType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromOracleType(columnmanaressult.OracleDataType.ToString())
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.OracleDataType = CType(objRow.Item("ProviderType"), OracleType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromOracleType(columnInfo.OracleDataType.ToString())
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -656,14 +656,14 @@ Public Class LoginBuilderForm
                         If analysehaspk = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         ElseIf analysehasfk = True Then
                             objNode.ImageIndex = 4
-                            columnmanaressult.IsForeignKey = True
+                            columnInfo.IsForeignKey = True
                         Else
                             objNode.ImageIndex = 3
                         End If
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
 
                     Next
@@ -694,12 +694,12 @@ Public Class LoginBuilderForm
                     objODDr.Close()
 
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.OdbcDataType = CType(objRow.Item("ProviderType"), OdbcType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromOdbcType(columnmanaressult.OdbcDataType.ToString())
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.OdbcDataType = CType(objRow.Item("ProviderType"), OdbcType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromOdbcType(columnInfo.OdbcDataType.ToString())
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -708,14 +708,14 @@ Public Class LoginBuilderForm
                         If analysehaspk = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         ElseIf analysehasfk = True Then
                             objNode.ImageIndex = 4
-                            columnmanaressult.IsForeignKey = True
+                            columnInfo.IsForeignKey = True
                         Else
                             objNode.ImageIndex = 3
                         End If
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
                     Next
                 Catch Exp As Exception
@@ -744,13 +744,13 @@ Public Class LoginBuilderForm
                     objRs.Close()
 
                     For Each objRow As DataRow In schemaTable.Rows
-                        columnmanaressult = New ColumnManager
+                        columnInfo = New ColumnManager
                         objNode = New TreeNode
                         objNode.Text = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnName = objRow("ColumnName").ToString
-                        columnmanaressult.ColumnSize = objRow("ColumnSize").ToString
-                        columnmanaressult.OleDbDataType = CType(objRow.Item("ProviderType"), OleDbType)
-                        columnmanaressult.DataType = UtilityManager.GetNETTypeFromOleDbType(columnmanaressult.OleDbDataType.ToString)
+                        columnInfo.ColumnName = objRow("ColumnName").ToString
+                        columnInfo.ColumnSize = objRow("ColumnSize").ToString
+                        columnInfo.OleDbDataType = CType(objRow.Item("ProviderType"), OleDbType)
+                        columnInfo.DataType = UtilityManager.GetNETTypeFromOleDbType(columnInfo.OleDbDataType.ToString)
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -759,14 +759,14 @@ Public Class LoginBuilderForm
                         If analysehaspk = True Then
                             objNode.ImageIndex = 2
                             objNode.Checked = True
-                            columnmanaressult.IsPrimaryKey = True
+                            columnInfo.IsPrimaryKey = True
                         ElseIf analysehasfk = True Then
                             objNode.ImageIndex = 4
-                            columnmanaressult.IsForeignKey = True
+                            columnInfo.IsForeignKey = True
                         Else
                             objNode.ImageIndex = 3
                         End If
-                        objNode.Tag = columnmanaressult
+                        objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
 
                     Next

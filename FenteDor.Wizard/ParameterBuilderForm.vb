@@ -1388,16 +1388,16 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                     Else
                         cmd.CommandType = CommandType.Text
                     End If
-                    Dim Data3 As SqlClient.SqlDataReader
+                    Dim reader As SqlClient.SqlDataReader
 
                     ' ExecuteReader really runs the procedure or SQL text, so whatever it does
                     ' happens here, using the placeholder values. The reader is closed as soon as
                     ' the schema table is taken, and no rows are read.
-                    Data3 = cmd.ExecuteReader()
+                    reader = cmd.ExecuteReader()
 
                     Dim ColTable As DataTable
-                    ColTable = Data3.GetSchemaTable
-                    Data3.Close()
+                    ColTable = reader.GetSchemaTable
+                    reader.Close()
                     Connection1.Close()
 
                     Dim TempColumn As ColumnManager
@@ -1455,12 +1455,12 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                         cmd.CommandType = CommandType.Text
                     End If
 
-                    Dim Data3 As OracleClient.OracleDataReader
-                    Data3 = cmd.ExecuteReader()
+                    Dim reader As OracleClient.OracleDataReader
+                    reader = cmd.ExecuteReader()
 
                     Dim ColTable As DataTable
-                    ColTable = Data3.GetSchemaTable
-                    Data3.Close()
+                    ColTable = reader.GetSchemaTable
+                    reader.Close()
                     Connection1.Close()
 
                     Dim TempColumn As ColumnManager
@@ -1522,12 +1522,12 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                         cmd.CommandType = CommandType.Text
                     End If
 
-                    Dim Data3 As Odbc.OdbcDataReader
-                    Data3 = cmd.ExecuteReader()
+                    Dim reader As Odbc.OdbcDataReader
+                    reader = cmd.ExecuteReader()
 
                     Dim ColTable As DataTable
-                    ColTable = Data3.GetSchemaTable
-                    Data3.Close()
+                    ColTable = reader.GetSchemaTable
+                    reader.Close()
                     Connection1.Close()
 
                     Dim TempColumn As ColumnManager
@@ -1585,12 +1585,12 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                     Else
                         cmd.CommandType = CommandType.Text
                     End If
-                    Dim Data3 As OleDb.OleDbDataReader
-                    Data3 = cmd.ExecuteReader()
+                    Dim reader As OleDb.OleDbDataReader
+                    reader = cmd.ExecuteReader()
 
                     Dim ColTable As DataTable
-                    ColTable = Data3.GetSchemaTable
-                    Data3.Close()
+                    ColTable = reader.GetSchemaTable
+                    reader.Close()
                     Connection1.Close()
 
                     Dim TempColumn As ColumnManager

@@ -218,7 +218,7 @@ Public NotInheritable Class Program
     ''' </summary>
     Public Function CreateNewProject() As Boolean
         Dim ProjectRoot As String
-        Dim ProjectBinFolder As String
+        Dim DataEntryFolder As String
         Dim LoginFolder As String
         Dim LookupFolder As String
         Dim ProjName As String
@@ -231,7 +231,7 @@ Public NotInheritable Class Program
 
             CodegenDir = UtilityManager.GetProjectsDirectory()
             ProjectRoot = CodegenDir & "\" & ProjName
-            ProjectBinFolder = CodegenDir & "\" & ProjName & "\DataEntry"
+            DataEntryFolder = CodegenDir & "\" & ProjName & "\DataEntry"
             LoginFolder = CodegenDir & "\" & ProjName & "\Login"
             LookupFolder = CodegenDir & "\" & ProjName & "\Lookup"
 
@@ -243,7 +243,7 @@ Public NotInheritable Class Program
 
 
             IO.Directory.CreateDirectory(ProjectRoot)
-            IO.Directory.CreateDirectory(ProjectBinFolder)
+            IO.Directory.CreateDirectory(DataEntryFolder)
             IO.Directory.CreateDirectory(LoginFolder)
             IO.Directory.CreateDirectory(LookupFolder)
 

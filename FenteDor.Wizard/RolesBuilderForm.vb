@@ -1541,19 +1541,19 @@ Public Class RolesBuilderForm
     ''' "Parameter" element adds one row, and a Nothing input adds none.
     ''' </summary>
     Private Sub GetODBCParameter(ByVal XmlParameters As String, ByVal ParameterDataset As SPParameters)
-        Dim xmlDomPurchaseOrders As XmlDocument
+        Dim parametersDocument As XmlDocument
         Dim intI As Integer
         Dim xmlnodes As XmlNodeList
         Dim xmlnode As XmlNode
 
         If Not XmlParameters Is Nothing Then
 
-            xmlDomPurchaseOrders = New XmlDocument
+            parametersDocument = New XmlDocument
             ' With no resolver, LoadXml does not fetch external DTDs or entities referenced by the
             ' parameter XML.
-            xmlDomPurchaseOrders.XmlResolver = Nothing
-            xmlDomPurchaseOrders.LoadXml(XmlParameters)
-            xmlnodes = xmlDomPurchaseOrders.GetElementsByTagName("Parameter")
+            parametersDocument.XmlResolver = Nothing
+            parametersDocument.LoadXml(XmlParameters)
+            xmlnodes = parametersDocument.GetElementsByTagName("Parameter")
             intI = 0
 
             For Each xmlnode In xmlnodes

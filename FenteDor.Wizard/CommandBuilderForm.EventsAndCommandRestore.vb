@@ -584,7 +584,6 @@ Partial Public Class CommandBuilderForm
     ''' </summary>
     Private Sub bntFinish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bntFinish.Click
         Try
-            Dim arr As New System.Collections.Specialized.StringCollection
             Cursor = Cursors.WaitCursor
 
             ' Finish uses only the table chosen on the select tab. Exit Sub inside Try still runs

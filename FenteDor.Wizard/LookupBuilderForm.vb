@@ -328,7 +328,7 @@ Public Class LookupBuilderForm
                         ' ProviderType holds the provider's type code. It is cast to SqlDbType and
                         ' then mapped by its name to a .NET type.
                         objColumn.SqlDataType = CType(Row("ProviderType"), System.Data.SqlDbType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromSQLType(CType(objColumn.SqlDataType, SqlDbType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromSQLType(objColumn.SqlDataType.ToString)
                         ' A primary key takes precedence. A column that is both a primary and a
                         ' foreign key gets the primary key icon and is checked, and only
                         ' IsPrimaryKey is set. The key checks use the OLE DB connection string and
@@ -382,7 +382,7 @@ Public Class LookupBuilderForm
                         ' The same type code is read as an OracleType here and mapped by name to a
                         ' .NET type.
                         objColumn.OracleDataType = CType(row("ProviderType"), System.Data.OracleClient.OracleType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromOracleType(CType(objColumn.OracleDataType, System.Data.OracleClient.OracleType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromOracleType(objColumn.OracleDataType.ToString)
                         ' A failure in the key lookup is ignored, so the column is still listed.
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -438,7 +438,7 @@ Public Class LookupBuilderForm
                         ' The same type code is read as an OdbcType here and mapped by name to a
                         ' .NET type.
                         objColumn.OdbcDataType = CType(row("ProviderType"), System.Data.Odbc.OdbcType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromOdbcType(CType(objColumn.OdbcDataType, OdbcType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromOdbcType(objColumn.OdbcDataType.ToString)
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -492,7 +492,7 @@ Public Class LookupBuilderForm
                         ' Only the OLE DB branches record ColumnSize, and they store it as text.
                         objColumn.ColumnSize = row("ColumnSize").ToString
                         objColumn.OleDbDataType = CType(row("ProviderType"), System.Data.OleDb.OleDbType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromOleDbType(CType(objColumn.OleDbDataType, OleDbType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromOleDbType(objColumn.OleDbDataType.ToString)
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -576,7 +576,7 @@ Public Class LookupBuilderForm
                         ColumnTreeNode.Text = Row("ColumnName").ToString
                         objColumn.ColumnName = Row("ColumnName").ToString
                         objColumn.SqlDataType = CType(Row("ProviderType"), System.Data.SqlDbType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromSQLType(CType(objColumn.SqlDataType, SqlDbType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromSQLType(objColumn.SqlDataType.ToString)
                         If SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, Row("ColumnName").ToString, tvwTables.SelectedNode.Text) Then
                             ColumnTreeNode.ImageIndex = 2
                             ColumnTreeNode.Checked = True
@@ -628,7 +628,7 @@ Public Class LookupBuilderForm
                         'Here is the trick to retrieve column properties
                         objColumn.ColumnName = row("ColumnName").ToString
                         objColumn.OracleDataType = CType(row("ProviderType"), System.Data.OracleClient.OracleType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromOracleType(CType(objColumn.OracleDataType, System.Data.OracleClient.OracleType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromOracleType(objColumn.OracleDataType.ToString)
 
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -683,7 +683,7 @@ Public Class LookupBuilderForm
                         'Here is the trick to retrieve column properties
                         objColumn.ColumnName = row("ColumnName").ToString
                         objColumn.OdbcDataType = CType(row("ProviderType"), System.Data.Odbc.OdbcType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromOdbcType(CType(objColumn.OdbcDataType, System.Data.Odbc.OdbcType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromOdbcType(objColumn.OdbcDataType.ToString)
 
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -742,7 +742,7 @@ Public Class LookupBuilderForm
                         objColumn.ColumnName = row("ColumnName").ToString
                         objColumn.ColumnSize = row("ColumnSize").ToString
                         objColumn.OleDbDataType = CType(row("ProviderType"), System.Data.OleDb.OleDbType)
-                        objColumn.DataType = UtilityManager.GetNETTypeFromOleDbType(CType(objColumn.OleDbDataType, System.Data.OleDb.OleDbType).ToString)
+                        objColumn.DataType = UtilityManager.GetNETTypeFromOleDbType(objColumn.OleDbDataType.ToString)
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)

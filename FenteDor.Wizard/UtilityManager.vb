@@ -774,19 +774,13 @@ Public Class UtilityManager
     End Sub
 
     Public Shared Function LoadDataEntryDataSource(ByVal CommandPath As String, ByVal DataSource As DataSourceManager) As DataSourceManager
-        Dim DS As DataSourceManager = Nothing
-        DS = CType(XmlManager.DeSerialize(CommandPath, DataSource, Services.EnumerationManager.SerialisationFormatType.XML), DataSourceManager)
-        Return DS
+        Return CType(XmlManager.DeSerialize(CommandPath, DataSource, Services.EnumerationManager.SerialisationFormatType.XML), DataSourceManager)
     End Function
     Public Shared Function LoadLookupDatasource(ByVal CommandPath As String, ByVal Lookup As LPClassManager) As LPClassManager
-        Dim LD As LPClassManager = Nothing
-        LD = CType(XmlManager.DeSerialize(CommandPath, Lookup, Services.EnumerationManager.SerialisationFormatType.XML), LPClassManager)
-        Return LD
+        Return CType(XmlManager.DeSerialize(CommandPath, Lookup, Services.EnumerationManager.SerialisationFormatType.XML), LPClassManager)
     End Function
     Public Shared Function LoadLoginDataSource(ByVal CommandPath As String, ByVal Login As LoginDataSourceManager) As LoginDataSourceManager
-        Dim LD As LoginDataSourceManager = Nothing
-        LD = CType(XmlManager.DeSerialize(CommandPath, Login, Services.EnumerationManager.SerialisationFormatType.XML), LoginDataSourceManager)
-        Return LD
+        Return CType(XmlManager.DeSerialize(CommandPath, Login, Services.EnumerationManager.SerialisationFormatType.XML), LoginDataSourceManager)
     End Function
 
     ''' <summary>
@@ -2961,7 +2955,7 @@ Public Class UtilityManager
 
 
             For Each schemaRow As DataColumn In dsvalidate.Tables(1).Columns
-                objRuleRow = CType(dsValidation.ValidationTable.NewValidationTableRow(), Validation.ValidationTableRow)
+                objRuleRow = dsValidation.ValidationTable.NewValidationTableRow()
 
                 objRuleRow.ColumnName = schemaRow.ColumnName
                 objRuleRow.AllowNull = schemaRow.AllowDBNull
@@ -3007,7 +3001,7 @@ Public Class UtilityManager
             Next
         Else
             For Each schemaRow As DataColumn In dsvalidate.Tables(0).Columns
-                objRuleRow = CType(dsValidation.ValidationTable.NewValidationTableRow(), Validation.ValidationTableRow)
+                objRuleRow = dsValidation.ValidationTable.NewValidationTableRow()
 
                 objRuleRow.ColumnName = schemaRow.ColumnName
                 objRuleRow.AllowNull = schemaRow.AllowDBNull

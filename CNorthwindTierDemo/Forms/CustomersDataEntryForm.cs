@@ -196,7 +196,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
         {
 
             // This local hides the CustomerID field. Export of the current record and Delete read
-            // that field, which navigation sets once the record has loaded.
+            // that field, which EditData and ViewData set once the record has loaded.
             string CustomerID;
             // At index 0 nothing happens and RecordNumber stays 0.
             if (this.RecordNumber > 0) {
@@ -212,7 +212,6 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                 // The index changes only after EditData or ViewData returns. If loading throws,
                 // RecordNumber still points at the record on screen.
                 this.RecordNumber -= 1;
-                this.CustomerID = CustomerID;
             }
 
         }
@@ -244,7 +243,6 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                     ViewData(CustomerID);
                 }
                 this.RecordNumber += 1;
-                this.CustomerID = CustomerID;
             }
 
         }
@@ -274,7 +272,6 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                 ViewData(CustomerID);
             }
             this.RecordNumber = 0;
-            this.CustomerID = CustomerID;
 
         }
         catch (Exception ex)
@@ -302,7 +299,6 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
                 ViewData(CustomerID);
             }
             this.RecordNumber = this.SearchDataSet.Tables[0].Rows.Count - 1;
-            this.CustomerID = CustomerID;
 
         }
         catch (Exception ex)
@@ -339,7 +335,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             DialogResult = MessageBox.Show("Do you want to delete the current record?", "Delete", MessageBoxButtons.YesNo);
             if (DialogResult == DialogResult.Yes)
             {
-                // This passes the CustomerID field, which navigation keeps on the displayed record. Nothing
+                // This passes the CustomerID field, which EditData and ViewData keep on the displayed record. Nothing
                 // is rebound afterwards, so the deleted record stays on screen.
                 BLCustomers.DeleteRecord(CustomerID);
             }
@@ -758,6 +754,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 		// Gets the record by its CustomerID
 		EnableControls();
 		BLCustomersObject = BLCustomers.GetRecord(CustomerID);
+		this.CustomerID = CustomerID;
 		BLCustomersBindingSource.DataSource = BLCustomersObject;
 		BLCustomersOrdersBindingSource.DataSource = BLCustomersObject.OrdersCollection;
 	}
@@ -771,6 +768,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 		// Gets the record by its CustomerID
 		DisableControls();
 		BLCustomersObject = BLCustomers.GetRecord(CustomerID);
+		this.CustomerID = CustomerID;
 		BLCustomersBindingSource.DataSource = BLCustomersObject;
 		BLCustomersOrdersBindingSource.DataSource = BLCustomersObject.OrdersCollection;
 	}

@@ -162,7 +162,7 @@ Public Class DLOleDbLogTable
         ' Size 8 is the byte width of the date value.
         param = New OleDbParameter("@DateCreated", OleDbType.Date, 8)
         param.Direction = ParameterDirection.Input
-        param.Value = DateTime.Now
+        param.Value = DateCreated
         command.Parameters.Add(param)
 
         Return command

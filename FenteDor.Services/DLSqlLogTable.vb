@@ -169,7 +169,7 @@ Public Class DLSqlLogTable
         param.Value = OpSystemVersion
         command.Parameters.Add(param)
 
-        ' Unlike the OleDb version, this stores the DateCreated argument.
+        ' Like the OleDb version, this stores the DateCreated argument.
         param = New SqlParameter("@DateCreated", SqlDbType.DateTime, 8)
         param.Direction = ParameterDirection.Input
         param.Value = DateCreated

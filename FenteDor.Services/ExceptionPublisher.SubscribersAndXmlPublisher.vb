@@ -239,9 +239,11 @@ Friend NotInheritable Class XmlPublisher
 			For cnt = 0 To additionalInfo.Count - 1
 				key = additionalInfo.GetKey(cnt)
 				values = additionalInfo.GetValues(cnt)
+				If key Is Nothing Then Continue For
+				If values Is Nothing Then values = New String() {String.Empty}
 
 				' Create a new XmlElement.
-				newElement = fileXml.CreateElement(key.Replace(" ", "_"))
+				newElement = fileXml.CreateElement(XmlConvert.EncodeLocalName(key.Replace(" ", "_")))
 				' Only the first value of each key is written, so a key holding "a" and "b" is
 				' logged as "a". Markup characters in the text are escaped when saved.
 				newElement.AppendChild(fileXml.CreateTextNode(values(0)))

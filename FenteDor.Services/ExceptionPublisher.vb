@@ -68,12 +68,14 @@ Public Class ExceptionPublisher : Inherits MarshalByRefObject
         Dim exManager As ExceptionManager
         Dim subscribers As New ExceptionSubscriberCollection()
 
-        ' The shared handler is reread from configuration on every call; BuildException reads its
-        ' Environment, so this also sets the value later Display calls pass to ExceptionManager.
-        handler = CType(System.Configuration.ConfigurationManager.GetSection("FenteDor/ExceptionLog"), ExceptionLogHandler)
+        ' The shared handler is reread from configuration on every call and replaced when the section
+        ' is present; BuildException reads its Environment, so this also sets the value later Display
+        ' calls pass to ExceptionManager.
+        Dim configHandler As ExceptionLogHandler = CType(System.Configuration.ConfigurationManager.GetSection("FenteDor/ExceptionLog"), ExceptionLogHandler)
+        If Not configHandler Is Nothing Then handler = configHandler
         ' Enable is compared case-insensitively, so only "false" switches logging off; a blank or
         ' any other value leaves it on.
-        If Not handler Is Nothing AndAlso handler.Enable.ToLower <> "false" Then
+        If Not configHandler Is Nothing AndAlso handler.Enable.ToLower <> "false" Then
             exManager = BuildException(currentException, AdditionalInfo, handler.Environment)
 
             'Read from the configuration file to see which subscriber is enable
@@ -201,8 +203,10 @@ Public Class ExceptionPublisher : Inherits MarshalByRefObject
                 ' Only the first value of each key is written. Example: key "Order Id" with values
                 ' "7" and "9" becomes <AdditionalInfo><Order_Id>7</Order_Id></AdditionalInfo>.
                 Dim values As String() = AdditionalInfo.GetValues(i)
+                If parameter Is Nothing Then Continue For
+                If values Is Nothing Then values = New String() {String.Empty}
 
-                Dim xnElement As XmlElement = xmlDoc.CreateElement(parameter.Replace(" ", "_"))
+                Dim xnElement As XmlElement = xmlDoc.CreateElement(XmlConvert.EncodeLocalName(parameter.Replace(" ", "_")))
                 xnElement.AppendChild(xmlDoc.CreateTextNode(values(0)))
                 xnRoot.AppendChild(xnElement)
             Next
@@ -249,7 +253,8 @@ Public Class ExceptionPublisher : Inherits MarshalByRefObject
             ' Attribute names are the keys with spaces replaced by underscores; Get(key) joins
             ' several values with commas, so "a" and "b" give "a,b".
             For Each key As String In additionalInfo
-                Dim xa As XmlAttribute = xmlDoc.CreateAttribute(key.Replace(" ", "_"))
+                If key Is Nothing Then Continue For
+                Dim xa As XmlAttribute = xmlDoc.CreateAttribute(XmlConvert.EncodeLocalName(key.Replace(" ", "_")))
                 xa.Value = additionalInfo.Get(key)
                 addInfoNode.Attributes.Append(xa)
             Next

@@ -266,53 +266,63 @@ Public Class ExportManager
             Throw New ApplicationException("Data source cannot be empty or null")
         End If
         flatDataSet = CreateFlatDataSet(DataSource)
-        ' The culture change is made on the calling thread and is not restored. Every later
-        ' ToString and CStr on this thread formats as en-US.
-        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US")
         excelApplication = New Excel.ApplicationClass
-        excelApplication.Workbooks.Add(System.Reflection.Missing.Value)
+        ' The culture change is made on the calling thread and is restored when the export ends.
+        ' Until then, every ToString and CStr on this thread formats as en-US.
+        Dim previousCulture As CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US")
+        Try
+            excelApplication.Workbooks.Add(System.Reflection.Missing.Value)
 
-        For Each sourceTable In flatDataSet.Tables
-            'add a worksheet and set the name
-            With excelApplication
-                ' With no Before or After argument, the new sheet goes before the active sheet and
-                ' becomes active. Tables therefore appear in reverse order, ahead of the
-                ' workbook's default sheets.
-                workSheet = CType(.ActiveWorkbook.Worksheets.Add( _
-                System.Reflection.Missing.Value, _
-                System.Reflection.Missing.Value, _
-                System.Reflection.Missing.Value, _
-                System.Reflection.Missing.Value), Excel.Worksheet)
-                ' Flat table names come from relation names or source table names, so they must be
-                ' valid, distinct sheet names.
-                workSheet.Name = sourceTable.TableName
+            For Each sourceTable In flatDataSet.Tables
+                'add a worksheet and set the name
+                With excelApplication
+                    ' With no Before or After argument, the new sheet goes before the active sheet and
+                    ' becomes active. Tables therefore appear in reverse order, ahead of the
+                    ' workbook's default sheets.
+                    workSheet = CType(.ActiveWorkbook.Worksheets.Add( _
+                    System.Reflection.Missing.Value, _
+                    System.Reflection.Missing.Value, _
+                    System.Reflection.Missing.Value, _
+                    System.Reflection.Missing.Value), Excel.Worksheet)
+                    ' Flat table names come from relation names or source table names, so they must be
+                    ' valid, distinct sheet names.
+                    workSheet.Name = sourceTable.TableName
 
-                'generate the column headers
-                For column = 0 To sourceTable.Columns.Count - 1
-                    .Cells(1, column + 1).Value = _
-                    sourceTable.Columns(column).ColumnName.ToString()
-                Next column
-
-                For row = 0 To sourceTable.Rows.Count - 1
+                    'generate the column headers
                     For column = 0 To sourceTable.Columns.Count - 1
-                        .Cells(row + 2, column + 1).Value = _
-                        sourceTable.Rows(row).ItemArray(column).ToString()
+                        .Cells(1, column + 1).Value = _
+                        sourceTable.Columns(column).ColumnName.ToString()
                     Next column
-                Next row
-            End With
-        Next sourceTable
 
-        'save the excel workbook
-        excelApplication.ActiveWorkbook.SaveAs(FileName, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
-        System.Reflection.Missing.Value, Excel.XlSaveAsAccessMode.xlNoChange, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
-        excelApplication.Visible = True
-        ' This releases only the local reference. The Excel instance is not quit and keeps the
-        ' saved workbook open.
-        excelApplication = Nothing
+                    For row = 0 To sourceTable.Rows.Count - 1
+                        For column = 0 To sourceTable.Columns.Count - 1
+                            .Cells(row + 2, column + 1).Value = _
+                            sourceTable.Rows(row).ItemArray(column).ToString()
+                        Next column
+                    Next row
+                End With
+            Next sourceTable
+
+            'save the excel workbook
+            excelApplication.ActiveWorkbook.SaveAs(FileName, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
+            System.Reflection.Missing.Value, Excel.XlSaveAsAccessMode.xlNoChange, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+            excelApplication.Visible = visible
+            ' This releases only the local reference. A shown Excel instance is not quit and keeps the
+            ' saved workbook open.
+            If Not visible Then excelApplication.Quit()
+            excelApplication = Nothing
+        Catch
+            excelApplication.DisplayAlerts = False
+            excelApplication.Quit()
+            Throw
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = previousCulture
+        End Try
 
     End Sub
     'to create a flat file
@@ -359,7 +369,7 @@ Public Class ExportManager
                     ' DBNull writes nothing, but the delimiter is still written so columns stay
                     ' aligned.
                     If (Not Convert.IsDBNull(sourceRow(column))) Then
-                        streamWriter.Write((sourceRow(column).ToString))
+                        streamWriter.Write(QuoteField(sourceRow(column).ToString, Format))
                     End If
 
                     If (column < (columnCount - 1)) Then
@@ -402,23 +412,33 @@ Public Class ExportManager
             Throw New ApplicationException("Data source cannot be empty or null")
         End If
         flatDataSet = CreateFlatDataSet(DataSource)
-        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US")
         excelApplication = New Excel.ApplicationClass
-        excelApplication.Workbooks.Add(System.Reflection.Missing.Value)
+        Dim previousCulture As CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
+        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US")
+        Try
+            excelApplication.Workbooks.Add(System.Reflection.Missing.Value)
 
-        For Each sourceTable In flatDataSet.Tables
-            CreateXLPivotTableInternal(sourceTable, excelApplication, sourceTable.TableName, PageFields)
-        Next sourceTable
+            For Each sourceTable In flatDataSet.Tables
+                CreateXLPivotTableInternal(sourceTable, excelApplication, sourceTable.TableName, PageFields)
+            Next sourceTable
 
-        excelApplication.ActiveWorkbook.SaveAs(FileName, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
-        System.Reflection.Missing.Value, Excel.XlSaveAsAccessMode.xlNoChange, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
-        System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
-        ' Unlike the plain table export, visibility follows the argument. Excel is still not quit.
-        excelApplication.Visible = Visible
-        excelApplication = Nothing
+            excelApplication.ActiveWorkbook.SaveAs(FileName, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
+            System.Reflection.Missing.Value, Excel.XlSaveAsAccessMode.xlNoChange, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, _
+            System.Reflection.Missing.Value, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+            ' Visibility follows the argument. Excel is quit when it is not shown.
+            excelApplication.Visible = Visible
+            If Not Visible Then excelApplication.Quit()
+            excelApplication = Nothing
+        Catch
+            excelApplication.DisplayAlerts = False
+            excelApplication.Quit()
+            Throw
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = previousCulture
+        End Try
     End Sub
 
     Public Shared Sub CreateWordTable(ByVal DataSource As DataSet, ByVal FileName As String, ByVal Visible As Boolean)
@@ -485,8 +505,9 @@ Public Class ExportManager
 
         'and save the word table
         app.ActiveDocument.SaveAs(FileName)
-        ' Word is not quit, and the instance stays open with the saved document.
+        ' Word is quit when it is not shown; a shown instance stays open with the saved document.
         app.Visible = Visible
+        If Not Visible Then app.Quit()
 
         'clear out local variables
         app = Nothing
@@ -524,50 +545,59 @@ Public Class ExportManager
 
         flatDataSet = CreateFlatDataSet(DataSource)
 
+        Dim excelApplication As Excel.Application = New Excel.ApplicationClass()
+        Dim previousCulture As CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US")
 
-        Dim excelApplication As Excel.Application = New Excel.ApplicationClass()
-        excelApplication.Workbooks.Add()
+        Try
+            excelApplication.Workbooks.Add()
 
-        For Each sourceTable In flatDataSet.Tables
-            'Construct the excel schema
-            With excelApplication
-                'Add a worksheet and set the name
-                workSheet = CType(.ActiveWorkbook.Worksheets.Add( _
-                Reflection.Missing.Value, _
-                Reflection.Missing.Value, _
-                Reflection.Missing.Value, _
-                Reflection.Missing.Value), Excel.Worksheet)
-                workSheet.Name = sourceTable.TableName
+            For Each sourceTable In flatDataSet.Tables
+                'Construct the excel schema
+                With excelApplication
+                    'Add a worksheet and set the name
+                    workSheet = CType(.ActiveWorkbook.Worksheets.Add( _
+                    Reflection.Missing.Value, _
+                    Reflection.Missing.Value, _
+                    Reflection.Missing.Value, _
+                    Reflection.Missing.Value), Excel.Worksheet)
+                    workSheet.Name = sourceTable.TableName
 
-                'generate the column headers
-                For column = 0 To sourceTable.Columns.Count - 1
-                    .Cells(1, column + 1).Value = _
-                    sourceTable.Columns(column).ColumnName.ToString()
-                Next column
-
-                'add rows
-                For row = 0 To sourceTable.Rows.Count - 1
+                    'generate the column headers
                     For column = 0 To sourceTable.Columns.Count - 1
-                        .Cells(row + 2, column + 1).Value = _
-                        sourceTable.Rows(row).ItemArray(column).ToString()
+                        .Cells(1, column + 1).Value = _
+                        sourceTable.Columns(column).ColumnName.ToString()
                     Next column
-                Next row
-            End With
-        Next sourceTable
 
-        'save the spreadsheet in a temporary file.
-        tempFileName = System.IO.Path.GetTempFileName()
-        ' The web archive format is a single file, so the whole workbook, including every sheet,
-        ' can be returned as one string.
-        excelApplication.ActiveWorkbook.SaveAs(tempFileName & ".mht", Excel.XlFileFormat.xlWebArchive, _
-            Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, _
-            False, Excel.XlSaveAsAccessMode.xlNoChange, Reflection.Missing.Value, _
-            Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
+                    'add rows
+                    For row = 0 To sourceTable.Rows.Count - 1
+                        For column = 0 To sourceTable.Columns.Count - 1
+                            .Cells(row + 2, column + 1).Value = _
+                            sourceTable.Rows(row).ItemArray(column).ToString()
+                        Next column
+                    Next row
+                End With
+            Next sourceTable
 
-        'free up excel
-        excelApplication.ActiveWorkbook.Close(Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
-        excelApplication.Quit()
+            'save the spreadsheet in a temporary file.
+            tempFileName = System.IO.Path.GetTempFileName()
+            ' The web archive format is a single file, so the whole workbook, including every sheet,
+            ' can be returned as one string.
+            excelApplication.ActiveWorkbook.SaveAs(tempFileName & ".mht", Excel.XlFileFormat.xlWebArchive, _
+                Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, _
+                False, Excel.XlSaveAsAccessMode.xlNoChange, Reflection.Missing.Value, _
+                Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
+
+            'free up excel
+            excelApplication.ActiveWorkbook.Close(Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
+            excelApplication.Quit()
+        Catch
+            excelApplication.DisplayAlerts = False
+            excelApplication.Quit()
+            Throw
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = previousCulture
+        End Try
 
         'Clear out the local variables and return the xls file as a string
         excelApplication = Nothing
@@ -578,15 +608,15 @@ Public Class ExportManager
         With streamReader
             Try
                 ' The Finally block runs after ReadToEnd has produced the result. The reader is
-                ' closed and the file deleted before the caller gets the string. An IOException
-                ' while reading is swallowed, and the function returns Nothing.
+                ' closed and the files deleted before the caller gets the string. An IOException
+                ' while reading is passed on to the caller.
                 Return .ReadToEnd
-            Catch ex As IOException
             Finally
                 .Close()
                 If File.Exists(tempFileName & ".mht") Then
                     File.Delete(tempFileName & ".mht")
                 End If
+                File.Delete(tempFileName)
             End Try
         End With
 
@@ -609,25 +639,34 @@ Public Class ExportManager
 
         'Generate the flat dataset
         flatDataSet = CreateFlatDataSet(DataSource)
+        Dim excelApplication As Excel.Application = New Excel.ApplicationClass()
+        Dim previousCulture As CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         ' If we don’t do this we get dates like 10/01/2000 instead of 01/10/2000
         System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US")
-        Dim excelApplication As Excel.Application = New Excel.ApplicationClass()
-        excelApplication.Workbooks.Add()
+        Try
+            excelApplication.Workbooks.Add()
 
-        For Each sourceTable In flatDataSet.Tables
-            CreateXLPivotTableInternal(sourceTable, excelApplication, sourceTable.TableName, PageFields)
-        Next sourceTable
+            For Each sourceTable In flatDataSet.Tables
+                CreateXLPivotTableInternal(sourceTable, excelApplication, sourceTable.TableName, PageFields)
+            Next sourceTable
 
-        'save the spreadsheet in a temporary file.
-        tempFileName = System.IO.Path.GetTempFileName()
-        excelApplication.ActiveWorkbook.SaveAs(tempFileName & ".mht", Excel.XlFileFormat.xlWebArchive, _
-            Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, _
-            False, Excel.XlSaveAsAccessMode.xlNoChange, Reflection.Missing.Value, _
-            Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
+            'save the spreadsheet in a temporary file.
+            tempFileName = System.IO.Path.GetTempFileName()
+            excelApplication.ActiveWorkbook.SaveAs(tempFileName & ".mht", Excel.XlFileFormat.xlWebArchive, _
+                Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, _
+                False, Excel.XlSaveAsAccessMode.xlNoChange, Reflection.Missing.Value, _
+                Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
 
-        'free up excel
-        excelApplication.ActiveWorkbook.Close(Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
-        excelApplication.Quit()
+            'free up excel
+            excelApplication.ActiveWorkbook.Close(Reflection.Missing.Value, Reflection.Missing.Value, Reflection.Missing.Value)
+            excelApplication.Quit()
+        Catch
+            excelApplication.DisplayAlerts = False
+            excelApplication.Quit()
+            Throw
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = previousCulture
+        End Try
 
         'clear out the local variables and return the xls file as a string
         excelApplication = Nothing
@@ -637,12 +676,12 @@ Public Class ExportManager
         With streamReader
             Try
                 Return .ReadToEnd
-            Catch ex As IOException
             Finally
                 .Close()
                 If File.Exists(tempFileName & ".mht") Then
                     File.Delete(tempFileName & ".mht")
                 End If
+                File.Delete(tempFileName)
             End Try
         End With
 
@@ -686,7 +725,7 @@ Public Class ExportManager
             For Each detailrow As DataRow In detailTable.Rows
                 For column = 0 To columnCount - 1
                     If (Not Convert.IsDBNull(detailrow(column))) Then
-                        stringBuilder.Append((detailrow(column).ToString))
+                        stringBuilder.Append(QuoteField(detailrow(column).ToString, Format))
                     End If
 
                     If (column < (columnCount - 1)) Then
@@ -788,12 +827,12 @@ Public Class ExportManager
             With streamReader
                 Try
                     Return .ReadToEnd
-                Catch ex As IOException
                 Finally
                     .Close()
                     If File.Exists(tempFileName & ".mht") Then
                         File.Delete(tempFileName & ".mht")
                     End If
+                    File.Delete(tempFileName)
                 End Try
             End With
             Exit While
@@ -843,7 +882,7 @@ Public Class ExportManager
                         Next column
                         buffer.Append("</tr>")
                     Next detailRow
-                    buffer.Append("</table'>")
+                    buffer.Append("</table>")
                 ElseIf DataSource.Tables(0).Rows.Count = 1 Then
                     buffer.Append("<table style=""background-color  #F7F7DE;color: #000066;width: 100%"" border='0'>")
                     'Place the parent row values
@@ -879,16 +918,16 @@ Public Class ExportManager
                         Next column
                         buffer.Append("</tr>")
                     Next detailRow
-                    buffer.Append("</table'>")
+                    buffer.Append("</table>")
                 Next parentTable
             End If
         Else
             'The data set is hierarchical
             For Each parentTable As DataTable In DataSource.Tables
                 If parentTable.ChildRelations.Count > 0 Then
-                    For Each detailRow In DataSource.Tables(0).Rows
+                    For Each detailRow In parentTable.Rows
                         buffer.Append("<table style=""background-color  #F7F7DE;color: #000066;width: 100%"" border='0'>")
-                        For Each parentcolumn As DataColumn In DataSource.Tables(0).Columns
+                        For Each parentcolumn As DataColumn In parentTable.Columns
                             buffer.Append("<tr>")
                             buffer.Append("<td>" & EncodeHtml(UtilityManager.SplitCamelCaseWord(parentcolumn.ColumnName)) & "</td>")
                             buffer.Append("<td><INPUT Type="" Text="" Readonly=""readOnly"" Value=""" & EncodeHtml(detailRow(parentcolumn.ColumnName)) & ControlChars.Quote & "/></td>")
@@ -921,7 +960,7 @@ Public Class ExportManager
                                     Next childcolumn
                                     buffer.Append("</tr>")
                                 Next childrow
-                                buffer.Append("</table'>")
+                                buffer.Append("</table>")
                             End If
                         Next relation
                     Next detailRow
@@ -932,11 +971,20 @@ Public Class ExportManager
         Return buffer.ToString
     End Function
 
+    Private Shared Function QuoteField(ByVal value As String, ByVal Format As TextExportFormat) As String
+        Dim delimiter As Char = ControlChars.Tab
+        If (Format = TextExportFormat.COMMA) Then delimiter = ","c
+        If value.IndexOfAny(New Char() {delimiter, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then
+            Return value
+        End If
+        Return """" & value.Replace("""", """""") & """"
+    End Function
+
     Private Shared Function EncodeHtml(ByVal value As Object) As String
-        ' Nothing and DBNull both render as empty text. CStr converts using the current culture,
-        ' which is en-US if an Excel export ran earlier on this thread. WebUtility encodes as
-        ' HttpUtility does; on Mono the first HttpUtility call makes System.Web take over the
-        ' configuration, and the FenteDor/ExceptionLog section could no longer be read.
+        ' Nothing and DBNull both render as empty text. CStr converts using the current culture.
+        ' WebUtility encodes as HttpUtility does; on Mono the first HttpUtility call makes
+        ' System.Web take over the configuration, and the FenteDor/ExceptionLog section could no
+        ' longer be read.
         If value Is Nothing OrElse Convert.IsDBNull(value) Then
             Return String.Empty
         End If

@@ -25,6 +25,7 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Application
         Public Property Visible As Boolean
+        Public Property DisplayAlerts As Boolean = True
         Public ReadOnly Property Workbooks As New Workbooks
 
         Public ReadOnly Property ActiveWorkbook As Workbook

@@ -73,7 +73,13 @@ Public Class FileManager
 	Public Shared Function CompareFiles(ByVal File1 As String, ByVal File2 As String) As Boolean
 		Dim result As Boolean = True
 		Dim fs1 As New FileStream(File1, FileMode.Open)
-		Dim fs2 As New FileStream(File2, FileMode.Open)
+		Dim fs2 As FileStream = Nothing
+		Try
+			fs2 = New FileStream(File2, FileMode.Open)
+		Catch
+			fs1.Close()
+			Throw
+		End Try
 		' Use the Length property to determine if both files have the same length
 		If fs1.Length <> fs2.Length Then
 			result = False

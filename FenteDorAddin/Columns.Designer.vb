@@ -427,7 +427,7 @@ Public Class Columns
             MyBase.Columns.Add(Me.columnIsAutoNumber)
             Me.columnIncrement = New Global.System.Data.DataColumn("Increment", GetType(Integer), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnIncrement)
-            Me.columnIsAutoNumber.Caption = "IsPrimaryKey"
+            Me.columnIsAutoNumber.Caption = "IsAutoNumber"
         End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _

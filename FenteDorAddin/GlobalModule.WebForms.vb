@@ -66,7 +66,9 @@ Partial Module GlobalModule
 
         DesignerProjectItem = CurrentSolution.FindProjectItem(SourceFile & ".aspx")
         ' FindProjectItem searches the whole solution, so a page of this name in another project
-        ' counts as existing. The code file below is looked for only in CurrentProject.
+        ' is passed over for CurrentProject's own page, if there is one. The code file below is
+        ' looked for only in CurrentProject.
+        DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
             DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
@@ -99,7 +101,7 @@ Partial Module GlobalModule
                 End If
             End If
         Else
-            ' No page of this name exists anywhere in the solution, so both files are generated
+            ' No page of this name exists in the target project, so both files are generated
             ' from scratch.
             OverwriteCode = True
             OverwriteDesigner = True
@@ -194,6 +196,19 @@ Partial Module GlobalModule
 
         CurrentProject.Save()
     End Sub
+
+    ''' <summary>
+    ''' Item when it lies in Proj. Solution.FindProjectItem searches the whole solution and gives
+    ''' the first item of that name, so one in another project is passed over for Proj's own item
+    ''' named FileName, or Nothing when Proj has none.
+    ''' </summary>
+    Private Function OwnProjectItem(ByVal Item As ProjectItem, ByVal FileName As String, ByVal Proj As Project) As ProjectItem
+        If Item Is Nothing OrElse Item.ContainingProject.Name = Proj.Name Then Return Item
+        For Each Item In Proj.ProjectItems
+            If Item.Name = FileName Then Return Item
+        Next
+        Return Nothing
+    End Function
 
     ''' <summary>
     ''' Same steps as GenerateWebLoginForm, using the print form templates.

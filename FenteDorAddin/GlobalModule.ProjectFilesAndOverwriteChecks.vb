@@ -341,6 +341,7 @@ Partial Friend Module GlobalModule
                         ' Opening the existing file makes it the active document edited below. A
                         ' newly added item is not opened here.
                         file.Open(Constants.vsViewKindPrimary)
+                        file.Document.Activate()
 
                         ProjItem = file
 
@@ -605,6 +606,7 @@ Partial Friend Module GlobalModule
                 Dim p As New System.Diagnostics.Process
 
                 p.StartInfo.FileName = processDirectory
+                p.StartInfo.WorkingDirectory = System.IO.Path.GetTempPath
 
                 command = " /dataset /language:VB " & DatasetName & ".xsd"
                 p.StartInfo.Arguments = command
@@ -613,6 +615,7 @@ Partial Friend Module GlobalModule
                 'Wait until xsd.exe is finished
 
                 p.WaitForExit()
+                p.Dispose()
 
                 'Change the active document
                 Dim ts As TextSelection
@@ -920,7 +923,7 @@ Partial Friend Module GlobalModule
             While (sel.FindPattern("<summary>"))
 
                 nextLine = sel.TopPoint.Line
-                regionEndColumn = CInt(sel.TopPoint.AtStartOfLine)
+                regionEndColumn = 1
 
                 sel.FindPattern(VB_END_REGION)
                 regionEndLine = sel.TopPoint.Line
@@ -1089,9 +1092,8 @@ Partial Friend Module GlobalModule
             End While
 
             ' Worked numbers: if the '<' of "<summary>" sits at index 40, the walk stops with
-            ' startMethod at 39 and the removed span starts at index 29. It then runs to 20
-            ' characters past the start of the end keyword, which is 8 characters beyond "End
-            ' Property" and 13 beyond "End Sub".
+            ' startMethod at 39 and the removed span starts at index 29. It then runs to the
+            ' last character of the end keyword.
             startComment = startMethod - 10
 
             ' The Property test runs before Sub and Function. A Sub or Function whose declaration
@@ -1103,7 +1105,7 @@ Partial Friend Module GlobalModule
                 endMethod = content.IndexOf("End Property", startComment)
                 Dim methodContent As String
 
-                methodContent = content.Substring(startComment, endMethod - startComment + 20)
+                methodContent = content.Substring(startComment, endMethod - startComment + "End Property".Length)
                 ' Replace removes every identical copy of the span, not only the one located
                 ' above.
                 content = content.Replace(methodContent, "")
@@ -1111,13 +1113,13 @@ Partial Friend Module GlobalModule
                 endMethod = content.IndexOf("End Sub", startComment)
                 Dim methodContent As String
 
-                methodContent = content.Substring(startComment, endMethod - startComment + 20)
+                methodContent = content.Substring(startComment, endMethod - startComment + "End Sub".Length)
                 content = content.Replace(methodContent, "")
             ElseIf n_method.Contains("Function") Then
                 endMethod = content.IndexOf("End Function", startComment)
                 Dim methodContent As String
 
-                methodContent = content.Substring(startComment, endMethod - startComment + 20)
+                methodContent = content.Substring(startComment, endMethod - startComment + "End Function".Length)
                 content = content.Replace(methodContent, "")
             End If
 

@@ -46,7 +46,7 @@ Partial Module GlobalModule
                 If RegionIndex <> -1 Then
 
                     'Find End of comment
-                    RegionNameEndIndex = Content.IndexOf(RegionStart, RegionIndex)
+                    RegionNameEndIndex = Content.IndexOf(RegionStart, RegionIndex + RegionStart.Length)
 
                     If RegionNameEndIndex <> -1 Then
                         ' RegionName spans from "#Region" through the closing delimiter.
@@ -95,7 +95,9 @@ Partial Module GlobalModule
             End If
 
             'to find next Region
-            GetNewContent(Content, EndIndex, sel)
+            If EndIndex > 0 Then
+                GetNewContent(Content, EndIndex, sel)
+            End If
 
         End If
     End Sub
@@ -212,10 +214,11 @@ Partial Module GlobalModule
         ApplicationObject.ExecuteCommand("Edit.StopOutlining ", "")
         content = ReplaceYRegions(sel, content)
 
-        Dim RegionStart As Integer = content.IndexOf("#Region", 0)
+        Dim RegionStart As Integer = content.IndexOf(If(FileExt = ".vb", "#Region", "#region"), 0)
         If RegionStart <> -1 Then
             ' The attribute text is stripped so it is not carried into inserted regions.
             content = content.Replace("<Serializable()> _", "")
+            RegionStart = content.IndexOf(If(FileExt = ".vb", "#Region", "#region"), 0)
             ' The region scan starts 20 characters past the first "#Region" in what remains, so
             ' that heading is not matched again.
             GetNewContent(content, RegionStart + 20, sel)

@@ -106,6 +106,7 @@ Partial Module GlobalModule
         tmpFile = Path.GetTempFileName
         ' GetTempFileName gives a unique *.tmp name, and only the extension is swapped. For
         ' example, tmp1A2B.tmp becomes tmp1A2B.vb when FileExt is ".vb".
+        File.Delete(tmpFile)
         tmpFile = Path.ChangeExtension(tmpFile, FileExt)
         Using sw As StreamWriter = New StreamWriter(tmpFile)
             sw.Write(Content)
@@ -486,11 +487,11 @@ Partial Module GlobalModule
                 Next
                 oTemplatesNode.Expand()
             End If
-            ' EndUpdate is reached only when every step above succeeds.
-            trw.EndUpdate()
 
         Catch ex As Exception
         Finally
+            ' EndUpdate runs whether or not the steps above succeed.
+            trw.EndUpdate()
             xmlDoc = Nothing
         End Try
     End Sub

@@ -71,7 +71,8 @@ Public Class SolutionForm
             End If
 
         Catch ex As Exception
-
+            Me.Show()
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub

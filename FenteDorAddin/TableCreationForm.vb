@@ -76,6 +76,7 @@ Public Class TableCreationForm
                                 ColumnClass.ColumnName = XMLElement.Attributes("name").Value
                                 Dim type As String = XMLElement.Attributes("type").Value.Replace(XSDPrefix & ":", "")
                                 ColumnClass.DataType = UtilityClass.GeSQLServerTypeFromXSDType(type)
+                                ColumnClass.Nullable = True
                                 TableClass.Columns.Add(ColumnClass)
                             End If
 

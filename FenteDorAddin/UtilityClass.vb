@@ -17,7 +17,7 @@ Public Class UtilityClass
                 Return "System.Int64"
             Case "decimal"
                 Return "System.Decimal"
-            Case "base64Binary"
+            Case "base64binary"
                 Return "System.Byte[]"
             Case "boolean"
                 Return "System.Boolean"
@@ -113,8 +113,10 @@ Public Class UtilityClass
     Public Shared Function GetNETTypeFromOdbcType(ByVal OdbcTypeName As String) As String
         ' Names are upper-cased to match the labels. Unlisted ODBC names become System.String.
         Select Case OdbcTypeName.ToUpper
-            Case "BINARY", "VARBINARY", "LONGVARBINARY", "TINYINT"
+            Case "BINARY", "VARBINARY", "LONGVARBINARY"
                 Return "System.Byte[]"
+            Case "TINYINT"
+                Return "System.Byte"
             Case "LONG_VARCHAR", "NCHAR", "WCHAR", "WLONGVARCHAR", "WVARCHAR", "NVARCHAR", "NVARCHAR2"
                 Return "System.String"
             Case "BIT"
@@ -244,7 +246,7 @@ Public Class UtilityClass
             Case "unsignedint"
                 Return "int"
             Case "unsignedlong"
-                Return "long"
+                Return "bigint"
             Case "unsignedshort"
                 Return "smallint"
             Case Else

@@ -32,7 +32,7 @@ Public Class ChildDataSourceFormBuilder
     ''' On load
     ''' </summary>
     Private Sub ChildDataSourceFormBuilder_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Load errors are swallowed, so the form still opens with whatever was restored before the
+        ' Load errors are reported, and the form still opens with whatever was restored before the
         ' failure.
         Try
 
@@ -49,9 +49,9 @@ Public Class ChildDataSourceFormBuilder
                     ' builds a fresh ChildDataSourceManager for each relation.
                     For Each child As ChildDataSourceManager In Program.ConnectionBuilderInstance.ExistingDataSource.ChildDataSources
                         For Each relation As RelationManager In child.RelationshipList
-                            ' FindString matches the first item that starts with the name,
+                            ' FindStringExact matches the first item equal to the name,
                             ' ignoring case.
-                            index = cboDataSources.FindString(child.Name)
+                            index = cboDataSources.FindStringExact(child.Name)
                             If index <> -1 Then
                                 cboDataSources.SelectedIndex = index
                                 Me.LoadChildDataSource()
@@ -78,7 +78,7 @@ Public Class ChildDataSourceFormBuilder
                 End If
             End If
         Catch ex As Exception
-
+            UtilityManager.DisplayException(ex, Me)
         End Try
     End Sub
 
@@ -180,12 +180,12 @@ Public Class ChildDataSourceFormBuilder
             If txtChildTable.Text = String.Empty Then
                 ' A table name is suggested only for table-based select commands. Other command
                 ' types leave it for the user.
-                If ChildDataSource.DLClass.SelectCommand.CommandType = EnumerationManager.CommandType.Table Then
+                If Not ChildDataSource Is Nothing AndAlso ChildDataSource.DLClass.SelectCommand.CommandType = EnumerationManager.CommandType.Table Then
                     txtChildTable.Text = ChildDataSource.DLClass.SelectCommand.ObjectName
                 End If
             End If
 
-            If txtClassName.Text = String.Empty Then
+            If txtClassName.Text = String.Empty AndAlso Not ChildDataSource Is Nothing Then
                 ' For example, a business class named Order gives OrderCollection.
                 txtClassName.Text = ChildDataSource.BLClass.ClassName & "Collection"
             End If
@@ -235,27 +235,27 @@ Public Class ChildDataSourceFormBuilder
 
             child.RelationshipList.Add(relation)
             ' The parameter marker depends on the provider: ":p" plus the name for Oracle, a
-            ' positional "?" for ODBC, and "@" plus the name otherwise. The column name and the
-            ' parameter name both come from the parent column node.
+            ' positional "?" for ODBC, and "@" plus the name otherwise. The column name comes
+            ' from the child column node and the parameter name from the parent column node.
             Select Case child.Provider
                 Case EnumerationManager.ProviderType.Oracle
-                    sqlWhere = sqlWhere & RelationNode.FirstNode.FirstNode.Text & " = " & ":p" & _
+                    sqlWhere = sqlWhere & RelationNode.LastNode.FirstNode.Text & " = " & ":p" & _
                         RelationNode.FirstNode.FirstNode.Text & " AND "
                 Case EnumerationManager.ProviderType.ODBC
-                    sqlWhere = sqlWhere & RelationNode.FirstNode.FirstNode.Text & " = ? AND "
+                    sqlWhere = sqlWhere & RelationNode.LastNode.FirstNode.Text & " = ? AND "
                 Case Else
-                    sqlWhere = sqlWhere & RelationNode.FirstNode.FirstNode.Text & " = " & "@" & _
+                    sqlWhere = sqlWhere & RelationNode.LastNode.FirstNode.Text & " = " & "@" & _
                         RelationNode.FirstNode.FirstNode.Text & " AND "
             End Select
 
             ' Drops the trailing ", " left by LoadChildDataSource and appends the table. For
             ' example, "Select Id, Code, " with table Orders becomes "Select Id, Code From
             ' Orders".
-            Me.SelectFrom = Me.SelectFrom.Remove(Me.SelectFrom.Length - 2, 2) & " From " & Me.txtChildTable.Text
+            Dim selectText As String = Me.SelectFrom.Remove(Me.SelectFrom.Length - 2, 2) & " From " & Me.txtChildTable.Text
             ' Drops the trailing " AND " (5 characters). For example, " Where Id = @Id AND "
             ' becomes " Where Id = @Id".
             sqlWhere = sqlWhere.Remove(sqlWhere.Length - 5, 5)
-            child.CommandText = SelectFrom & sqlWhere
+            child.CommandText = selectText & sqlWhere
 
             Program.ConnectionBuilderInstance.DataSource.ChildDataSources.Add(child)
             ' Replaces the "Relation" tag set in AddRelation. tvwRelation_AfterSelect reads this
@@ -275,6 +275,7 @@ Public Class ChildDataSourceFormBuilder
     ''' </summary>
     Private Sub btnNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNext.Click
         Try
+            If Not Me.ValidateForm() Then Exit Sub
             ' The finish form is created once and reused on later visits.
             If Program.FinishInstance Is Nothing Then
                 Program.FinishInstance = New FinishForm
@@ -356,7 +357,7 @@ Public Class ChildDataSourceFormBuilder
 
         Try
             If Not Me.tvwRelation.SelectedNode Is Nothing Then
-                If Me.tvwRelation.SelectedNode.Text = "Relation" Then
+                If Me.tvwRelation.SelectedNode.Parent Is Nothing Then
 
                     For Each TempNode In tvwRelation.SelectedNode.Nodes
                         If TempNode.Text = "ParentColumn" Then
@@ -366,6 +367,10 @@ Public Class ChildDataSourceFormBuilder
                             Me.tvwChildColumns.Nodes.Add(TempNode.FirstNode.Clone)
                         End If
                     Next
+
+                    If TypeOf tvwRelation.SelectedNode.Tag Is ChildDataSourceManager AndAlso Not Program.ConnectionBuilderInstance.DataSource.ChildDataSources Is Nothing Then
+                        Program.ConnectionBuilderInstance.DataSource.ChildDataSources.Remove(CType(tvwRelation.SelectedNode.Tag, ChildDataSourceManager))
+                    End If
 
                     tvwRelation.SelectedNode.Remove()
                 End If
@@ -488,7 +493,7 @@ Public Class ChildDataSourceFormBuilder
                 Dim child As ChildDataSourceManager
                 child = tvwRelation.SelectedNode.Tag
                 For Each relation As RelationManager In child.RelationshipList
-                    Dim index As Integer = cboDataSources.FindString(child.Name)
+                    Dim index As Integer = cboDataSources.FindStringExact(child.Name)
                     If index <> -1 Then
                         cboDataSources.SelectedIndex = index
                         Me.LoadChildDataSource()

@@ -166,7 +166,7 @@ Public Class ClassPropertiesForm
             End If
 
         Catch ex As Exception
-
+            UtilityManager.DisplayException(ex, Me)
         End Try
     End Sub
 

@@ -100,7 +100,7 @@ Partial Public Class CommandBuilderForm
                         Me.grpInsertSQL.Visible = False
                         Me.grpInsertSP.Visible = True
                         Me.btnLoadInsertSQL.Visible = False
-                        If Me.tvwSP.Nodes.Count = 0 Then
+                        If Me.tvwInsertSP.Nodes.Count = 0 Then
                             Me.LoadStoredProcedures()
                         End If
                     Case Is = "optInsertSQL"
@@ -289,10 +289,10 @@ Partial Public Class CommandBuilderForm
                             tvwColumns.Nodes.Add(newNode)
                         End If
                     Next
-                    tvwColumns.EndUpdate()
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If sqlConn.State = ConnectionState.Open Then
                         sqlConn.Close()
                     End If
@@ -328,6 +328,8 @@ Partial Public Class CommandBuilderForm
                         cm.OracleDataType = CType(drColumns.Item("ProviderType"), System.Data.OracleClient.OracleType)
                         'Set the type as string
                         cm.DataType = UtilityManager.GetNETTypeFromOracleType(cm.OracleDataType.ToString())
+                        isPk = False
+                        isFk = False
                         'This is needed to avoid errors during schema population
                         Try
                             isPk = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drColumns.Item("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -351,10 +353,10 @@ Partial Public Class CommandBuilderForm
                         newNode.Tag = cm
                         tvwColumns.Nodes.Add(newNode)
                     Next
-                    tvwColumns.EndUpdate()
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     ' The connection is closed here rather than before the loop, so it stays open
                     ' while the schema rows are processed.
                     If oraConnection.State = ConnectionState.Open Then
@@ -389,6 +391,8 @@ Partial Public Class CommandBuilderForm
                         cm.OdbcDataType = CType(drColumns.Item("ProviderType"), System.Data.Odbc.OdbcType)
                         'Set the type as string
                         cm.DataType = UtilityManager.GetNETTypeFromOdbcType(cm.OdbcDataType.ToString())
+                        isPk = False
+                        isFk = False
                         'This is needed to avoid errors during schema population
                         Try
                             isPk = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drColumns.Item("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -410,10 +414,10 @@ Partial Public Class CommandBuilderForm
                         newNode.Tag = cm
                         tvwColumns.Nodes.Add(newNode)
                     Next
-                    tvwColumns.EndUpdate()
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If OdbcConnection.State = ConnectionState.Open Then
                         OdbcConnection.Close()
                     End If
@@ -456,6 +460,8 @@ Partial Public Class CommandBuilderForm
                         cm.OleDbDataType = CType(drColumns.Item("ProviderType"), System.Data.OleDb.OleDbType)
                         'Set the type as string
                         cm.DataType = UtilityManager.GetNETTypeFromOleDbType(cm.OleDbDataType.ToString())
+                        isPk = False
+                        isFk = False
                         'This is needed to avoid errors during schema population
                         Try
                             isPk = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drColumns.Item("ColumnName").ToString, tvwTables.SelectedNode.Text)

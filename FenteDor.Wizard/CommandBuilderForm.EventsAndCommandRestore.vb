@@ -535,7 +535,7 @@ Partial Public Class CommandBuilderForm
             Hide()
             ParameterBuilderInstance.TopMost = True
             ParameterBuilderInstance.SetupParamersGrid()
-            ParameterBuilderInstance.AcceptButton = CommandBuilderInstance.btnNext
+            ParameterBuilderInstance.AcceptButton = ParameterBuilderInstance.btnNext
             ParameterBuilderInstance.Show()
             ParameterBuilderInstance.BringToFront()
         Catch ex As Exception

@@ -47,7 +47,7 @@ Partial Public Class CommandBuilderForm
 					For Each row In schema.Rows
 						' Only rows whose ROUTINE_TYPE is PROCEDURE are listed, so functions are
 						' left out, and names starting with sp_ or dt_ are skipped.
-						If row("ROUTINE_TYPE").ToString = "PROCEDURE" AndAlso row("ROUTINE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso row("ROUTINE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+						If row("ROUTINE_TYPE").ToString = "PROCEDURE" AndAlso Not row("ROUTINE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not row("ROUTINE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
 							node = New TreeNode
 							node.Text = row("ROUTINE_NAME").ToString
 							node.ImageIndex = 1
@@ -115,7 +115,9 @@ Partial Public Class CommandBuilderForm
 					tvwSP.BeginUpdate()
 					Dim row As DataRow
 					For Each row In schema.Rows
-						If row("PROCEDURE_NAME").ToString.Substring(1, 3) <> "sq_" AndAlso row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+						' Access lists its hidden queries as ~sq_..., so "sq_" is looked for from the
+						' second character.
+						If Mid(row("PROCEDURE_NAME").ToString, 2, 3) <> "sq_" AndAlso Not row("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not row("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
 							node = New TreeNode
 							node.Text = row("PROCEDURE_NAME").ToString
 							node.ImageIndex = 1
@@ -150,7 +152,7 @@ Partial Public Class CommandBuilderForm
 					For Each row In schema.Rows
 						' Only rows whose PROCEDURE_TYPE reads as the text "3" are listed, and
 						' names starting with sp_ or dt_ are skipped.
-						If row("PROCEDURE_TYPE").ToString = "3" AndAlso row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+						If row("PROCEDURE_TYPE").ToString = "3" AndAlso Not row("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not row("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
 							node = New TreeNode
 							node.Text = row("PROCEDURE_NAME").ToString
 							node.ImageIndex = 1
@@ -233,7 +235,7 @@ Partial Public Class CommandBuilderForm
 			' A procedure name containing a space is bracketed in both ObjectName and CommandText;
 			' Get Orders becomes [Get Orders].
 			If tvwSP.SelectedNode.Text.IndexOf(" ") <> -1 Then
-				ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName = "[" & tvwSP.SelectedNode.Text & "]"
+				ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName = tvwSP.SelectedNode.Text
 				ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.CommandText = "[" & tvwSP.SelectedNode.Text & "]"
 			Else
 				ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName = tvwSP.SelectedNode.Text
@@ -305,7 +307,7 @@ Partial Public Class CommandBuilderForm
 			End If
 			ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.CommandType = EnumerationManager.CommandType.StoredProcedure
 			If tvwSearchSP.SelectedNode.Text.IndexOf(" ") <> -1 Then
-				ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.ObjectName = "[" & tvwSearchSP.SelectedNode.Text & "]"
+				ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.ObjectName = tvwSearchSP.SelectedNode.Text
 				ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.CommandText = "[" & tvwSearchSP.SelectedNode.Text & "]"
 			Else
 				ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.ObjectName = tvwSearchSP.SelectedNode.Text
@@ -369,7 +371,7 @@ Partial Public Class CommandBuilderForm
 			End If
 			ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.CommandType = EnumerationManager.CommandType.StoredProcedure
 			If tvwInsertSP.SelectedNode.Text.IndexOf(" ") <> -1 Then
-				ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.ObjectName = "[" & tvwInsertSP.SelectedNode.Text & "]"
+				ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.ObjectName = tvwInsertSP.SelectedNode.Text
 				ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.CommandText = "[" & tvwInsertSP.SelectedNode.Text & "]"
 			Else
 				ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.ObjectName = tvwInsertSP.SelectedNode.Text

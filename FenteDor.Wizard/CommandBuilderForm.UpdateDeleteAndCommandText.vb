@@ -35,7 +35,7 @@ Partial Public Class CommandBuilderForm
             ' The key check looks at every column, ticked or not, so an unticked key column is
             ' enough to pass.
             For Each node As TreeNode In tvwUpdateColumns.Nodes
-                If node.Checked Then
+                If node.Checked AndAlso Not CType(node.Tag, ColumnManager).IsPrimaryKey AndAlso Not CType(node.Tag, ColumnManager).DataType.Contains("Byte[]") Then
                     checked = True
                 End If
                 Dim columnInfo As ColumnManager = node.Tag
@@ -43,7 +43,7 @@ Partial Public Class CommandBuilderForm
                     primaryKeyExist = True
                 End If
             Next
-            ' At least one column must be ticked, and a ticked key column alone satisfies this.
+            ' At least one ticked non-key, non-Byte[] column is needed to fill the SET list.
             If Not checked Then
                 Return False
             End If
@@ -64,7 +64,7 @@ Partial Public Class CommandBuilderForm
             Else
                 Program.ConnectionBuilderInstance.DataSource.DLClass.UpdateCommand.CommandType = EnumerationManager.CommandType.SQL
                 Program.ConnectionBuilderInstance.DataSource.DLClass.UpdateCommand.CommandText = rtfUpdateSQL.Text
-                Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName = String.Empty
+                Program.ConnectionBuilderInstance.DataSource.DLClass.UpdateCommand.ObjectName = String.Empty
             End If
         End If
         ' This runs after the command text is built, so a table name with a space gets bracketed
@@ -133,7 +133,7 @@ Partial Public Class CommandBuilderForm
             Else
                 Program.ConnectionBuilderInstance.DataSource.DLClass.DeleteCommand.CommandType = EnumerationManager.CommandType.SQL
                 Program.ConnectionBuilderInstance.DataSource.DLClass.DeleteCommand.CommandText = rtfDeleteSQL.Text
-                Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName = String.Empty
+                Program.ConnectionBuilderInstance.DataSource.DLClass.DeleteCommand.ObjectName = String.Empty
             End If
         End If
 
@@ -153,7 +153,6 @@ Partial Public Class CommandBuilderForm
         Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ColumList.Clear()
 
         Dim objectName As String = Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName
-        Dim totalCount As Integer = 0
         Dim selectSQLstmt As New System.Text.StringBuilder("Select ")
         Dim wherePart As New System.Text.StringBuilder(" Where ")
         ' A name with a space is bracketed, for example "My Table" becomes "[My Table]".
@@ -171,9 +170,12 @@ Partial Public Class CommandBuilderForm
                 End If
             End If
 
-            totalCount += 1
             'Create the where section using the key
             If columnInfo.IsPrimaryKey Then
+                ' " AND " goes before every key after the first one.
+                If wherePart.Length > " Where ".Length Then
+                    wherePart.Append(" AND ")
+                End If
                 ' Markers depend on the provider. OLEDB and the default use @Name, and Oracle uses
                 ' :pName. ODBC uses a positional ?, so its values bind by order, not by name.
                 Select Case Program.ConnectionBuilderInstance.DataSource.DLClass.Connection.Provider
@@ -187,14 +189,9 @@ Partial Public Class CommandBuilderForm
                         wherePart.Append(columnInfo.ColumnName + " = @" + columnInfo.ColumnName)
                 End Select
 
-                ' " AND " follows a key only when that key is neither the first nor the last node
-                ' in the tree. Every node is counted, ticked or not.
-                If totalCount > 1 And totalCount < tvwColumns.Nodes.Count Then
-                    wherePart.Append(" AND ")
-                End If
                 ' An unticked key column still joins the list, because the Where clause binds a
                 ' value for it.
-                If Not columnInfo.IsSelected Then
+                If Not Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ColumList.Contains(columnInfo) Then
                     Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ColumList.Add(columnInfo)
                 End If
             End If

@@ -130,8 +130,9 @@ Public Class DataEntryFormBuilderForm
                 grdDataEntryFormBuilder.Rows(e.RowIndex).Cells(3).Value = grdDataEntryFormBuilder.Rows(e.RowIndex).Cells(0).Value & "ComboBox"
                 Dim mydoc As New Xml.XmlDocument
                 mydoc.XmlResolver = Nothing
-                ' If the file is missing or malformed, or has no LPClass/@ClassName, LookupClass
-                ' keeps its previous value and no error is shown.
+                ' LookupClass is cleared first, so if the file is missing or malformed, or has no
+                ' LPClass/@ClassName, it stays empty. Load errors are shown to the user.
+                grdDataEntryFormBuilder.Rows(e.RowIndex).Cells(6).Value = ""
                 Try
                     Dim filepath As String = UtilityManager.GetProjectDirectory(ProjectName) & "\Lookup\" & grdDataEntryFormBuilder.Rows(e.RowIndex).Cells(5).Value & ".xml"
                     mydoc.Load(filepath)
@@ -140,7 +141,7 @@ Public Class DataEntryFormBuilderForm
                         grdDataEntryFormBuilder.Rows(e.RowIndex).Cells(6).Value = node.Value
                     End If
                 Catch ex As Exception
-                    'do nothing
+                    UtilityManager.DisplayException(ex, Me)
                 End Try
             End If
         End If

@@ -503,7 +503,7 @@ Public Class ConnectionManager
     OledbConnectionString = "Provider=SQLOLEDB.1;" & SQLString.ConnectionString
     ' SqlConnectionStringBuilder writes an integrated login as "Integrated Security=True", while
     ' SQLOLEDB expects the value SSPI for that key.
-    OledbConnectionString = OledbConnectionString.Replace("True", "SSPI")
+    OledbConnectionString = OledbConnectionString.Replace("Integrated Security=True", "Integrated Security=SSPI")
     ' The builder's keyword AttachDbFilename is renamed to Initial File Name, the SQLOLEDB
     ' keyword for an attached database file.
     OledbConnectionString = OledbConnectionString.Replace("AttachDbFilename", "Initial File Name")

@@ -47,8 +47,8 @@ Public Class FinishForm
             FileName = UtilityManager.GetProjectDirectory(ProjectName) & _
                         "\DataEntry\" & Program.ConnectionBuilderInstance.DataSource.Name & ".xml"
 
-            ' The duplicate-file check runs only for a new data source. Finishing an edit of an
-            ' existing one overwrites its file without asking.
+            ' The duplicate-file check runs for a new data source, and for an edit of an existing
+            ' one only when its name is changed.
             If Program.ConnectionBuilderInstance.ExistingDataSource Is Nothing Then
                 ' A solution set earlier in the wizard is kept. A new one is created only when
                 ' none exists.
@@ -61,6 +61,10 @@ Public Class FinishForm
                     txtName.Focus()
                     Exit Sub
                 End If
+            ElseIf Not String.Equals(Program.ConnectionBuilderInstance.ExistingDataSource.Name, txtName.Text, StringComparison.OrdinalIgnoreCase) AndAlso File.Exists(FileName) Then
+                MessageBox.Show("Data source already exists")
+                txtName.Focus()
+                Exit Sub
             End If
 
             ' Every double-quote character is removed from both connection strings, and the

@@ -275,12 +275,12 @@ Public Class Lookup
                         nodText.Tag = column
                         tvwColumns.Nodes.Add(nodText)
                     Next
-                    tvwColumns.EndUpdate()
 
 
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If sqlConnection.State = ConnectionState.Open Then
                         sqlConnection.Close()
                     End If
@@ -296,7 +296,7 @@ Public Class Lookup
                     oracleConnection.Open()
                     tvwColumns.Nodes.Clear()
                     tvwColumns.BeginUpdate()
-                    Dim cmd As New System.Data.OracleClient.OracleCommand("Select * from " & TableName, oracleConnection)
+                    Dim cmd As New System.Data.OracleClient.OracleCommand("Select * from " & TableName.Replace("[", """").Replace("]", """"), oracleConnection)
                     Dim dr As System.Data.OracleClient.OracleDataReader
                     dr = cmd.ExecuteReader
                     Dim dt As DataTable
@@ -310,6 +310,8 @@ Public Class Lookup
                         col.ColumnName = row("ColumnName").ToString
                         col.OracleDataType = DirectCast(row("ProviderType"), System.Data.OracleClient.OracleType)
                         col.DataType = UtilityManager.GetNETTypeFromOracleType(col.OracleDataType.ToString)
+                        booPrimary = False
+                        booForeignKey = False
 
                         ' An exception from the key lookups is ignored here, so one column's
                         ' failure does not stop the rest of the list.
@@ -333,11 +335,11 @@ Public Class Lookup
                         nodText.Tag = col
                         tvwColumns.Nodes.Add(nodText)
                     Next
-                    tvwColumns.EndUpdate()
 
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If oracleConnection.State = ConnectionState.Open Then
                         oracleConnection.Close()
                     End If
@@ -371,6 +373,8 @@ Public Class Lookup
                         col.ColumnName = row("ColumnName").ToString
                         col.OdbcDataType = DirectCast(row("ProviderType"), System.Data.Odbc.OdbcType)
                         col.DataType = UtilityManager.GetNETTypeFromOdbcType(col.OdbcDataType.ToString)
+                        booPrimary = False
+                        booForeignKey = False
 
                         Try
                             booPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -392,11 +396,11 @@ Public Class Lookup
                         nodText.Tag = col
                         tvwColumns.Nodes.Add(nodText)
                     Next
-                    tvwColumns.EndUpdate()
 
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If odbcConnection.State = ConnectionState.Open Then
                         odbcConnection.Close()
                     End If
@@ -436,6 +440,8 @@ Public Class Lookup
                         col.ColumnSize = row("ColumnSize").ToString
                         col.OleDbDataType = DirectCast(row("ProviderType"), System.Data.OleDb.OleDbType)
                         col.DataType = UtilityManager.GetNETTypeFromOleDbType(col.OleDbDataType.ToString)
+                        booPrimary = False
+                        booForeignKey = False
 
                         Try
                             booPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)

@@ -178,7 +178,7 @@ Public Class LookupBuilderForm
                     For Each Row In tblProcedures.Rows
                         ' Only routines of type PROCEDURE are listed, and names with the sp_ or
                         ' dt_ prefix are skipped.
-                        If (Row("ROUTINE_TYPE").ToString = "PROCEDURE") AndAlso (Row("ROUTINE_NAME").ToString.Substring(0, 3) <> "sp_") AndAlso (Row("ROUTINE_NAME").ToString.Substring(0, 3) <> "dt_") Then
+                        If (Row("ROUTINE_TYPE").ToString = "PROCEDURE") AndAlso (Not Row("ROUTINE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal)) AndAlso (Not Row("ROUTINE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal)) Then
                             tblNode = New TreeNode
                             tblNode.Text = Row("ROUTINE_NAME").ToString
                             ' Index 1 is Procedures.bmp in ImageList1.
@@ -229,7 +229,9 @@ Public Class LookupBuilderForm
                     odbcConTables.Open()
                     tblProcedures = odbcConTables.GetSchema("Procedures")
                     For Each Row In tblProcedures.Rows
-                        If (Row("PROCEDURE_NAME").ToString.Substring(1, 3) <> "sq_") AndAlso (Row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_") AndAlso (Row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_") Then
+                        ' Access lists its hidden queries as ~sq_..., so "sq_" is looked for from the
+                        ' second character.
+                        If (Mid(Row("PROCEDURE_NAME").ToString, 2, 3) <> "sq_") AndAlso (Not Row("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal)) AndAlso (Not Row("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal)) Then
                             tblNode = New TreeNode
                             tblNode.Text = Row("PROCEDURE_NAME").ToString
                             tblNode.ImageIndex = 1
@@ -256,7 +258,7 @@ Public Class LookupBuilderForm
                     For Each Row In tblProcedures.Rows
                         ' PROCEDURE_TYPE is compared as the text "3". Names with the sp_ or dt_
                         ' prefix are skipped, as for SQL Server.
-                        If (Row("PROCEDURE_TYPE").ToString = "3") AndAlso (Row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_") AndAlso (Row("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_") Then
+                        If (Row("PROCEDURE_TYPE").ToString = "3") AndAlso (Not Row("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal)) AndAlso (Not Row("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal)) Then
                             tblNode = New TreeNode
                             tblNode.Text = Row("PROCEDURE_NAME").ToString
                             tblNode.ImageIndex = 1
@@ -346,10 +348,10 @@ Public Class LookupBuilderForm
                         ColumnTreeNode.Tag = objColumn
                         tvwColumns.Nodes.Add(ColumnTreeNode)
                     Next
-                    tvwColumns.EndUpdate()
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     'Clean up connection
                     If sqlConView.State = ConnectionState.Open Then
                         sqlConView.Close()
@@ -384,6 +386,8 @@ Public Class LookupBuilderForm
                         objColumn.OracleDataType = CType(row("ProviderType"), System.Data.OracleClient.OracleType)
                         objColumn.DataType = UtilityManager.GetNETTypeFromOracleType(objColumn.OracleDataType.ToString)
                         ' A failure in the key lookup is ignored, so the column is still listed.
+                        IsPrimaryKey = False
+                        IsForeignKey = False
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -402,10 +406,10 @@ Public Class LookupBuilderForm
                         ColumnTreeNode.Tag = objColumn
                         tvwColumns.Nodes.Add(ColumnTreeNode)
                     Next
-                    tvwColumns.EndUpdate()
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     'Clean up connection
                     If oraConView.State = ConnectionState.Open Then
                         oraConView.Close()
@@ -439,6 +443,8 @@ Public Class LookupBuilderForm
                         ' .NET type.
                         objColumn.OdbcDataType = CType(row("ProviderType"), System.Data.Odbc.OdbcType)
                         objColumn.DataType = UtilityManager.GetNETTypeFromOdbcType(objColumn.OdbcDataType.ToString)
+                        IsPrimaryKey = False
+                        IsForeignKey = False
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -457,10 +463,10 @@ Public Class LookupBuilderForm
                         ColumnTreeNode.Tag = objColumn
                         tvwColumns.Nodes.Add(ColumnTreeNode)
                     Next
-                    tvwColumns.EndUpdate()
                 Catch ex As Exception
                     UtilityManager.DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     'Clean up connection
                     If odbcConView.State = ConnectionState.Open Then
                         odbcConView.Close()
@@ -493,6 +499,8 @@ Public Class LookupBuilderForm
                         objColumn.ColumnSize = row("ColumnSize").ToString
                         objColumn.OleDbDataType = CType(row("ProviderType"), System.Data.OleDb.OleDbType)
                         objColumn.DataType = UtilityManager.GetNETTypeFromOleDbType(objColumn.OleDbDataType.ToString)
+                        IsPrimaryKey = False
+                        IsForeignKey = False
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -630,6 +638,8 @@ Public Class LookupBuilderForm
                         objColumn.OracleDataType = CType(row("ProviderType"), System.Data.OracleClient.OracleType)
                         objColumn.DataType = UtilityManager.GetNETTypeFromOracleType(objColumn.OracleDataType.ToString)
 
+                        IsPrimaryKey = False
+                        IsForeignKey = False
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -685,6 +695,8 @@ Public Class LookupBuilderForm
                         objColumn.OdbcDataType = CType(row("ProviderType"), System.Data.Odbc.OdbcType)
                         objColumn.DataType = UtilityManager.GetNETTypeFromOdbcType(objColumn.OdbcDataType.ToString)
 
+                        IsPrimaryKey = False
+                        IsForeignKey = False
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -743,6 +755,8 @@ Public Class LookupBuilderForm
                         objColumn.ColumnSize = row("ColumnSize").ToString
                         objColumn.OleDbDataType = CType(row("ProviderType"), System.Data.OleDb.OleDbType)
                         objColumn.DataType = UtilityManager.GetNETTypeFromOleDbType(objColumn.OleDbDataType.ToString)
+                        IsPrimaryKey = False
+                        IsForeignKey = False
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             IsForeignKey = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -801,8 +815,8 @@ Public Class LookupBuilderForm
             Dim TableName As String = tvwTables.SelectedNode.Text
             Dim i As Integer = 0
             Dim selectStringBuilder As New StringBuilder("Select ")
-            selectStringBuilder.Append(tvwDisplayColumns.SelectedNode.Text & ",")
-            selectStringBuilder.Append(tvwValueColumns.SelectedNode.Text & " From ")
+            selectStringBuilder.Append(If(tvwDisplayColumns.SelectedNode.Text.IndexOf(" ") <> -1, "[" + tvwDisplayColumns.SelectedNode.Text + "]", tvwDisplayColumns.SelectedNode.Text) & ",")
+            selectStringBuilder.Append(If(tvwValueColumns.SelectedNode.Text.IndexOf(" ") <> -1, "[" + tvwValueColumns.SelectedNode.Text + "]", tvwValueColumns.SelectedNode.Text) & " From ")
             If TableName.IndexOf(" ") <> -1 Then
                 TableName = "[" + TableName + "]"
             End If
@@ -920,6 +934,8 @@ Public Class LookupBuilderForm
                 ViewColumTables(tvwTables.SelectedNode.Text, tvwTables, tvwDisplayColumns)
                 ViewColumTables(tvwTables.SelectedNode.Text, tvwTables, tvwValueColumns)
             Else
+                tvwDisplayColumns.Nodes.Clear()
+                tvwValueColumns.Nodes.Clear()
                 GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwDisplayColumns)
                 GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwValueColumns)
             End If
@@ -998,6 +1014,9 @@ Public Class LookupBuilderForm
                     End If
                 Next
                 Program.ConnectionBuilderInstance.Lookup.LPClass.SelectCommand = Program.ConnectionBuilderInstance.ExistingLookupDataSource.LPClass.SelectCommand
+                If tvwTables.SelectedNode Is Nothing Then
+                    Exit Sub
+                End If
                 tvwDisplayColumns.Nodes.Clear()
                 tvwValueColumns.Nodes.Clear()
                 ViewColumTables(tvwTables.SelectedNode.Text, tvwTables, tvwDisplayColumns)
@@ -1032,6 +1051,9 @@ Public Class LookupBuilderForm
                     End If
                 Next
 
+                If tvwTables.SelectedNode Is Nothing Then
+                    Exit Sub
+                End If
                 ' GenerateSPColumns appends to the tree without clearing it, so both trees are
                 ' emptied first to avoid duplicate column nodes.
                 tvwDisplayColumns.Nodes.Clear()

@@ -156,7 +156,8 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                 grdUpdateParameters.Columns(7).Visible = False
                 grdUpdateParameters.Columns(8).Visible = False
             Else
-                grdUpdateParameters.DataSource = SearchParameterDataset.ParameterTable
+                GetSqlParameters(UpdateParameterDataset, Program.ConnectionBuilderInstance.DataSource.DLClass.UpdateCommand.CommandText)
+                grdUpdateParameters.DataSource = UpdateParameterDataset.ParameterTable
                 'Hide the direction and dataype and paramter name columns as we will get this from the sp directly
                 grdUpdateParameters.Columns(1).Visible = False
                 grdUpdateParameters.Columns(3).Visible = False
@@ -198,6 +199,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                 grdInsertParameters.Columns(7).Visible = False
                 grdInsertParameters.Columns(8).Visible = False
             Else
+                GetSqlParameters(InsertParameterDataset, Program.ConnectionBuilderInstance.DataSource.DLClass.InsertCommand.CommandText)
                 grdInsertParameters.DataSource = InsertParameterDataset.ParameterTable
                 grdInsertParameters.Columns(1).Visible = False
                 grdInsertParameters.Columns(3).Visible = False
@@ -235,6 +237,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                 grdDeleteParameters.Columns(7).Visible = False
                 grdDeleteParameters.Columns(8).Visible = False
             Else
+                GetSqlParameters(DeleteParameterDataset, Program.ConnectionBuilderInstance.DataSource.DLClass.DeleteCommand.CommandText)
                 grdDeleteParameters.DataSource = DeleteParameterDataset.ParameterTable
                 grdDeleteParameters.Columns(1).Visible = False
 
@@ -967,8 +970,6 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                 ' name.
                 If SPRow.Name.IndexOf(":p", 0) > -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 2)
-                ElseIf SPRow.Name.IndexOf("p", 0) > -1 Then
-                    Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 ElseIf SPRow.Name.IndexOf("@", 0) <> -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 Else
@@ -1026,8 +1027,6 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
 
                 If SPRow.Name.IndexOf(":p", 0) > -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 2)
-                ElseIf SPRow.Name.IndexOf("p", 0) > -1 Then
-                    Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 ElseIf SPRow.Name.IndexOf("@", 0) <> -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 Else
@@ -1083,8 +1082,6 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
 
                 If SPRow.Name.IndexOf(":p", 0) > -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 2)
-                ElseIf SPRow.Name.IndexOf("p", 0) > -1 Then
-                    Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 ElseIf SPRow.Name.IndexOf("@", 0) <> -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 Else
@@ -1146,8 +1143,6 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
 
                 If SPRow.Name.IndexOf(":p", 0) > -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 2)
-                ElseIf SPRow.Name.IndexOf("p", 0) > -1 Then
-                    Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 ElseIf SPRow.Name.IndexOf("@", 0) <> -1 Then
                     Param.SourceColumn = SPRow.Name.Remove(0, 1)
                 Else
@@ -1226,8 +1221,6 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
 
                         If SPRow.Name.IndexOf(":p", 0) > -1 Then
                             Param.SourceColumn = SPRow.Name.Remove(0, 2)
-                        ElseIf SPRow.Name.IndexOf("p", 0) > -1 Then
-                            Param.SourceColumn = SPRow.Name.Remove(0, 1)
                         ElseIf SPRow.Name.IndexOf("@", 0) <> -1 Then
                             Param.SourceColumn = SPRow.Name.Remove(0, 1)
                         Else
@@ -1281,8 +1274,6 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
 
                     If SPRow.Name.IndexOf(":p", 0) > -1 Then
                         Param.SourceColumn = SPRow.Name.Remove(0, 2)
-                    ElseIf SPRow.Name.IndexOf("p", 0) > -1 Then
-                        Param.SourceColumn = SPRow.Name.Remove(0, 1)
                     ElseIf SPRow.Name.IndexOf("@", 0) <> -1 Then
                         Param.SourceColumn = SPRow.Name.Remove(0, 1)
                     Else
@@ -1328,9 +1319,11 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
 
             Next
             ' The text is rebuilt from GetSearchCommandText each time rather than appended to the
-            ' current CommandText. When no row has an operator, this block is skipped and
-            ' CommandText keeps its earlier value.
+            ' current CommandText. When no row has an operator, the ElseIf below resets
+            ' CommandText to the text without criteria.
             Program.ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.CommandText = Program.CommandBuilderInstance.GetSearchCommandText() & CriteriaParameters.ToString
+        ElseIf Program.ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.CommandType = EnumerationManager.CommandType.Table Then
+            Program.ConnectionBuilderInstance.DataSource.DLClass.SearchCommand.CommandText = Program.CommandBuilderInstance.GetSearchCommandText()
         End If
     End Sub
 
@@ -1476,6 +1469,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, Row("ColumnName").ToString)
                         Catch
+                            IsPrimaryKey = False
                         End Try
 
                         If IsPrimaryKey Then
@@ -1541,6 +1535,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, Row("ColumnName").ToString)
                         Catch
+                            IsPrimaryKey = False
                         End Try
 
 
@@ -1604,6 +1599,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                         Try
                             IsPrimaryKey = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, Row("ColumnName").ToString)
                         Catch
+                            IsPrimaryKey = False
                         End Try
 
                         If IsPrimaryKey Then
@@ -1683,7 +1679,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
     End Sub
 
     'Fill the parameters collction from the text
-    'we will take all the words after @ till the next space. So let us hope the column has no
+    'we will take all the words after @ till the next space, comma or closing parenthesis. So let us hope the column has no
     'space in the name
     'This need to be changed for the providers if need be
     Private Sub GetSqlParameters(ByVal ParameterDataset As SPParameters, ByVal Sql As String)
@@ -1692,16 +1688,16 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
         Dim FirstIndex As Integer
         Dim EndIndex As Integer
         Dim TempString As String
-        ' Collects every "@" name in the SQL text, each running up to the next space or the end of
-        ' the text. For example, "where ID = @ID and Name = @Name" gives "@ID" and "@Name". Once
+        ' Collects every "@" name in the SQL text, each running up to the next space, comma,
+        ' closing parenthesis or the end of the text. For example, "where ID = @ID and Name = @Name" gives "@ID" and "@Name". Once
         ' no further "@" is found, the remaining iterations do nothing.
         For index = 0 To Sql.Length
             FirstIndex = Sql.IndexOf("@", LastIndex + 1)
             If FirstIndex <> -1 Then
                 LastIndex = FirstIndex
-                ' Only a space ends a name, so "@ID)" or "@ID," keeps the trailing character. A
+                ' A space, a comma or a closing parenthesis ends a name. A
                 ' name used twice in the text adds two rows.
-                EndIndex = Sql.IndexOf(" ", FirstIndex)
+                EndIndex = Sql.IndexOfAny(New Char() {" "c, ","c, ")"c}, FirstIndex)
                 If EndIndex <> -1 Then
                     TempString = Sql.Substring(FirstIndex, EndIndex - FirstIndex)
                 Else

@@ -87,7 +87,7 @@ Public NotInheritable Class Program
             ConnectionBuilderInstance.Show()
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -246,6 +246,7 @@ Public NotInheritable Class Program
             IO.Directory.CreateDirectory(DataEntryFolder)
             IO.Directory.CreateDirectory(LoginFolder)
             IO.Directory.CreateDirectory(LookupFolder)
+            Return True
 
         Catch ex As Exception
             ' Errors are shown to the user and not rethrown.

@@ -240,7 +240,7 @@ Public Class RolesBuilderForm
                     For Each drowColumns In tblColumns.Rows
                         ' Only routines of type PROCEDURE are listed. Names beginning with "sp_"
                         ' or "dt_" are left out.
-                        If drowColumns("ROUTINE_TYPE").ToString = "PROCEDURE" AndAlso drowColumns("ROUTINE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso drowColumns("ROUTINE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+                        If drowColumns("ROUTINE_TYPE").ToString = "PROCEDURE" AndAlso Not drowColumns("ROUTINE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not drowColumns("ROUTINE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
                             TreeNode = New TreeNode
                             TreeNode.Text = drowColumns("ROUTINE_NAME").ToString()
                             TreeNode.ImageIndex = 1
@@ -312,7 +312,9 @@ Public Class RolesBuilderForm
                     Dim drowColumns As DataRow
 
                     For Each drowColumns In tblColumns.Rows
-                        If drowColumns("PROCEDURE_NAME").ToString.Substring(1, 3) <> "sq_" AndAlso drowColumns("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso drowColumns("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+                        ' Access lists its hidden queries as ~sq_..., so "sq_" is looked for from the
+                        ' second character.
+                        If Mid(drowColumns("PROCEDURE_NAME").ToString, 2, 3) <> "sq_" AndAlso Not drowColumns("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not drowColumns("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
                             TreeNode = New TreeNode
                             TreeNode.Text = drowColumns("PROCEDURE_NAME").ToString
                             TreeNode.ImageIndex = 1
@@ -726,6 +728,7 @@ Public Class RolesBuilderForm
             End If
 
             tvwColumns.Visible = True
+            tvwColumns.Nodes.Clear()
             GetProcedureParameters(StoredProcedure, ParameterDataset)
             tvwColumns.EndUpdate()
 
@@ -810,6 +813,14 @@ Public Class RolesBuilderForm
 
                     'Create the SQL command 
                     Dim SqlCommand As New SqlClient.SqlCommand(strTableName, SqlConnection)
+
+                    For Each Param As ParameterManager In ConnectionBuilderInstance.Login.DLClass.RoleCommand.ParameterList
+
+                        ' Append the parameter
+                        SqlCommand.Parameters.Add(GetDBParameter(Param))
+
+                    Next Param
+
                     SqlCommand.CommandType = Data.CommandType.StoredProcedure
 
                     ' Execute the command and output results
@@ -1207,6 +1218,8 @@ Public Class RolesBuilderForm
             ' The role command is rebuilt only when all three selections are present.
             If Validateform() Then
                 GetRolesSelectCommand()
+            ElseIf Me.tvwTables.SelectedNode IsNot Nothing Then
+                Exit Sub
             End If
             If LookupFinishInstance Is Nothing Then
                 LookupFinishInstance = New LookupFinishForm
@@ -1435,7 +1448,7 @@ Public Class RolesBuilderForm
                         ' MSDASQL takes the XML route used for ODBC, a string containing JET uses
                         ' the Access reader, and anything else is read from the OLE DB schema.
                         If ConnectionBuilderInstance.Connection.OledbConnectionString.ToUpper.IndexOf("MSDASQL") > -1 Then
-                            Dim ParameterxmlFile As String = SchemaManager.GetODBCProcedureParameters(ConnectionBuilderInstance.Connection.OledbConnectionString, ConnectionBuilderInstance.Login.DLClass.RoleCommand.ObjectName)
+                            Dim ParameterxmlFile As String = SchemaManager.GetODBCProcedureParameters(ConnectionBuilderInstance.Connection.OledbConnectionString, StoredProcedure)
                             GetODBCParameter(ParameterxmlFile, ParameterDataset)
 
                         ElseIf ConnectionBuilderInstance.Connection.OledbConnectionString.ToUpper.IndexOf("JET") > -1 Then
@@ -1478,7 +1491,7 @@ Public Class RolesBuilderForm
                                         ' OleDbType member name, so ViewSPParameters can later
                                         ' parse it back with Enum.Parse.
                                         drowNewRow.DataType = [Enum].GetName(GetType(Data.OleDb.OleDbType), SchemaManager.GetDataType([Long].Parse(drowProcedureColumns("DATA_TYPE").ToString)))
-                                        drowNewRow.NetDataType = UtilityManager.GetNETTypeFromOdbcType(drowNewRow.DataType)
+                                        drowNewRow.NetDataType = UtilityManager.GetNETTypeFromOleDbType(drowNewRow.DataType)
                                         Select Case drowProcedureColumns("PARAMETER_TYPE").ToString
 
                                             Case "1"
@@ -1678,6 +1691,14 @@ Public Class RolesBuilderForm
                     ' LoadStoredProcedures, so the list is loaded again on the next line.
                     optSelectSP.Checked = True
                     LoadStoredProcedures()
+
+                    For Each objTreeNode As TreeNode In tvwTables.Nodes
+
+                        If String.Compare(objTreeNode.Text, ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.RoleCommand.CommandText) = 0 Then
+                            tvwTables.SelectedNode = objTreeNode
+                            Exit For
+                        End If
+                    Next objTreeNode
                     tvwRoleNameColumns.Nodes.Clear()
                     tvwUserIdColumns.Nodes.Clear()
                     GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwUserIdColumns)

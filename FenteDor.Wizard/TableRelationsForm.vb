@@ -54,11 +54,13 @@ Public Class TableRelationsForm
                 Try
                     UtilityManager.SaveLookups(Program.LookupListInstance.LookupsCol, ProjectName)
                 Catch ex As Exception
+                    UtilityManager.DisplayException(ex, Me)
                 End Try
                 Try
                     Cursor = Cursors.WaitCursor
                     UtilityManager.CreateDataEntryDataSourceFromTables(TableList, TableRelationDataSet, ProjectName)
                 Catch ex As Exception
+                    UtilityManager.DisplayException(ex, Me)
                 Finally
                     ' Closed whether or not generation succeeded.
                     Program.ConnectionBuilderInstance.Close()
@@ -70,6 +72,7 @@ Public Class TableRelationsForm
                 Cursor = Cursors.WaitCursor
                 UtilityManager.CreateDataEntryDataSourceFromTables(TableList, TableRelationDataSet, ProjectName)
             Catch ex As Exception
+                UtilityManager.DisplayException(ex, Me)
             Finally
                 Program.ConnectionBuilderInstance.Close()
                 Cursor = Cursors.Default

@@ -121,14 +121,16 @@ Public Class TableXSDRelationsForm
             CreateRelations()
             ConnectionBuilderInstance.Close()
         Catch ex As Exception
+            DisplayException(ex, Me)
         End Try
     End Sub
     Private Sub CreateAccessTables()
         For Each _Table As TableClass In Tables
             Dim sb As New System.Text.StringBuilder
+            Dim pk As New List(Of String)
             For Each _Column As ColumnClass In _Table.Columns
 
-                sb.Append(_Column.ColumnName & " ")
+                sb.Append("[" & _Column.ColumnName & "] ")
                 ' AutoNumber columns take the Counter type instead of their declared type.
                 If _Column.IsAutoNumber Then
                     sb.Append("Counter ")
@@ -142,18 +144,23 @@ Public Class TableXSDRelationsForm
                 sb.Append(" ")
                 ' The primary key branch writes no NOT NULL.
                 If _Column.IsPrimaryKey Then
-                    sb.Append("CONSTRAINT PrimaryKey PRIMARY KEY, ")
+                    pk.Add("[" & _Column.ColumnName & "]")
+                    sb.Append(", ")
                 ElseIf _Column.Nullable = False Then
                     sb.Append("NOT NULL, ")
                 Else
                     sb.Append(", ")
                 End If
             Next
+            If pk.Count > 0 Then
+                sb.Append("CONSTRAINT PrimaryKey PRIMARY KEY (" & String.Join(", ", pk.ToArray()) & "), ")
+            End If
             Dim SQL As String = sb.ToString
-            ' Each column ends in ", ", so after TrimEnd the last character is the final comma,
-            ' and this removes it. For example, "ID Counter CONSTRAINT PrimaryKey PRIMARY KEY, "
-            ' becomes "ID Counter CONSTRAINT PrimaryKey PRIMARY KEY ". A table needs at least one
-            ' column; with none, Remove gets -1 and throws.
+            ' Each column and the key constraint end in ", ", so after TrimEnd the last character
+            ' is the final comma, and this removes it. For example, "[ID] Counter , CONSTRAINT
+            ' PrimaryKey PRIMARY KEY ([ID]), " becomes "[ID] Counter , CONSTRAINT PrimaryKey
+            ' PRIMARY KEY ([ID]) ". A table needs at least one column; with none, Remove gets -1
+            ' and throws.
             SQL = SQL.Remove(sb.ToString.TrimEnd.Length - 1, 1)
             SQL = "CREATE Table [" & _Table.TableName & "] (" & SQL & ")"
             Dim cn As New OleDbConnection(ConnectionBuilderInstance.Connection.ConnectionString)
@@ -173,7 +180,7 @@ Public Class TableXSDRelationsForm
             Dim sb As New System.Text.StringBuilder
             For Each _Column As ColumnClass In _Table.Columns
 
-                sb.Append(_Column.ColumnName & " ")
+                sb.Append("[" & _Column.ColumnName & "] ")
                 ' Any type containing "char" gets a size, covering char, varchar, nchar and
                 ' nvarchar.
                 If _Column.DataType.Contains("char") Then
@@ -214,11 +221,11 @@ Public Class TableXSDRelationsForm
             ' Rows missing any of the four values are skipped, including the grid's blank new-row
             ' line.
             If Not _grrow.Cells(0).Value Is Nothing AndAlso Not _grrow.Cells(1).Value Is Nothing AndAlso Not _grrow.Cells(2).Value Is Nothing AndAlso Not _grrow.Cells(3).Value Is Nothing Then
-                Dim sql As String = "ALTER TABLE " & _grrow.Cells(1).Value
+                Dim sql As String = "ALTER TABLE [" & _grrow.Cells(1).Value & "]"
                 ' Cell 1 holds the child table, cell 3 the child column, cell 0 the parent table
                 ' and cell 2 the parent column. The column cells hold "Table.Column", which
                 ' GetColumnName cuts down to the column name.
-                sql = sql & " ADD FOREIGN KEY (" & GetColumnName(_grrow.Cells(3).Value) & ") REFERENCES " & _grrow.Cells(0).Value & "(" & GetColumnName(_grrow.Cells(2).Value) & ")"
+                sql = sql & " ADD FOREIGN KEY ([" & GetColumnName(_grrow.Cells(3).Value) & "]) REFERENCES [" & _grrow.Cells(0).Value & "]([" & GetColumnName(_grrow.Cells(2).Value) & "])"
                 If ConnectionBuilderInstance.Connection.Provider = EnumerationManager.ProviderType.SQLServer Then
                     Try
                         Dim cn As New SqlConnection(ConnectionBuilderInstance.Connection.ConnectionString)

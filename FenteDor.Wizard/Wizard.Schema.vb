@@ -297,7 +297,7 @@ Friend Class SchemaManager
                 'DBDATE
                 '/********************************************************/
             Case System.Data.OleDb.OleDbType.DBDate
-                Return System.Data.OleDb.OleDbType.DBTime
+                Return System.Data.OleDb.OleDbType.DBDate
                 '/********************************************************/
                 'DBTIME
                 '/********************************************************/
@@ -478,8 +478,8 @@ Friend Class SchemaManager
             Buffer = strm.GetBuffer()
             stream = System.Text.Encoding.UTF8.GetDecoder
             ReDim chars(Buffer.Length)
-            len = stream.GetChars(Buffer, 2, Buffer.Length - 2, chars, 0)
-            procXML = New String(chars)
+            len = stream.GetChars(Buffer, 3, CInt(strm.Length) - 3, chars, 0)
+            procXML = New String(chars, 0, len)
 
             writer.Close()
             strm.Close()
@@ -499,7 +499,7 @@ Friend Class SchemaManager
             End If
 
             If Not oleCon Is Nothing Then
-                oleCon.Close()
+                If oleCon.State <> ADODB.ObjectStateEnum.adStateClosed Then oleCon.Close()
                 oleCon = Nothing
             End If
 
@@ -577,7 +577,7 @@ Friend Class SchemaManager
                 Dim paramName As String = queryParameter.Name
                 writer.WriteElementString("Name", paramName)
 
-                Dim paramType As System.Data.OleDb.OleDbType = GetDataType(queryParameter.Type)
+                Dim paramType As System.Data.OleDb.OleDbType = GetDaoDataType(queryParameter.Type)
                 Dim paramDbType As String = paramType.ToString("G")
                 writer.WriteElementString("ParameterDBType", paramDbType)
 
@@ -611,8 +611,8 @@ Friend Class SchemaManager
             Buffer = strm.GetBuffer()
             stream = System.Text.Encoding.UTF8.GetDecoder
             ReDim chars(Buffer.Length)
-            len = stream.GetChars(Buffer, 2, Buffer.Length - 2, chars, 0)
-            procXML = New String(chars)
+            len = stream.GetChars(Buffer, 3, CInt(strm.Length) - 3, chars, 0)
+            procXML = New String(chars, 0, len)
 
             writer.Close()
             strm.Close()
@@ -652,5 +652,52 @@ Friend Class SchemaManager
                 strm = Nothing
             End If
         End Try
+    End Function
+
+    Private Shared Function GetDaoDataType(ByVal daoType As Integer) As System.Data.OleDb.OleDbType
+        Select Case daoType
+            Case DAO.DataTypeEnum.dbBoolean
+                Return System.Data.OleDb.OleDbType.Boolean
+            Case DAO.DataTypeEnum.dbByte
+                Return System.Data.OleDb.OleDbType.UnsignedTinyInt
+            Case DAO.DataTypeEnum.dbInteger
+                Return System.Data.OleDb.OleDbType.SmallInt
+            Case DAO.DataTypeEnum.dbLong
+                Return System.Data.OleDb.OleDbType.Integer
+            Case DAO.DataTypeEnum.dbBigInt
+                Return System.Data.OleDb.OleDbType.BigInt
+            Case DAO.DataTypeEnum.dbCurrency
+                Return System.Data.OleDb.OleDbType.Currency
+            Case DAO.DataTypeEnum.dbSingle
+                Return System.Data.OleDb.OleDbType.Single
+            Case DAO.DataTypeEnum.dbDouble, DAO.DataTypeEnum.dbFloat
+                Return System.Data.OleDb.OleDbType.Double
+            Case DAO.DataTypeEnum.dbDecimal
+                Return System.Data.OleDb.OleDbType.Decimal
+            Case DAO.DataTypeEnum.dbNumeric
+                Return System.Data.OleDb.OleDbType.Numeric
+            Case DAO.DataTypeEnum.dbDate
+                Return System.Data.OleDb.OleDbType.DBDate
+            Case DAO.DataTypeEnum.dbTime
+                Return System.Data.OleDb.OleDbType.DBTime
+            Case DAO.DataTypeEnum.dbTimeStamp
+                Return System.Data.OleDb.OleDbType.DBTimeStamp
+            Case DAO.DataTypeEnum.dbText
+                Return System.Data.OleDb.OleDbType.VarWChar
+            Case DAO.DataTypeEnum.dbChar
+                Return System.Data.OleDb.OleDbType.WChar
+            Case DAO.DataTypeEnum.dbMemo
+                Return System.Data.OleDb.OleDbType.LongVarWChar
+            Case DAO.DataTypeEnum.dbBinary
+                Return System.Data.OleDb.OleDbType.Binary
+            Case DAO.DataTypeEnum.dbVarBinary
+                Return System.Data.OleDb.OleDbType.VarBinary
+            Case DAO.DataTypeEnum.dbLongBinary
+                Return System.Data.OleDb.OleDbType.LongVarBinary
+            Case DAO.DataTypeEnum.dbGUID
+                Return System.Data.OleDb.OleDbType.Guid
+            Case Else
+                Return System.Data.OleDb.OleDbType.VarChar
+        End Select
     End Function
 End Class

@@ -14,8 +14,13 @@ Public Enum ParameterDirectionEnum
     adParamReturnValue = 4
 End Enum
 
+Public Enum ObjectStateEnum
+    adStateClosed = 0
+End Enum
+
 Public Class Connection
     Public ConnectionString As String
+    Public ReadOnly State As ObjectStateEnum = ObjectStateEnum.adStateClosed
 
     Public Sub Open(ByVal connectionString As String)
         Throw New NotSupportedException("ADO (ADODB) is not available here: it is a Windows COM component.")

@@ -556,7 +556,9 @@ Imports System.Runtime.CompilerServices
         ' SafeDataReader turns database nulls into defaults. For example, an order with no
         ' ShippedDate loads as DateTime.MinValue, and a null ShipRegion loads as an empty string.
         Using dr As New SafeDataReader(DLOrders.GetSelectOneReader(criteria.OrderID))
-            dr.Read()
+            If Not dr.Read() Then
+                Throw New ArgumentException("Order not found")
+            End If
             With dr
                 ' Column names must match the result set of DLOrders.GetSelectOneReader. Fields
                 ' are set directly, so loading does not mark the object dirty and does not run

@@ -500,7 +500,10 @@ Public Class BLProducts
     Using dr As New SafeDataReader(DLProducts.GetSelectOneReader(criteria.ProductID))
       ' Fields are filled from the row directly rather than through setters, so loading neither
       ' marks changes nor checks write permission.
-      dr.Read()
+      If Not dr.Read() Then
+        Throw New System.Data.DataException( _
+          "Product not found: " & criteria.ProductID.ToString())
+      End If
 
       With dr
         mProductID = .GetInt32("ProductID")

@@ -109,7 +109,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.CustomerIDTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "CustomerID", True))
         Me.CustomerIDTextBox.Location = New System.Drawing.Point(129, 38)
-        Me.CustomerIDTextBox.Name = "CustomerIDLabel"
+        Me.CustomerIDTextBox.Name = "CustomerIDTextBox"
         Me.CustomerIDTextBox.Size = New System.Drawing.Size(240, 20)
         Me.CustomerIDTextBox.TabIndex = 2
         Me.CustomerIDTextBox.MaxLength = 5
@@ -127,7 +127,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.CompanyNameTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "CompanyName", True))
         Me.CompanyNameTextBox.Location = New System.Drawing.Point(129, 66)
-        Me.CompanyNameTextBox.Name = "CompanyNameLabel"
+        Me.CompanyNameTextBox.Name = "CompanyNameTextBox"
         Me.CompanyNameTextBox.Size = New System.Drawing.Size(240, 20)
         Me.CompanyNameTextBox.TabIndex = 3
         Me.CompanyNameTextBox.MaxLength = 40
@@ -145,7 +145,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.ContactNameTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "ContactName", True))
         Me.ContactNameTextBox.Location = New System.Drawing.Point(129, 94)
-        Me.ContactNameTextBox.Name = "ContactNameLabel"
+        Me.ContactNameTextBox.Name = "ContactNameTextBox"
         Me.ContactNameTextBox.Size = New System.Drawing.Size(240, 20)
         Me.ContactNameTextBox.TabIndex = 4
         Me.ContactNameTextBox.MaxLength = 30
@@ -163,7 +163,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.ContactTitleTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "ContactTitle", True))
         Me.ContactTitleTextBox.Location = New System.Drawing.Point(129, 122)
-        Me.ContactTitleTextBox.Name = "ContactTitleLabel"
+        Me.ContactTitleTextBox.Name = "ContactTitleTextBox"
         Me.ContactTitleTextBox.Size = New System.Drawing.Size(240, 20)
         Me.ContactTitleTextBox.TabIndex = 5
         Me.ContactTitleTextBox.MaxLength = 30
@@ -181,7 +181,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.AddressTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "Address", True))
         Me.AddressTextBox.Location = New System.Drawing.Point(129, 150)
-        Me.AddressTextBox.Name = "AddressLabel"
+        Me.AddressTextBox.Name = "AddressTextBox"
         Me.AddressTextBox.Size = New System.Drawing.Size(240, 20)
         Me.AddressTextBox.TabIndex = 6
         Me.AddressTextBox.MaxLength = 60
@@ -199,7 +199,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.CityTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "City", True))
         Me.CityTextBox.Location = New System.Drawing.Point(129, 178)
-        Me.CityTextBox.Name = "CityLabel"
+        Me.CityTextBox.Name = "CityTextBox"
         Me.CityTextBox.Size = New System.Drawing.Size(240, 20)
         Me.CityTextBox.TabIndex = 7
         Me.CityTextBox.MaxLength = 15
@@ -217,7 +217,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.RegionTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "Region", True))
         Me.RegionTextBox.Location = New System.Drawing.Point(129, 206)
-        Me.RegionTextBox.Name = "RegionLabel"
+        Me.RegionTextBox.Name = "RegionTextBox"
         Me.RegionTextBox.Size = New System.Drawing.Size(240, 20)
         Me.RegionTextBox.TabIndex = 8
         Me.RegionTextBox.MaxLength = 15
@@ -235,7 +235,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.PostalCodeTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "PostalCode", True))
         Me.PostalCodeTextBox.Location = New System.Drawing.Point(129, 234)
-        Me.PostalCodeTextBox.Name = "PostalCodeLabel"
+        Me.PostalCodeTextBox.Name = "PostalCodeTextBox"
         Me.PostalCodeTextBox.Size = New System.Drawing.Size(240, 20)
         Me.PostalCodeTextBox.TabIndex = 9
         Me.PostalCodeTextBox.MaxLength = 10
@@ -253,7 +253,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.CountryTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "Country", True))
         Me.CountryTextBox.Location = New System.Drawing.Point(129, 262)
-        Me.CountryTextBox.Name = "CountryLabel"
+        Me.CountryTextBox.Name = "CountryTextBox"
         Me.CountryTextBox.Size = New System.Drawing.Size(240, 20)
         Me.CountryTextBox.TabIndex = 10
         Me.CountryTextBox.MaxLength = 15
@@ -271,7 +271,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.PhoneTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "Phone", True))
         Me.PhoneTextBox.Location = New System.Drawing.Point(129, 290)
-        Me.PhoneTextBox.Name = "PhoneLabel"
+        Me.PhoneTextBox.Name = "PhoneTextBox"
         Me.PhoneTextBox.Size = New System.Drawing.Size(240, 20)
         Me.PhoneTextBox.TabIndex = 11
         Me.PhoneTextBox.MaxLength = 24
@@ -289,7 +289,7 @@ Partial Class CustomersDataEntryForm
         '
         Me.FaxTextBox.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BLCustomersBindingSource, "Fax", True))
         Me.FaxTextBox.Location = New System.Drawing.Point(129, 318)
-        Me.FaxTextBox.Name = "FaxLabel"
+        Me.FaxTextBox.Name = "FaxTextBox"
         Me.FaxTextBox.Size = New System.Drawing.Size(240, 20)
         Me.FaxTextBox.TabIndex = 12
         Me.FaxTextBox.MaxLength = 24

@@ -185,7 +185,6 @@ Partial Class MainForm
         Me.MainMenu.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
-        Me.MainMenu.SuspendLayout()
 
     End Sub
     Friend WithEvents MainMenu As System.Windows.Forms.MenuStrip

@@ -73,7 +73,7 @@ Public Class CommonService
             Case 5L
                 dataType = DbType.Double
             Case 3L
-                dataType = DbType.Int16
+                dataType = DbType.Int32
             Case 201L
                 dataType = DbType.String
             Case 131L
@@ -85,15 +85,15 @@ Public Class CommonService
             Case 16L
                 dataType = DbType.SByte
             Case 21L
-                dataType = DbType.UInt32
+                dataType = DbType.UInt64
             Case 14L
                 dataType = DbType.Decimal
             Case 19L
-                dataType = DbType.UInt16
+                dataType = DbType.UInt32
             Case 18L
                 dataType = DbType.UInt16
             Case 17L
-                dataType = DbType.UInt16
+                dataType = DbType.Byte
             Case 200L
                 dataType = DbType.String
             Case 139L

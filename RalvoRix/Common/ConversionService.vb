@@ -77,7 +77,7 @@ Public Class ConversionService
             For i = 0 To stringArray.Length - 1
                 text.Append(stringArray(i))
             Next i
-            Dim rtnByteArray() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(text.ToString)
+            Dim rtnByteArray() As Byte = System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes(text.ToString)
             Return rtnByteArray
 
         Catch ex As System.Exception

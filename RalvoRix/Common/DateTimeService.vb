@@ -110,7 +110,10 @@ Public Class DateTimeService
     ' Shared Function
     '*******************************************************************************************
     Shared Function YearsBetweenDates(ByVal beginDate As Date, ByVal endDate As Date) As Integer
-        Return Math.Abs(endDate.Year - beginDate.Year)
+        If endDate < beginDate Then Return YearsBetweenDates(endDate, beginDate)
+        Dim years As Integer = endDate.Year - beginDate.Year
+        If beginDate.AddYears(years) > endDate Then years -= 1
+        Return years
     End Function
 
 

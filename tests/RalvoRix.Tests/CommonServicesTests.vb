@@ -72,7 +72,7 @@ Public Class CommonServicesTests
             Assert.Equal(seconds, DateTimeService.DiffSeconds(start, start.AddSeconds(seconds), Errors))
         Next
         Assert.Equal(29, DateTimeService.DaysInMonth(2024, 2))
-        Assert.Equal(3, DateTimeService.YearsBetweenDates(start, New Date(2027, 1, 1)))
+        Assert.Equal(2, DateTimeService.YearsBetweenDates(start, New Date(2027, 1, 1)))
     End Sub
 
     <Fact>

@@ -25,28 +25,29 @@ Namespace Common
         ''' </summary>
         Public Shared Sub LogEvent(ByVal logName As String, ByVal message As String, ByVal className As String, ByVal methodName As String, ByVal eventType As System.Diagnostics.EventLogEntryType, ByVal exceptions As ExceptionCollection)
             Try
-                Dim log As New System.Diagnostics.EventLog(logName)
+                Using log As New System.Diagnostics.EventLog(logName)
 
-				Dim xmlLog As New StringBuilder("<FullEntry>")
-				xmlLog.Append("<MachineName>" & System.Environment.MachineName & "</MachineName>")
-				xmlLog.Append("<UserName>" & System.Environment.UserName & "</UserName>")
-				xmlLog.Append("<ClassName>" & className & "</ClassName>")
-				xmlLog.Append("<MethodName>" & methodName & "</MethodName>")
-				' CType of an enum to String gives its number, so Error is written as 1, Warning
-				' as 2 and Information as 4.
-				xmlLog.Append("<EventType>" & CType(eventType, String) & "</EventType>")
-				xmlLog.Append("<Message>" & message & "</Message>")
-				xmlLog.Append("</FullEntry>")
+					Dim xmlLog As New StringBuilder("<FullEntry>")
+					xmlLog.Append("<MachineName>" & System.Environment.MachineName & "</MachineName>")
+					xmlLog.Append("<UserName>" & System.Environment.UserName & "</UserName>")
+					xmlLog.Append("<ClassName>" & className & "</ClassName>")
+					xmlLog.Append("<MethodName>" & methodName & "</MethodName>")
+					' CType of an enum to String gives its number, so Error is written as 1, Warning
+					' as 2 and Information as 4.
+					xmlLog.Append("<EventType>" & CType(eventType, String) & "</EventType>")
+					xmlLog.Append("<Message>" & message & "</Message>")
+					xmlLog.Append("</FullEntry>")
 
-				' The source must be registered before WriteEntry. The source and the log share
-				' one name, so the first call also creates a log of that name; registering needs
-				' administrative rights.
-				If Not System.Diagnostics.EventLog.SourceExists(logName) Then
-                    System.Diagnostics.EventLog.CreateEventSource(logName, logName)
-                End If
-                log.Source = logName
-                log.WriteEntry(xmlLog.ToString(), eventType, 0)
-                log.Close()
+					' The source must be registered before WriteEntry. The source and the log share
+					' one name, so the first call also creates a log of that name; registering needs
+					' administrative rights.
+					If Not System.Diagnostics.EventLog.SourceExists(logName) Then
+                        System.Diagnostics.EventLog.CreateEventSource(logName, logName)
+                    End If
+                    log.Source = logName
+                    log.WriteEntry(xmlLog.ToString(), eventType, 0)
+                    log.Close()
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "ConversionService:ConvertByteArrayToStringArray")
                 exceptions.Add(e)
@@ -60,21 +61,22 @@ Namespace Common
         ''' </summary>
         Public Shared Sub LogEvent(ByVal logName As String, ByVal message As String, ByVal eventType As System.Diagnostics.EventLogEntryType, ByVal exceptions As ExceptionCollection)
             Try
-                Dim log As New System.Diagnostics.EventLog(logName)
+                Using log As New System.Diagnostics.EventLog(logName)
 
-                Dim xmlLog As New StringBuilder("<FullEntry>")
-                xmlLog.Append("<MachineName>" & System.Environment.MachineName & "</MachineName>")
-                xmlLog.Append("<UserName>" & System.Environment.UserName & "</UserName>")
-                xmlLog.Append("<EventType>" & CType(eventType, String) & "</EventType>")
-                xmlLog.Append("<Message>" & message & "</Message>")
-                xmlLog.Append("</FullEntry>")
+                    Dim xmlLog As New StringBuilder("<FullEntry>")
+                    xmlLog.Append("<MachineName>" & System.Environment.MachineName & "</MachineName>")
+                    xmlLog.Append("<UserName>" & System.Environment.UserName & "</UserName>")
+                    xmlLog.Append("<EventType>" & CType(eventType, String) & "</EventType>")
+                    xmlLog.Append("<Message>" & message & "</Message>")
+                    xmlLog.Append("</FullEntry>")
 
-                If Not System.Diagnostics.EventLog.SourceExists(logName) Then
-                    System.Diagnostics.EventLog.CreateEventSource(logName, logName)
-                End If
-                log.Source = logName
-                log.WriteEntry(xmlLog.ToString(), eventType, 0)
-                log.Close()
+                    If Not System.Diagnostics.EventLog.SourceExists(logName) Then
+                        System.Diagnostics.EventLog.CreateEventSource(logName, logName)
+                    End If
+                    log.Source = logName
+                    log.WriteEntry(xmlLog.ToString(), eventType, 0)
+                    log.Close()
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "ConversionService:ConvertByteArrayToStringArray")
                 exceptions.Add(e)
@@ -88,9 +90,10 @@ Namespace Common
         ''' </summary>
         Public Shared Sub ClearLogEntries(ByVal logName As String, ByVal exceptions As ExceptionCollection)
             Try
-                Dim log As New System.Diagnostics.EventLog()
-                log.Log = logName
-                log.Clear()
+                Using log As New System.Diagnostics.EventLog()
+                    log.Log = logName
+                    log.Clear()
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "ConversionService:ConvertByteArrayToStringArray")
                 exceptions.Add(e)

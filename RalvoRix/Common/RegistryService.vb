@@ -134,8 +134,12 @@ Namespace Common
             Try
                 ' The key is created first because OpenSubKey returns Nothing for a missing key;
                 ' the second call reopens it writable to add the child.
-                RegistryKey.OpenRemoteBaseKey(regNode, machineName).CreateSubKey(keyName)
-                RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(keyName, True).CreateSubKey(subKeyName)
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    baseKey.CreateSubKey(keyName).Close()
+                    Using openedKey As RegistryKey = baseKey.OpenSubKey(keyName, True)
+                        openedKey.CreateSubKey(subKeyName).Close()
+                    End Using
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "CreateKeyAndSubKey")
                 exceptions.Add(e)
@@ -147,7 +151,11 @@ Namespace Common
 
             Try
                 ' A missing key or value throws, and the failure is recorded rather than raised.
-                RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(subKeyName, True).DeleteValue(keyValueName)
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    Using valueKey As RegistryKey = baseKey.OpenSubKey(subKeyName, True)
+                        valueKey.DeleteValue(keyValueName)
+                    End Using
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "GetKey")
                 exceptions.Add(e)
@@ -159,7 +167,9 @@ Namespace Common
 
 			Try
                 ' Removes the key with all its descendant keys and values.
-                RegistryKey.OpenRemoteBaseKey(regNode, machineName).DeleteSubKeyTree(deleteKey)
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    baseKey.DeleteSubKeyTree(deleteKey)
+                End Using
 			Catch ex As System.Exception
 				Dim e As ExceptionService = CommonService.BuildException(ex, "GetKey")
 				exceptions.Add(e)
@@ -173,9 +183,15 @@ Namespace Common
             Try
                 ' Values do not block deletion; only child keys do, and when any are present
                 ' nothing is deleted and nothing is recorded.
-                If RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(deleteKey).SubKeyCount = 0 Then
-                    RegistryKey.OpenRemoteBaseKey(regNode, machineName).DeleteSubKey(deleteKey)
-                End If
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    Dim childCount As Integer
+                    Using checkKey As RegistryKey = baseKey.OpenSubKey(deleteKey)
+                        childCount = checkKey.SubKeyCount
+                    End Using
+                    If childCount = 0 Then
+                        baseKey.DeleteSubKey(deleteKey)
+                    End If
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "GetKey")
                 exceptions.Add(e)
@@ -193,10 +209,14 @@ Namespace Common
 
             Try
                 keyValues = New System.Collections.Hashtable()
-                Dim keyValueNames As String() = RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(subKeyName).GetValueNames()
-                For Each keyValueName In keyValueNames
-                    keyValues.Add(keyValueName, RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(subKeyName).GetValue(keyValueName))
-                Next
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    Using valuesKey As RegistryKey = baseKey.OpenSubKey(subKeyName)
+                        Dim keyValueNames As String() = valuesKey.GetValueNames()
+                        For Each keyValueName In keyValueNames
+                            keyValues.Add(keyValueName, valuesKey.GetValue(keyValueName))
+                        Next
+                    End Using
+                End Using
                 Return keyValues
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "GetKey")
@@ -213,7 +233,11 @@ Namespace Common
                 ByVal exceptions As ExceptionCollection) As Integer
 
             Try
-                Return RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(subKeyName).SubKeyCount
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    Using countKey As RegistryKey = baseKey.OpenSubKey(subKeyName)
+                        Return countKey.SubKeyCount
+                    End Using
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "GetKey")
                 exceptions.Add(e)
@@ -229,7 +253,11 @@ Namespace Common
                 ByVal exceptions As ExceptionCollection) As String()
 
             Try
-                Return RegistryKey.OpenRemoteBaseKey(regNode, machineName).OpenSubKey(subKeyName).GetSubKeyNames()
+                Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(regNode, machineName)
+                    Using namesKey As RegistryKey = baseKey.OpenSubKey(subKeyName)
+                        Return namesKey.GetSubKeyNames()
+                    End Using
+                End Using
             Catch ex As System.Exception
                 Dim e As ExceptionService = CommonService.BuildException(ex, "GetKey")
                 exceptions.Add(e)

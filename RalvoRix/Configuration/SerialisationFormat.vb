@@ -30,31 +30,17 @@ Partial Friend Class Serialisation
     ''' <remarks>The function accepts an XmlDocument object and converts it to an object 
     ''' using XMLSerialization serialization</remarks>
     Public Shared Function DynamicDeserialise(ByVal xmlObject As System.Xml.XmlNode, ByVal t As System.Type) As Object
-        ' Writes xmlObject with a serializer built for t and reads the output back as t. xmlObject
-        ' must therefore be an object that serializer accepts; otherwise Serialize throws and the
-        ' exception reaches the caller.
-        Dim memStream As MemoryStream
-        Dim buffer As Byte()
+        ' Reads the XML of xmlObject as t with a serializer built for t. xmlObject must therefore
+        ' hold XML that serializer accepts; otherwise Deserialize throws and the exception reaches
+        ' the caller.
         Try
-            'The sourceObject is formated as XML
-            memStream = New MemoryStream
-
             'Create xml serializer
             Dim xSerial As XmlSerializer = New XmlSerializer(t)
 
-            'Serialise object to the stream
-            xSerial.Serialize(memStream, xmlObject)
-            ' GetBuffer returns the whole internal array, which can be longer than
-            ' memStream.Length, so the new stream also spans the unused tail.
-            buffer = memStream.GetBuffer()
-            Dim targetStream As New MemoryStream(buffer)
-
-            'Deserialise object
-            Return xSerial.Deserialize(targetStream)
+            'Deserialise object from the node
+            Return xSerial.Deserialize(New XmlNodeReader(xmlObject))
         Catch sysExc As System.Exception
             Throw sysExc
-        Finally
-            memStream = Nothing
         End Try
     End Function
 

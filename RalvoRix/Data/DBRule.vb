@@ -5,6 +5,7 @@ Namespace Data
     ''' <summary>
     ''' One rule: a DBRuleEnum kind plus an untyped value whose meaning depends on that kind.
     ''' </summary>
+    <Serializable()> _
     Public Class DBRule
 
         Private _ruleType As DBRuleEnum

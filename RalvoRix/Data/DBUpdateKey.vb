@@ -5,6 +5,7 @@ Namespace Data
     ''' <summary>
     ''' Pairs a source key column with a destination key column and the key's DbType.
     ''' </summary>
+    <Serializable()> _
     Public Class DBUpdateKey
 
         Private _updateSourceKey As String

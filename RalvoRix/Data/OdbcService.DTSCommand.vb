@@ -267,11 +267,16 @@ Namespace Data
                                     sqlSelectCmd.Transaction = Me.Transaction
                                 End If
 
-                                Dim dataReader As OdbcDataReader = sqlSelectCmd.ExecuteReader(CommandBehavior.SingleRow)
-                                Dim foundRows As Boolean = dataReader.HasRows
+                                Dim foundRows As Boolean
                                 ' The reader is closed before the insert or update runs on the
                                 ' same connection. Only the presence of a matching row is used.
-                                dataReader.Close()
+                                Try
+                                    Using dataReader As OdbcDataReader = sqlSelectCmd.ExecuteReader(CommandBehavior.SingleRow)
+                                        foundRows = dataReader.HasRows
+                                    End Using
+                                Finally
+                                    sqlSelectCmd.Dispose()
+                                End Try
 
                                 ' No row matches the update keys, so the row is inserted instead
                                 ' of updated.

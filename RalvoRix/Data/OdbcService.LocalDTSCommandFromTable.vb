@@ -228,8 +228,10 @@ Namespace Data
                                             ' String parameters are sized to the value itself, so
                                             ' "abc" gets Size 3.
                                             commandParameter.Size = rowValue.Length
+                                        Case System.Data.DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
-                                            ' Every non-string type gets a fixed Size of 50.
+                                            ' Every other type gets a fixed Size of 50.
                                             commandParameter.Size = 50
                                     End Select
 
@@ -352,6 +354,8 @@ Namespace Data
                                                 Case System.Data.DbType.String, System.Data.DbType.AnsiString, System.Data.DbType.StringFixedLength, System.Data.DbType.AnsiStringFixedLength
                                                     Dim rowValue As String = row.Item(selectFields)
                                                     commandParameter.Size = rowValue.Length
+                                                Case System.Data.DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     commandParameter.Size = 50
                                             End Select
@@ -394,6 +398,8 @@ Namespace Data
                                                 Case System.Data.DbType.String, System.Data.DbType.AnsiString, System.Data.DbType.StringFixedLength, System.Data.DbType.AnsiStringFixedLength
                                                     Dim rowValue As String = row.Item(selectFields)
                                                     commandParameter.Size = rowValue.Length
+                                                Case System.Data.DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     commandParameter.Size = 50
                                             End Select

@@ -258,6 +258,7 @@ Namespace Data
                             ' The reader must be closed before _command runs, because an open
                             ' DataReader keeps the connection busy.
                             reader.Close()
+                            command.Dispose()
 
                             ' No existing row with these keys turns the update into an insert.
                             If canUpdate = False Then

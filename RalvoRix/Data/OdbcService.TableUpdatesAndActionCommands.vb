@@ -120,9 +120,10 @@ Namespace Data
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     ' Assign the select command transaction
                     _command.Transaction = _transaction
-                    ' Only the select command is given the transaction here. Setting
-                    ' _inTransaction keeps the connection open after a successful update, so the
-                    ' transaction can be finished later on the same connection.
+                    EnlistAdapterCommands(adap)
+                    ' The select command and any custom adapter commands are given the transaction
+                    ' here. Setting _inTransaction keeps the connection open after a successful update,
+                    ' so the transaction can be finished later on the same connection.
                     _inTransaction = True
                 Else
                     _inTransaction = False
@@ -239,6 +240,19 @@ Namespace Data
             End Try
 
         End Function
+
+        ''' <summary>
+        ''' Puts the adapter's own insert, update and delete commands on the select command's
+        ''' connection and transaction, so that they run inside that transaction.
+        ''' </summary>
+        Private Sub EnlistAdapterCommands(ByVal adap As Odbc.OdbcDataAdapter)
+            For Each adapterCommand As Odbc.OdbcCommand In New Odbc.OdbcCommand() {adap.InsertCommand, adap.UpdateCommand, adap.DeleteCommand}
+                If adapterCommand IsNot Nothing Then
+                    adapterCommand.Connection = _command.Connection
+                    adapterCommand.Transaction = _command.Transaction
+                End If
+            Next
+        End Sub
 
 
         ' <summary>

@@ -452,6 +452,8 @@ Namespace Data
                                                                "OdbcService:ExecuteActionPackage")
                             exceptions.Add(exError)
                             exError = Nothing
+                            If Not _transactionFailed Then _transaction.Rollback()
+                            _transactionFailed = True
                             Return False
                         End If
                         ' Two flags are read here. command.UseTransaction picks the shared or the
@@ -511,6 +513,8 @@ Namespace Data
                     Catch exDB As OdbcException
                         '- if we fail at the first step there's
                         '  no need to rollback
+                        If Not command.UseTransaction AndAlso Not _command Is Nothing AndAlso _
+                           _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                         If command.UseTransaction Then
                             ' Rolling back undoes every earlier transactional command in the
                             ' package. The flag then blocks the commit in Finally. The loop
@@ -527,6 +531,8 @@ Namespace Data
                     Catch ex As System.Exception
                         '- if we fail at the first step there's
                         '  no need to rollback
+                        If Not command.UseTransaction AndAlso Not _command Is Nothing AndAlso _
+                           _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
@@ -550,8 +556,8 @@ NextCommand:
 
             Finally
                 ' Every Return in the Try leaves through here, so the commit depends only on
-                ' _transactionFailed. A build failure partway through the loop returns False with
-                ' the flag still False, and the commands that already ran are committed.
+                ' _transactionFailed. A build failure partway through the loop rolls back and sets
+                ' the flag, so the commands that already ran are not committed.
                 If Not _transactionFailed Then
                     If Not Connection Is Nothing AndAlso Connection.State = ConnectionState.Open Then _
                     _transaction.Commit()
@@ -660,6 +666,8 @@ NextCommand:
                             Dim useInsertTran As Boolean
                             insertCommand = BuildAdapterCommand(command.InsertCommand, useInsertTran, exceptions)
                             If Not insertCommand Is Nothing Then
+                                insertCommand.Connection = _command.Connection
+                                If command.UseTransaction Then insertCommand.Transaction = _transaction
                                 adapter.InsertCommand = insertCommand
                             End If
                         End If
@@ -668,6 +676,8 @@ NextCommand:
                             Dim useUpdateTran As Boolean
                             updateCommand = BuildAdapterCommand(command.UpdateCommand, useUpdateTran, exceptions)
                             If Not updateCommand Is Nothing Then
+                                updateCommand.Connection = _command.Connection
+                                If command.UseTransaction Then updateCommand.Transaction = _transaction
                                 adapter.UpdateCommand = updateCommand
                             End If
                         End If
@@ -676,6 +686,8 @@ NextCommand:
                             Dim useDeleteTran As Boolean
                             deleteCommand = BuildAdapterCommand(command.DeleteCommand, useDeleteTran, exceptions)
                             If Not deleteCommand Is Nothing Then
+                                deleteCommand.Connection = _command.Connection
+                                If command.UseTransaction Then deleteCommand.Transaction = _transaction
                                 adapter.DeleteCommand = deleteCommand
                             End If
                         End If
@@ -684,10 +696,11 @@ NextCommand:
                                 GoTo NextCommand
                             End If
                             _command.Transaction = _transaction
+                            RemoveHandler adapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler adapter.RowUpdated, AddressOf OnRowUpdated
-                            ' ContinueUpdateOnError is not set on this path before the first
-                            ' non-transactional command. A row error then throws and is handled by
-                            ' the rollback below.
+                            ' ContinueUpdateOnError is cleared on this path, so a row error
+                            ' throws and is handled by the rollback below.
+                            adapter.ContinueUpdateOnError = False
                             adapter.Update(dataSet, tableName)
                             '*******************************************************
                             '              Get Ouput Parameters Values
@@ -705,9 +718,10 @@ NextCommand:
                         Else
                             ' Row errors are written to each row's RowError instead of stopping
                             ' the update, and are collected into exceptions in Finally. The
-                            ' adapter is shared, so this setting stays True for the package's
-                            ' later commands.
+                            ' adapter is shared; transactional commands set it back to False
+                            ' before their own update.
                             adapter.ContinueUpdateOnError = True
+                            RemoveHandler adapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler adapter.RowUpdated, AddressOf OnRowUpdated
                             adapter.Update(dataSet, tableName)
 
@@ -730,6 +744,8 @@ NextCommand:
                     Catch exDB As OdbcException
                         'if we fail at the first step there's
                         'no need to rollback
+                        If Not command.UseTransaction AndAlso Not _command Is Nothing AndAlso _
+                           _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
@@ -743,6 +759,8 @@ NextCommand:
                     Catch ex As System.Exception
                         'if we fail at the first step there's
                         'no need to rollback
+                        If Not command.UseTransaction AndAlso Not _command Is Nothing AndAlso _
+                           _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
@@ -767,19 +785,22 @@ NextCommand:
                 End If
                 If Not Connection Is Nothing AndAlso Connection.State = ConnectionState.Open Then _
                 Connection.Close()
-                ' Only rows of tableName are scanned, and that is the table named by the last
-                ' command built. Row errors carry no number or line, so both are reported as 0.
+                ' Rows of every table in the dataset are scanned. Row errors carry no number or
+                ' line, so both are reported as 0.
                 If dataSet.HasErrors Then
                     Dim objRow As DataRow
-                    For Each objRow In dataSet.Tables(tableName).Rows
-                        If objRow.HasErrors Then
-                            Dim exError As New ExceptionService
-                            exError.Message = objRow.RowError
-                            exError.ErrorSource = "ExecuteUpdatePackage"
-                            exError.LineNumber = 0
-                            exError.ErrorNumber = 0
-                            exceptions.Add(exError)
-                        End If
+                    Dim objTable As DataTable
+                    For Each objTable In dataSet.Tables
+                        For Each objRow In objTable.Rows
+                            If objRow.HasErrors Then
+                                Dim exError As New ExceptionService
+                                exError.Message = objRow.RowError
+                                exError.ErrorSource = "ExecuteUpdatePackage"
+                                exError.LineNumber = 0
+                                exError.ErrorNumber = 0
+                                exceptions.Add(exError)
+                            End If
+                        Next
                     Next
                 End If
                 RemoveHandler adapter.RowUpdated, AddressOf OnRowUpdated

@@ -326,7 +326,7 @@ Partial Friend Class OdbcService
 			ByVal sourceCommand As DBCommand, ByVal methodName As String) As DBExceptionService
 			Dim exceptionService As New DBExceptionService
 
-			If methodName <> "BuildBatchCommand" Then
+			If methodName.IndexOf("BuildBatchCommand") = -1 Then
 				exceptionService.CommandText = sourceCommand.CommandText
 			End If
 			exceptionService.CommandName = sourceCommand.Name

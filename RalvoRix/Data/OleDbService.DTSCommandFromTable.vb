@@ -510,7 +510,7 @@ Partial Friend Class OleDbService
             ' In transaction mode, the connection and _command are kept alive so the caller can
             ' commit or roll back. Only the non-transaction path closes and releases them.
             If Not _inTransaction Then
-                If _command.Connection.State = ConnectionState.Open Then
+                If Not _command Is Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
                     _command.Connection.Close()
                 End If
                 _command = Nothing

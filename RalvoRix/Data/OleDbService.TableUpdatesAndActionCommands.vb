@@ -29,7 +29,8 @@ Namespace Data
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
                     ' A failed build is reported as a rule exception and
-                    ' DBcommand.TransactionStatus is left unchanged. The Finally block still runs.
+                    ' DBcommand.TransactionStatus is set to Fail. The Finally block still runs.
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
@@ -93,6 +94,7 @@ Namespace Data
                     ' closing it, so output values and the transaction stay usable.
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     _command.Transaction = _transaction
+                    EnlistAdapterCommands(adapter)
                     _inTransaction = True
                 Else
                     _inTransaction = False
@@ -193,6 +195,19 @@ Namespace Data
                 adapter = Nothing
             End Try
         End Function
+
+        ''' <summary>
+        ''' Puts the adapter's own insert, update and delete commands on the select command's
+        ''' connection and transaction, so that they run inside that transaction.
+        ''' </summary>
+        Private Sub EnlistAdapterCommands(ByVal adapter As OleDbDataAdapter)
+            For Each adapterCommand As OleDbCommand In New OleDbCommand() {adapter.InsertCommand, adapter.UpdateCommand, adapter.DeleteCommand}
+                If Not adapterCommand Is Nothing Then
+                    adapterCommand.Connection = _command.Connection
+                    adapterCommand.Transaction = _command.Transaction
+                End If
+            Next
+        End Sub
 #End Region
 
 #Region "DataTable"

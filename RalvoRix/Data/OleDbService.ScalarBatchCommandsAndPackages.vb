@@ -139,6 +139,7 @@ Namespace Data
 
             Try
                 Dim s As String
+                Dim _batchFailed As Boolean = False
 
                 ' _transCommand stays False unless BuildBatchCommand sets it. It decides whether
                 ' the statements run inside a transaction.
@@ -168,6 +169,7 @@ Namespace Data
                     Catch ex As OleDbException
                         DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                         exceptions.Add(BuildOleDbException(ex, DBcommand, "OleDbService:ExecuteBatchCommand"))
+                        _batchFailed = True
                         ' Inside a transaction the first failing statement ends the batch. The
                         ' connection stays open and the transaction is neither committed nor
                         ' rolled back, because the Finally only closes when _inTransaction is
@@ -181,6 +183,7 @@ Namespace Data
                     Catch ex As System.Exception
                         DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                         exceptions.Add(BuildException(ex, DBcommand, "ExecuteBatchCommand"))
+                        _batchFailed = True
                         If _inTransaction Then
                             _transactionFailed = True
                             DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
@@ -196,8 +199,8 @@ Namespace Data
                 Else
                     _transactionFailed = False
                 End If
-                ' This is also reached after non-transactional failures, so Success means the loop
-                ' finished, not that every statement succeeded.
+                ' This is also reached after non-transactional failures, which keep the Fail status.
+                If _batchFailed Then Return False
                 DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Success
                 Return True
             Catch ex As OleDbException
@@ -342,9 +345,10 @@ Namespace Data
                         If _command Is Nothing Then
                             exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", _
                             "OledbService Class", command, "OledbService:ExecuteActionPackage"))
-                            ' Returning here still runs the Finally, which commits the earlier
-                            ' commands' work, because _transactionFailed is still False at this
-                            ' point.
+                            ' The transaction is rolled back here so that the Finally does not
+                            ' commit the earlier commands' work.
+                            If Not _transactionFailed Then _transaction.Rollback()
+                            _transactionFailed = True
                             Return False
                         End If
 
@@ -407,6 +411,8 @@ Namespace Data
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
+                        ElseIf _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
                         End If
                         command.TransactionStatus = EnumerationService.TransactionStatus.Fail
                         exceptions.Add(BuildOleDbException(ex, command, "OledbService:ExecuteActionPackage"))
@@ -414,6 +420,8 @@ Namespace Data
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
+                        ElseIf _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
                         End If
                         command.TransactionStatus = EnumerationService.TransactionStatus.Fail
                         exceptions.Add(BuildException(ex, command, "OledbService:ExecuteActionPackage"))
@@ -496,8 +504,10 @@ Namespace Data
                         If _command Is Nothing Then
                             exceptions.Add(BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", _
                             "OledbService Class", command, "OledbService:ExecuteActionPackage"))
-                            ' Returning here still runs the Finally, which commits the earlier
-                            ' work, because _transactionFailed is still False at this point.
+                            ' The transaction is rolled back here so that the Finally does not
+                            ' commit the earlier work.
+                            If Not _transactionFailed Then _transaction.Rollback()
+                            _transactionFailed = True
                             Return False
                         End If
 
@@ -550,8 +560,10 @@ Namespace Data
                             End If
 
                             _command.Transaction = _transaction
+                            _dataAdaptor.ContinueUpdateOnError = False
 
                             'add the rowupdated event handler
+                            RemoveHandler _dataAdaptor.RowUpdated, AddressOf OnRowUpdated
                             AddHandler _dataAdaptor.RowUpdated, AddressOf OnRowUpdated
                             _dataAdaptor.Update(dataSet, _tableName)
 
@@ -567,11 +579,12 @@ Namespace Data
                             End Try
                         Else
                             ' Row errors are stored on the rows and the remaining rows still
-                            ' update. The setting stays on the shared adapter, so it also affects
-                            ' later transactional commands. Without it the first failing row
-                            ' throws and triggers the rollback below.
+                            ' update. Transactional commands clear the setting before their own
+                            ' update. Without it the first failing row throws and triggers the
+                            ' rollback below.
                             _dataAdaptor.ContinueUpdateOnError = True
                             'add the rowupdated event handler
+                            RemoveHandler _dataAdaptor.RowUpdated, AddressOf OnRowUpdated
                             AddHandler _dataAdaptor.RowUpdated, AddressOf OnRowUpdated
                             _dataAdaptor.Update(dataSet, _tableName)
 
@@ -596,6 +609,8 @@ Namespace Data
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
+                        ElseIf _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
                         End If
                         command.TransactionStatus = EnumerationService.TransactionStatus.Fail
                         exceptions.Add(BuildOleDbException(ex, command, "OledbService:ExecuteActionPackage"))
@@ -603,6 +618,8 @@ Namespace Data
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
+                        ElseIf _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
                         End If
                         command.TransactionStatus = EnumerationService.TransactionStatus.Fail
                         exceptions.Add(BuildException(ex, command, "OledbService:ExecuteActionPackage"))
@@ -627,19 +644,21 @@ Namespace Data
                     End If
                 End If
 
-                ' Only the table named by the last built command is scanned. Each row error
+                ' Every table in the DataSet is scanned. Each row error
                 ' becomes its own entry.
                 If dataSet.HasErrors Then
-                    For Each dr As DataRow In dataSet.Tables(_tableName).Rows
-                        If dr.HasErrors Then
-                            Dim ex As New ExceptionService
-                            ex.Message = dr.RowError
-                            ex.ErrorSource = "UpdateDataTable"
-                            ' A RowError carries only text, so the number and line are left at 0.
-                            ex.LineNumber = 0
-                            ex.ErrorNumber = 0
-                            exceptions.Add(ex)
-                        End If
+                    For Each dt As DataTable In dataSet.Tables
+                        For Each dr As DataRow In dt.Rows
+                            If dr.HasErrors Then
+                                Dim ex As New ExceptionService
+                                ex.Message = dr.RowError
+                                ex.ErrorSource = "UpdateDataTable"
+                                ' A RowError carries only text, so the number and line are left at 0.
+                                ex.LineNumber = 0
+                                ex.ErrorNumber = 0
+                                exceptions.Add(ex)
+                            End If
+                        Next
                     Next
                 End If
                 RemoveHandler _dataAdaptor.RowUpdated, AddressOf OnRowUpdated

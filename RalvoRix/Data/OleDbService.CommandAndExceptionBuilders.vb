@@ -154,9 +154,9 @@ Namespace Data
         ''' <returns>DBExceptionService</returns>
         Private Function BuildRuleException(ByVal number As Integer, ByVal message As String, ByVal source As String, ByVal dbCmd As DBCommand, ByVal methodName As String) As DBExceptionService
             Dim dbException As New DBExceptionService()
-            ' Only an exact match of "BuildBatchCommand" skips CommandText here, so a qualified
-            ' name such as "OleDbService:BuildBatchCommand" still copies it.
-            If methodName <> "BuildBatchCommand" Then
+            ' Any method name containing "BuildBatchCommand", such as
+            ' "OleDbService:BuildBatchCommand", leaves CommandText unset here.
+            If methodName.IndexOf("BuildBatchCommand") = -1 Then
                 dbException.CommandText = dbCmd.CommandText
             End If
             dbException.CommandName = dbCmd.Name

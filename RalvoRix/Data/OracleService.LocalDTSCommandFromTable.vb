@@ -258,6 +258,7 @@ Namespace Data
                             Dim reader As OracleClient.OracleDataReader = command.ExecuteReader(CommandBehavior.SingleRow)
                             Dim found As Boolean = reader.HasRows
                             reader.Close()
+                            command.Dispose()
 
                             ' no records found
                             If Not found Then ' perform insert query

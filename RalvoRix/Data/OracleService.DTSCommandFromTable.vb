@@ -237,6 +237,7 @@ Partial Friend Class OracleService
 							Dim dReader As OracleDataReader = cmSelect.ExecuteReader(CommandBehavior.SingleRow)
 							Dim goodRecord As Boolean = dReader.HasRows
 							dReader.Close()
+							cmSelect.Dispose()
 
 							If Not goodRecord Then
 								'We want to insert the rows now

@@ -42,6 +42,7 @@ Namespace Data
             ByVal exceptions As ExceptionCollection) As OracleDataReader
             ' ExecuteReader never throws. Every failure is added to exceptions and Nothing is
             ' returned, so callers must test the result before using it.
+            Dim openedConnection As OracleConnection = Nothing
             Try
                 _command = BuildReaderCommand(DBcommand, exceptions)
                 ' A command that could not be built is reported as a rule exception instead of
@@ -63,10 +64,12 @@ Namespace Data
                 End If
 
                 _command.Connection.Open()
+                openedConnection = _command.Connection
                 ' CommandBehavior.CloseConnection ties the connection's life to the reader. The
                 ' connection opened just above stays open after this method returns, and closing
                 ' the returned reader also closes it. The caller owns that close.
                 Dim dataReader As OracleDataReader = _command.ExecuteReader(CommandBehavior.CloseConnection)
+                openedConnection = Nothing
 
                 ' Output values are read right after the reader is opened. Failures while copying
                 ' them are ignored, so the reader is still returned.
@@ -103,6 +106,9 @@ Namespace Data
 
             Finally
                 ' Cleanup
+                If Not openedConnection Is Nothing AndAlso openedConnection.State = ConnectionState.Open Then
+                    openedConnection.Close()
+                End If
             End Try
 
         End Function
@@ -227,6 +233,7 @@ Namespace Data
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     ' The transaction is assigned to the select command here.
                     _command.Transaction = _transaction
+                    EnlistAdapterCommands(dataAdapter)
                     _inTransaction = True
                 Else
                     _inTransaction = False
@@ -641,6 +648,7 @@ Namespace Data
                     ' BeginTransaction
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     _command.Transaction = _transaction
+                    EnlistAdapterCommands(dataAdapter)
                     _inTransaction = True
                 Else
                     _inTransaction = False
@@ -1033,6 +1041,15 @@ Namespace Data
         End Function
 
 #End Region
+
+        Private Sub EnlistAdapterCommands(ByVal dataAdapter As OracleDataAdapter)
+            For Each cmd As OracleCommand In New OracleCommand() {dataAdapter.InsertCommand, dataAdapter.UpdateCommand, dataAdapter.DeleteCommand}
+                If Not cmd Is Nothing Then
+                    cmd.Connection = _command.Connection
+                    cmd.Transaction = _transaction
+                End If
+            Next
+        End Sub
 
     End Class
 End Namespace

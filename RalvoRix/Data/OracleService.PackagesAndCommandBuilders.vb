@@ -101,9 +101,13 @@ Namespace Data
                                                                                "OracleService Class", DBcommand, "OracleService:ExecuteUpdatePackage")
                             exceptions.Add(ex)
                             ex = Nothing
-                            ' Returning here still passes through the Finally block, which commits
-                            ' whatever transactional commands already ran unless a failure was
-                            ' flagged. The caller then gets False with that work committed.
+                            ' Returning here still passes through the Finally block. The work of
+                            ' transactional commands already run is rolled back and flagged, so
+                            ' it is not committed.
+                            If Not _transactionFailed Then
+                                _transactionFailed = True
+                                _transaction.Rollback()
+                            End If
                             Return False
                         End If
 
@@ -121,6 +125,9 @@ Namespace Data
 
                         'define select command for adapter
                         dataAdapter.SelectCommand = _command
+                        dataAdapter.InsertCommand = Nothing
+                        dataAdapter.UpdateCommand = Nothing
+                        dataAdapter.DeleteCommand = Nothing
 
                         'build command builder
                         commandBuilder = Nothing
@@ -194,6 +201,7 @@ Namespace Data
 
                             'add event handler for row updated so that we can 
                             'populate record count and process errors
+                            RemoveHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
 
                             'precess adapter
@@ -229,6 +237,7 @@ Namespace Data
 
                             'add event handler for row updated so that we can 
                             'populate record count and process errors
+                            RemoveHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
 
                             'precess adapter
@@ -296,6 +305,13 @@ Namespace Data
                         exceptions.Add(exception)
                         exception = Nothing
 
+                    Finally
+                        ' A command outside the transaction releases its own connection here,
+                        ' also when the adapter throws.
+                        If _command IsNot Nothing AndAlso Not DBcommand.UseTransaction _
+                            AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
+                        End If
                     End Try
 
                 Next DBcommand
@@ -331,18 +347,20 @@ Namespace Data
                 If dataSet.HasErrors Then
                     'insert into exception collection
                     Dim row As DataRow
-                    For Each row In dataSet.Tables(strTable).Rows
-                        'process rows with errors
-                        If row.HasErrors Then
-                            'add exception to collection
-                            Dim exception As ExceptionService = New ExceptionService
-                            ' Row errors carry no provider error number or line, so both are zero.
-                            exception.Message = row.RowError
-                            exception.ErrorSource = "ExecuteUpdatePackage"
-                            exception.LineNumber = 0
-                            exception.ErrorNumber = 0
-                            exceptions.Add(exception)
-                        End If
+                    For Each table As DataTable In dataSet.Tables
+                        For Each row In table.Rows
+                            'process rows with errors
+                            If row.HasErrors Then
+                                'add exception to collection
+                                Dim exception As ExceptionService = New ExceptionService
+                                ' Row errors carry no provider error number or line, so both are zero.
+                                exception.Message = row.RowError
+                                exception.ErrorSource = "ExecuteUpdatePackage"
+                                exception.LineNumber = 0
+                                exception.ErrorNumber = 0
+                                exceptions.Add(exception)
+                            End If
+                        Next
                     Next
                 End If
 

@@ -634,7 +634,7 @@ Namespace Data
             ' failures.
             Dim exService As Exception.DBExceptionService = New Exception.DBExceptionService()
 
-            If (methodName <> "BuildBatchCommand") Then
+            If (methodName.IndexOf("BuildBatchCommand") = -1) Then
                 exService.CommandText = DBcommand.CommandText
             End If
             exService.CommandName = DBcommand.Name

@@ -178,10 +178,13 @@ Namespace Data
                                         With fieldMapping
                                             Select Case .FieldDataType
                                                 ' String parameters are sized to the current value's
-                                                ' length; every other type gets a fixed size of 50.
+                                                ' length; binary, object and xml values keep the size
+                                                ' of the value; every other type gets a fixed size of 50.
                                                 Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                     Dim x As String = row(sourcefieldname)
                                                     parameter.Size = x.Length
+                                                Case DbType.Binary, DbType.Object, DbType.Xml
+                                                    ' Size is left unset so it follows the value.
                                                 Case Else
                                                     parameter.Size = 50
                                             End Select
@@ -281,6 +284,7 @@ Namespace Data
                                                     Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                         Dim textvalue As String = row(sourcefieldname)
                                                         parameter.Size = textvalue.Length
+                                                    Case DbType.Binary, DbType.Object, DbType.Xml
                                                     Case Else
                                                         parameter.Size = 50
                                                 End Select
@@ -330,6 +334,7 @@ Namespace Data
                                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                             Dim textvalue As String = row(sourcefieldname)
                                                             parameter.Size = textvalue.Length
+                                                        Case DbType.Binary, DbType.Object, DbType.Xml
                                                         Case Else
                                                             parameter.Size = 50
                                                     End Select

@@ -231,10 +231,12 @@ Partial Friend Class SqlServerService
                                 'Set the size of the parameter.
                                 Select Case FieldMapping.FieldDataType
                                     ' String sizes follow the value, e.g. "abc" gives Size 3.
-                                    ' Every other type gets a size of 50.
+                                    ' Binary sizes follow the value. Every other type gets a size of 50.
                                     Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                         Dim Data As String = Row(SourceField)
                                         Parameter.Size = Data.Length
+                                    Case DbType.Binary
+                                        ' Size is left unset, so the whole value is sent.
                                     Case Else
                                         Parameter.Size = 50
                                 End Select
@@ -357,6 +359,8 @@ Partial Friend Class SqlServerService
                                         Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                             Dim Data As String = Row(SourceField)
                                             Parameter.Size = Data.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             Parameter.Size = 50
                                     End Select
@@ -417,6 +421,8 @@ Partial Friend Class SqlServerService
                                         Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                             Dim Data As String = Row(SourceField)
                                             Parameter.Size = Data.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             Parameter.Size = 50
                                     End Select

@@ -24,6 +24,7 @@ Partial Friend Class SqlServerService
     ''' exceptions. No transaction is started, and exceptions must not be Nothing.
     ''' </summary>
     Public Function ExecuteReader(ByVal DBcommand As DBSelectCommand, ByVal exceptions As RalvoRix.Exception.ExceptionCollection) As SqlClient.SqlDataReader
+        Dim Conn As SqlClient.SqlConnection = Nothing
         Try
             _command = BuildReaderCommand(DBcommand, exceptions)
             ' The builders signal failure by returning Nothing. The caller then gets Nothing plus
@@ -35,6 +36,7 @@ Partial Friend Class SqlServerService
                 exceptions.Add(ex)
                 Return Nothing
             End If
+            Conn = _command.Connection
             _command.Connection.Open()
 
             Dim Reader As SqlClient.SqlDataReader
@@ -61,12 +63,14 @@ Partial Friend Class SqlServerService
             Error1 = BuildSqlException(ex, _
             DBcommand, "SqlServerService:ExecuteReader")
             exceptions.Add(Error1)
+            If Not Conn Is Nothing Then Conn.Close()
             Return Nothing
         Catch ex As System.Exception
             Dim Error1 As DBExceptionService
             Error1 = BuildException(ex, _
                         DBcommand, "SqlServerService:ExecuteReader")
             exceptions.Add(Error1)
+            If Not Conn Is Nothing Then Conn.Close()
             Return Nothing
         Finally
 
@@ -145,9 +149,10 @@ Partial Friend Class SqlServerService
 
             If requiresTransaction Then
                 ' The transaction is begun only after the adapter commands are built, and it is
-                ' attached to the select command.
+                ' attached to the select command and to any custom adapter commands.
                 _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                 _command.Transaction = _transaction
+                EnlistAdapterCommands(Adapter)
                 _inTransaction = True
             Else
                 _inTransaction = False
@@ -455,6 +460,7 @@ Partial Friend Class SqlServerService
             If requiresTransaction Then
                 _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                 _command.Transaction = _transaction
+                EnlistAdapterCommands(Adapter)
                 _inTransaction = True
             Else
                 _inTransaction = False
@@ -753,6 +759,15 @@ Partial Friend Class SqlServerService
 
 
 #End Region
+
+    Private Sub EnlistAdapterCommands(ByVal Adapter As SqlClient.SqlDataAdapter)
+        For Each AdapterCommand As SqlClient.SqlCommand In New SqlClient.SqlCommand() {Adapter.InsertCommand, Adapter.UpdateCommand, Adapter.DeleteCommand}
+            If Not AdapterCommand Is Nothing Then
+                AdapterCommand.Connection = _command.Connection
+                AdapterCommand.Transaction = _transaction
+            End If
+        Next
+    End Sub
 
 End Class
 

@@ -436,6 +436,7 @@ Namespace Data
                 ' now we have to loop thru the string collection
                 ' that holds the commands to execute
                 ' and execute each one in turn
+                Dim statementFailed As Boolean = False
                 Dim sCommandText As String
                 ' Each statement runs in order on the same SqlCommand, so they all share its
                 ' parameters.
@@ -447,6 +448,7 @@ Namespace Data
 
                     Catch sqlex As SqlException
                         DBcommand.TransactionStatus = TransactionStatus.Fail
+                        statementFailed = True
 
                         ' Keeps the text of the last statement that raised a SqlException. Other
                         ' exception types leave it unchanged.
@@ -473,6 +475,7 @@ Namespace Data
 
                     Catch ex As System.Exception
                         DBcommand.TransactionStatus = TransactionStatus.Fail
+                        statementFailed = True
 
                         Dim ex2 As DBExceptionService = BuildException(ex, DBcommand, "SqlServerService:ExecuteBatchCommand")
                         ' add to the collection of exceptions
@@ -501,9 +504,13 @@ Namespace Data
                     _transactionFailed = False
                 End If
 
-                ' Outside a transaction, a failing statement does not stop the loop, so the status
-                ' ends as Success even when some statements failed. Those failures are only in the
-                ' exceptions collection.
+                ' Outside a transaction, a failing statement does not stop the loop, so the
+                ' remaining statements still run and the batch reports failure at the end.
+                If statementFailed Then
+                    DBcommand.TransactionStatus = TransactionStatus.Fail
+                    Return False
+                End If
+
                 DBcommand.TransactionStatus = TransactionStatus.Success
 
             Catch sqlex As SqlException
@@ -786,6 +793,7 @@ Namespace Data
                             ' add to the collection of exceptions
                             exceptions.Add(rex2)
 
+                            _transactionFailed = True
                             Return False
                         End If
 
@@ -877,6 +885,8 @@ Namespace Data
                         dbcommand.TransactionStatus = TransactionStatus.Fail
                         Dim ex2 As DBExceptionService = BuildException(ex, dbcommand, "SqlService:ExecuteActionPackage")
                         exceptions.Add(ex2)
+                    Finally
+                        If Not dbcommand.UseTransaction AndAlso _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                     End Try
                 Next
                 ' end of for each - AS command

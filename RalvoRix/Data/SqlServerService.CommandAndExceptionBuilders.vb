@@ -439,9 +439,9 @@ Partial Friend Class SqlServerService
         ' RuleViolation True marks a failed precondition. The SQL and general builders set it to
         ' False, so consumers can tell the two kinds of error apart.
         Dim RalvoRixException As DBExceptionService = New DBExceptionService
-        ' This is an exact comparison. No caller in this class passes exactly "BuildBatchCommand",
-        ' so the command text is copied here for every command, batch commands included.
-        If methodName <> "BuildBatchCommand" Then
+        ' IndexOf is used, not equality, so a prefixed batch method name matches and the command
+        ' text is left unset for batch commands, as in the other builders.
+        If methodName.IndexOf("BuildBatchCommand") = -1 Then
             RalvoRixException.CommandText = DBcommand.CommandText
         End If
         RalvoRixException.CommandName = DBcommand.Name

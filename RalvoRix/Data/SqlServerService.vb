@@ -314,6 +314,8 @@ Partial Friend Class SqlServerService
                                         Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                             Dim data1 As String = sourceRow.Item(sourceField)
                                             dbParam.Size = data1.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             dbParam.Size = 50
                                     End Select
@@ -433,6 +435,8 @@ Partial Friend Class SqlServerService
                                             Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                 Dim data3 As String = sourceRow.Item(sourceField)
                                                 dbParam.Size = data3.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 dbParam.Size = 50
                                         End Select
@@ -479,6 +483,8 @@ Partial Friend Class SqlServerService
                                                 Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                     Dim data4 As String = CType(sourceRow.Item(sourceField), String)
                                                     dbParam.Size = data4.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     dbParam.Size = 50
                                             End Select

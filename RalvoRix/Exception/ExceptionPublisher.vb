@@ -201,9 +201,11 @@ Namespace Exception
                     For i = 0 To additionalInfo.Count - 1
                         Dim key As String = additionalInfo.GetKey(i)
                         Dim value() As String = additionalInfo.GetValues(i)
+                        If key Is Nothing Then Continue For
+                        If value Is Nothing Then value = New String() {String.Empty}
 
                         'Custom data.
-                        tempElement = xmlDoc.CreateElement(key.Replace(" ", "_"))
+                        tempElement = xmlDoc.CreateElement(XmlConvert.EncodeLocalName(key.Replace(" ", "_")))
                         tempElement.AppendChild(xmlDoc.CreateTextNode(value(0)))
                         parentElement.AppendChild(tempElement)
 

@@ -95,14 +95,16 @@ Namespace Exception
                     exceptionElement.AppendChild(infoElement)
 
                     Dim i As Integer
-                    ' Only the first value of each key is written. A Nothing key, or a key with
-                    ' characters other than spaces that are invalid in an element name, throws,
-                    ' and then nothing is saved.
+                    ' Only the first value of each key is written. A Nothing key is skipped, a
+                    ' Nothing value is written empty, and characters of a key that are invalid in
+                    ' an element name are encoded.
                     For i = 0 To additionalInfo.Count - 1
                         Dim key As String = additionalInfo.GetKey(i)
                         Dim value() As String = additionalInfo.GetValues(i)
+                        If key Is Nothing Then Continue For
+                        If value Is Nothing Then value = New String() {String.Empty}
 
-                        element = xmlDoc.CreateElement(key.Replace(" ", "_"))
+                        element = xmlDoc.CreateElement(XmlConvert.EncodeLocalName(key.Replace(" ", "_")))
                         element.AppendChild(xmlDoc.CreateTextNode(value(0)))
                         infoElement.AppendChild(element)
                     Next

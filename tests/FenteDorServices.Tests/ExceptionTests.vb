@@ -43,6 +43,35 @@ Public Class ExceptionTests
     End Sub
 
     <Fact>
+    Public Sub DisplayShowsItsDialogAfterAPublishWithoutTheConfigSection()
+        File.WriteAllText("nosection.config", "<configuration/>")
+        Dim domain As AppDomain = AppDomain.CreateDomain("nosection", Nothing, New AppDomainSetup With {.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory, .ConfigurationFile = Path.GetFullPath("nosection.config")})
+        Dim run As NoSection = CType(domain.CreateInstanceAndUnwrap(GetType(NoSection).Assembly.FullName, GetType(NoSection).FullName), NoSection)
+        Assert.True(run.PublishThenDisplay())
+        AppDomain.Unload(domain)
+    End Sub
+
+    ''' <summary>Runs in a domain whose configuration has no FenteDor/ExceptionLog section.</summary>
+    Public Class NoSection : Inherits MarshalByRefObject
+        Public Function PublishThenDisplay() As Boolean
+            Dim shown As Boolean
+            Dim timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       Dim box As Form = Application.OpenForms("ExceptionMessageBox")
+                                       If box Is Nothing Then Return
+                                       timer.Stop()
+                                       shown = True
+                                       box.Close()
+                                   End Sub
+            timer.Start()
+            ExceptionPublisher.Publish(Thrown())
+            ExceptionPublisher.Display(Thrown(), "Test")
+            timer.Dispose()
+            Return shown
+        End Function
+    End Class
+
+    <Fact>
     Public Sub PublishWritesToEverySinkOfTheConfigSection()
         Dim eventLogDir As String = Path.GetFullPath("eventlog")
         Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & eventLogDir)
@@ -64,14 +93,14 @@ Public Class ExceptionTests
         Next
         Dim mail As Task(Of String) = Task.Run(Function() ReceiveMail(smtp))
 
-        ExceptionPublisher.Publish(Thrown(), New NameValueCollection From {{"Order Id", "7"}})
+        ExceptionPublisher.Publish(Thrown(), New NameValueCollection From {{"Order Id", "7"}, {"2nd Try", "yes"}, {"Note", Nothing}})
 
         Dim xml As String = File.ReadAllText("exceptionlog.xml")
         Assert.Contains("<Message>outer failure</Message>", xml)
         Assert.Contains("<Order_Id>7</Order_Id>", xml)
         Dim row As DataRow = DataManager.GetDatset(New Odbc.OdbcCommand("SELECT * FROM ExceptionLog", New Odbc.OdbcConnection(connectionString))).Tables(0).Rows(0)
         Assert.Equal("outer failure", row("ShortMessage"))
-        Assert.Equal("<AdditionalInfo><Order_Id>7</Order_Id></AdditionalInfo>", row("AdditionalInfo"))
+        Assert.Equal("<AdditionalInfo><Order_Id>7</Order_Id><_x0032_nd_Try>yes</_x0032_nd_Try><Note></Note></AdditionalInfo>", row("AdditionalInfo"))
         Assert.Equal("Test", row("Environment"))
         Assert.Contains("Subject: Exception", mail.Result)
         Assert.Contains("Message: outer failure", mail.Result)

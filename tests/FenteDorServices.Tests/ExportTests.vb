@@ -32,6 +32,9 @@ Public Class ExportTests
         ExportManager.CreateTextFile(data, ExportManager.TextExportFormat.TabDelimited, "export.txt", False)
         Assert.Equal("ANATR" & vbTab & "Ana Trujillo" & vbTab & "10308" & vbTab & "ANATR", File.ReadAllLines("export.txt")(3))
         Assert.Equal(String.Join(Environment.NewLine, lines) & Environment.NewLine, ExportManager.DownloadAsText(data, ExportManager.TextExportFormat.CSV))
+        data.Tables("Customers").Rows(0)("CompanyName") = "Alfreds, Futterkiste"
+        ExportManager.CreateTextFile(data, ExportManager.TextExportFormat.CommaDelimited, "export.csv", False)
+        Assert.Equal("ALFKI,""Alfreds, Futterkiste"",10643,ALFKI", File.ReadAllLines("export.csv")(1))
 
         ExportManager.CreateXml(data, "export.xml", False)
         Assert.Contains("<OrderID>10308</OrderID>", File.ReadAllText("export.xml"))
@@ -39,12 +42,20 @@ Public Class ExportTests
         Dim printable As String = ExportManager.CreatePrintableVersion(data)
         Assert.Contains("<td>Company Name</td>", printable)
         Assert.Contains("<td>10692</td>", printable)
+        Assert.DoesNotContain("</table'>", printable)
+        Dim ordersFirst As New DataSet
+        ordersFirst.Tables.Add(data.Tables("Orders").Copy())
+        ordersFirst.Tables.Add(data.Tables("Customers").Copy())
+        ordersFirst.Relations.Add("CustomersOrders", ordersFirst.Tables("Customers").Columns("CustomerID"), ordersFirst.Tables("Orders").Columns("CustomerID"))
+        Assert.Contains("Value=""ANATR""", ExportManager.CreatePrintableVersion(ordersFirst))
     End Sub
 
     <Fact>
     Public Sub OfficeExportsWriteTablesAndPivotTables()
         Dim data As DataSet = Northwind()
         Dim pageFields As New StringCollection From {"CompanyName"}
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
 
         ExportManager.CreateXLTable(data, Path.GetFullPath("export.xls"), True)
         Dim workbook As String = File.ReadAllText("export.xls")
@@ -63,6 +74,8 @@ Public Class ExportTests
         Assert.Contains("<td>Alfreds</td>", ExportManager.DownloadAsExcelTable(data))
         Assert.Contains("xlRowField", ExportManager.DownloadAsXLPivotTable(data, pageFields))
         Assert.StartsWith("MIME-Version: 1.0", ExportManager.DownloadAsWordTable(data))
+        Assert.Equal("de-DE", Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
 
 End Class

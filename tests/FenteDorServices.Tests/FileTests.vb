@@ -19,6 +19,8 @@ Public Class FileTests
         FileManager.CopyFiles(source, target)
         Assert.True(FileManager.CompareFiles(first, Path.Combine(target, "a.txt")))
         Assert.False(FileManager.CompareFiles(first, Path.Combine(target, "b.txt")))
+        Assert.Throws(Of FileNotFoundException)(Function() FileManager.CompareFiles(first, Path.Combine(target, "none.txt")))
+        Assert.True(FileManager.AppendToFile(first, "three"))
         Assert.True(FileManager.MoveFile(Path.Combine(target, "c.txt"), Path.Combine(target, "d.txt")))
         Assert.True(FileManager.FileExists(Path.Combine(target, "d.txt")))
         Assert.True(FileManager.DeleteFile(Path.Combine(target, "d.txt")))

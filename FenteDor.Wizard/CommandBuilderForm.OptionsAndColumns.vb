@@ -307,7 +307,7 @@ Partial Public Class CommandBuilderForm
                     oraConnection.Open()
                     tvwColumns.Nodes.Clear()
                     tvwColumns.BeginUpdate()
-                    Dim oraCmdTable As New OracleCommand("Select * from " & TableName, oraConnection)
+                    Dim oraCmdTable As New OracleCommand("Select * from " & TableName.Replace("[", """").Replace("]", """"), oraConnection)
                     Dim readerOra As OracleDataReader = oraCmdTable.ExecuteReader
                     dtSchema = readerOra.GetSchemaTable
                     readerOra.Close()

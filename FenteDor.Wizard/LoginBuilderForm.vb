@@ -344,7 +344,7 @@ Public Class LoginBuilderForm
 
                     tvwColumns.Nodes.Clear()
                     tvwColumns.BeginUpdate()
-                    objOCCmd = New OracleCommand("Select * from " + TableName, objOCCon)
+                    objOCCmd = New OracleCommand("Select * from " + TableName.Replace("[", """").Replace("]", """"), objOCCon)
                     objOCDr = objOCCmd.ExecuteReader
                     Dim schemaTable As DataTable = objOCDr.GetSchemaTable
                     objOCDr.Close()

@@ -367,7 +367,7 @@ Public Class LookupBuilderForm
 
                     tvwColumns.Nodes.Clear()
                     tvwColumns.BeginUpdate()
-                    Dim oraCmd As New OracleCommand("Select * from " & TableName, oraConView)
+                    Dim oraCmd As New OracleCommand("Select * from " & TableName.Replace("[", """").Replace("]", """"), oraConView)
                     Dim oradr As OracleDataReader = oraCmd.ExecuteReader()
                     ''Get schema of table
                     Dim tblSchema As DataTable = oradr.GetSchemaTable

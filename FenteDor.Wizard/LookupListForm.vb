@@ -437,7 +437,7 @@ Public Class LookupListForm
                     DBConnection.ConnectionString = Program.ConnectionBuilderInstance.Connection.ConnectionString
                     DBConnection.Open()
                     'hack to gather column schema
-                    Command = New OracleClient.OracleCommand("Select * from " & TableName, DBConnection)
+                    Command = New OracleClient.OracleCommand("Select * from " & TableName.Replace("[", """").Replace("]", """"), DBConnection)
 
                     Dim Reader As OracleClient.OracleDataReader
                     Dim SchemaTable As DataTable

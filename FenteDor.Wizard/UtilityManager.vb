@@ -1620,7 +1620,7 @@ Public Class UtilityManager
                 Try
                     connection.ConnectionString = ConnectionBuilderInstance.Connection.ConnectionString
                     connection.Open()
-                    cmd = New OracleClient.OracleCommand("Select * from " + TableName, connection)
+                    cmd = New OracleClient.OracleCommand("Select * from " + TableName.Replace("[", """").Replace("]", """"), connection)
                     reader = cmd.ExecuteReader()
                     table = reader.GetSchemaTable
 
@@ -1894,7 +1894,7 @@ Public Class UtilityManager
                 Try
                     connection.ConnectionString = ConnectionBuilderInstance.Connection.ConnectionString
                     connection.Open()
-                    cmd = New OracleClient.OracleCommand("Select * from " + TableName, connection)
+                    cmd = New OracleClient.OracleCommand("Select * from " + TableName.Replace("[", """").Replace("]", """"), connection)
                     reader = cmd.ExecuteReader()
                     table = reader.GetSchemaTable
 

@@ -156,7 +156,7 @@ Public Class LoginBuilderForm
                     For Each objRow In schemaTable.Rows
                         ' Only routines of type PROCEDURE are listed, skipping names that start
                         ' with "sp_" or "dt_".
-                        If objRow.Item("ROUTINE_TYPE").ToString = "PROCEDURE" AndAlso objRow.Item("ROUTINE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso objRow.Item("ROUTINE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+                        If objRow.Item("ROUTINE_TYPE").ToString = "PROCEDURE" AndAlso Not objRow.Item("ROUTINE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not objRow.Item("ROUTINE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
                             objTableNode = New TreeNode
                             objTableNode.Text = objRow.Item("ROUTINE_NAME").ToString
                             objTableNode.ImageIndex = 1
@@ -200,7 +200,9 @@ Public Class LoginBuilderForm
                     Dim schemaTable As DataTable = dbOdConnect.GetSchema("Procedures")
 
                     For Each objRow In schemaTable.Rows
-                        If objRow.Item("PROCEDURE_NAME").ToString.Substring(1, 3) <> "sq_" AndAlso objRow.Item("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso objRow.Item("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+                        ' Access lists its hidden queries as ~sq_..., so "sq_" is looked for from the
+                        ' second character.
+                        If Mid(objRow.Item("PROCEDURE_NAME").ToString, 2, 3) <> "sq_" AndAlso Not objRow.Item("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not objRow.Item("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
                             objTableNode = New TreeNode
                             objTableNode.Text = objRow.Item("PROCEDURE_NAME").ToString
                             objTableNode.ImageIndex = 1
@@ -224,7 +226,7 @@ Public Class LoginBuilderForm
                     objRs = dbConnection.GetSchema("Procedures")
 
                     For Each objRow In objRs.Rows
-                        If objRow.Item("PROCEDURE_TYPE").ToString = "3" AndAlso objRow.Item("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso objRow.Item("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+                        If objRow.Item("PROCEDURE_TYPE").ToString = "3" AndAlso Not objRow.Item("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not objRow.Item("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
                             objTableNode = New TreeNode
                             objTableNode.Text = objRow.Item("PROCEDURE_NAME").ToString
                             objTableNode.ImageIndex = 1

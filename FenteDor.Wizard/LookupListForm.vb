@@ -188,7 +188,7 @@ Public Class LookupListForm
                             Continue For
                         End If
                         ' Skips names that start with "sys" in any case, such as sysdiagrams.
-                        If tablerow("TABLE_NAME").ToString.Substring(0, 3).ToUpper = "SYS" Then
+                        If tablerow("TABLE_NAME").ToString.StartsWith("SYS", StringComparison.OrdinalIgnoreCase) Then
                             Continue For
                         End If
 

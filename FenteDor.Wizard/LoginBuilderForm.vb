@@ -328,10 +328,10 @@ Public Class LoginBuilderForm
                         tvwColumns.Nodes.Add(objNode)
 
                     Next
-                    tvwColumns.EndUpdate()
                 Catch Exp As Exception
                     UtilityManager.DisplayException(Exp, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If objSConn.State = ConnectionState.Open Then objSConn.Close()
                     Me.Cursor = Cursors.Default
                 End Try
@@ -358,6 +358,8 @@ Public Class LoginBuilderForm
                         columnInfo.ColumnName = objRow("ColumnName").ToString
                         columnInfo.OracleDataType = CType(objRow.Item("ProviderType"), OracleType)
                         columnInfo.DataType = UtilityManager.GetNETTypeFromOracleType(columnInfo.OracleDataType.ToString())
+                        analysehaspk = False
+                        analysehasfk = False
                         Try
                             ' A failing key lookup is ignored so the column is still listed.
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -379,11 +381,11 @@ Public Class LoginBuilderForm
                         tvwColumns.Nodes.Add(objNode)
 
                     Next
-                    tvwColumns.EndUpdate()
 
                 Catch Exp As Exception
                     UtilityManager.DisplayException(Exp, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If objOCCon.State = ConnectionState.Open Then objOCCon.Close()
                     Me.Cursor = Cursors.Default
                 End Try
@@ -413,6 +415,8 @@ Public Class LoginBuilderForm
                         columnInfo.OdbcDataType = CType(objRow.Item("ProviderType"), OdbcType)
 
                         columnInfo.DataType = UtilityManager.GetNETTypeFromOdbcType(columnInfo.OdbcDataType.ToString())
+                        analysehaspk = False
+                        analysehasfk = False
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -432,10 +436,10 @@ Public Class LoginBuilderForm
                         objNode.Tag = columnInfo
                         tvwColumns.Nodes.Add(objNode)
                     Next
-                    tvwColumns.EndUpdate()
                 Catch Exp As Exception
                     UtilityManager.DisplayException(Exp, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If dbOdConnect.State = ConnectionState.Open Then dbOdConnect.Close()
                     Me.Cursor = Cursors.Default
                 End Try
@@ -465,6 +469,8 @@ Public Class LoginBuilderForm
                         columnInfo.ColumnSize = objRow("ColumnSize").ToString
                         columnInfo.OleDbDataType = CType(objRow.Item("ProviderType"), OleDbType)
                         columnInfo.DataType = UtilityManager.GetNETTypeFromOleDbType(columnInfo.OleDbDataType.ToString)
+                        analysehaspk = False
+                        analysehasfk = False
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -650,6 +656,8 @@ Public Class LoginBuilderForm
                         columnInfo.ColumnName = objRow("ColumnName").ToString
                         columnInfo.OracleDataType = CType(objRow.Item("ProviderType"), OracleType)
                         columnInfo.DataType = UtilityManager.GetNETTypeFromOracleType(columnInfo.OracleDataType.ToString())
+                        analysehaspk = False
+                        analysehasfk = False
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -702,6 +710,8 @@ Public Class LoginBuilderForm
                         columnInfo.ColumnName = objRow("ColumnName").ToString
                         columnInfo.OdbcDataType = CType(objRow.Item("ProviderType"), OdbcType)
                         columnInfo.DataType = UtilityManager.GetNETTypeFromOdbcType(columnInfo.OdbcDataType.ToString())
+                        analysehaspk = False
+                        analysehasfk = False
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
@@ -753,6 +763,8 @@ Public Class LoginBuilderForm
                         columnInfo.ColumnSize = objRow("ColumnSize").ToString
                         columnInfo.OleDbDataType = CType(objRow.Item("ProviderType"), OleDbType)
                         columnInfo.DataType = UtilityManager.GetNETTypeFromOleDbType(columnInfo.OleDbDataType.ToString)
+                        analysehaspk = False
+                        analysehasfk = False
                         Try
                             analysehaspk = SchemaManager.IsPrimaryKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)
                             analysehasfk = SchemaManager.IsForeignKey(Program.ConnectionBuilderInstance.Connection.OledbConnectionString, objRow("ColumnName").ToString, tvwTables.SelectedNode.Text)

@@ -472,6 +472,8 @@ Public Class LookupListForm
                         col.OracleDataType = CType(ColumnRow("ProviderType"), OracleClient.OracleType)
                         col.DataType = UtilityManager.GetNETTypeFromOracleType(col.OracleDataType.ToString)
 
+                        IsPrimary = False
+                        IsForeign = False
                         Try
                             IsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, ColumnRow("ColumnName").ToString, TableName)
                             IsForeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, ColumnRow("ColumnName").ToString, TableName)
@@ -544,6 +546,8 @@ Public Class LookupListForm
                         col.OdbcDataType = CType(ColumnRow("ProviderType"), Odbc.OdbcType)
                         col.DataType = UtilityManager.GetNETTypeFromOdbcType(col.OdbcDataType.ToString)
 
+                        IsPrimary = False
+                        IsForeign = False
                         Try
                             IsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, ColumnRow("ColumnName").ToString, TableName)
                             IsForeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, ColumnRow("ColumnName").ToString, TableName)
@@ -614,6 +618,8 @@ Public Class LookupListForm
                         col.OleDbDataType = CType(ColumnRow("ProviderType"), OleDb.OleDbType)
                         col.DataType = UtilityManager.GetNETTypeFromOleDbType(col.OleDbDataType.ToString)
 
+                        IsPrimary = False
+                        IsForeign = False
                         Try
                             IsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, ColumnRow("ColumnName").ToString, TableName)
                             IsForeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, ColumnRow("ColumnName").ToString, TableName)

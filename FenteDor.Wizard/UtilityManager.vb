@@ -1648,6 +1648,8 @@ Public Class UtilityManager
                         ' matching enum.
                         col.OracleDataType = DirectCast(row("ProviderType"), OracleClient.OracleType)
                         col.DataType = GetNETTypeFromOracleType(col.OracleDataType.ToString)
+                        primaryKey = False
+                        foreignKey = False
                         Try
                             primaryKey = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, TableName)
 
@@ -1725,6 +1727,8 @@ Public Class UtilityManager
                         End Try
                         col.OdbcDataType = DirectCast(row("ProviderType"), Odbc.OdbcType)
                         col.DataType = GetNETTypeFromOdbcType(col.OdbcDataType.ToString)
+                        primaryKey = False
+                        foreignKey = False
                         Try
                             primaryKey = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, TableName)
 
@@ -1801,6 +1805,8 @@ Public Class UtilityManager
                         End Try
                         col.OleDbDataType = DirectCast(row("ProviderType"), OleDb.OleDbType)
                         col.DataType = GetNETTypeFromOleDbType(col.OleDbDataType.ToString)
+                        primaryKey = False
+                        foreignKey = False
                         Try
                             primaryKey = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, row("ColumnName").ToString, TableName)
 

@@ -1417,15 +1417,16 @@ Public Class UtilityManager
         result.RelationshipList.Add(relationship)
 
         ' Parameter markers follow the provider: a ":p" prefix for Oracle, a positional "?"
-        ' for ODBC, and "@" otherwise.
+        ' for ODBC, and "@" otherwise. The child's foreign key column is matched against a
+        ' parameter named after the parent's key column.
         Select Case result.Provider
 
             Case EnumerationManager.ProviderType.Oracle
-                whereClause = whereClause + PKColumn.ColumnName + " = :p" + PKColumn.ColumnName + " AND "
+                whereClause = whereClause + FKColumn.ColumnName + " = :p" + PKColumn.ColumnName + " AND "
             Case EnumerationManager.ProviderType.ODBC
-                whereClause = whereClause + PKColumn.ColumnName + " = ? AND "
+                whereClause = whereClause + FKColumn.ColumnName + " = ? AND "
             Case Else
-                whereClause = whereClause + PKColumn.ColumnName + " = @" + PKColumn.ColumnName + " AND "
+                whereClause = whereClause + FKColumn.ColumnName + " = @" + PKColumn.ColumnName + " AND "
 
         End Select
         SQL = SQL.Remove(SQL.Length - 2, 2) + " From " + ChildDataSource.DLClass.SelectCommand.TableBaseName

@@ -193,8 +193,9 @@ Partial Public Class SearchScreenBuilderForm
                 ' No external DTDs or entities are fetched while loading the lookup file.
                 lookupDocument.XmlResolver = Nothing
 
-                ' If the lookup file is missing or unreadable, LookupClass keeps its previous
-                ' value and the edit still stands.
+                ' LookupClass is cleared first, so if the lookup file is missing or unreadable, it
+                ' stays empty and the edit still stands. Load errors are shown to the user.
+                Me.grdSearchScreenBuilder.Rows.Item(e.RowIndex).Cells(6).Value = ""
                 Try
                     'build the file
                     Dim xmlReference As String = UtilityManager.GetProjectDirectory(ProjectName) & "\Lookup\" & Me.grdSearchScreenBuilder.Rows.Item(e.RowIndex).Cells(5).Value & ".xml"
@@ -205,7 +206,7 @@ Partial Public Class SearchScreenBuilderForm
                         Me.grdSearchScreenBuilder.Rows.Item(e.RowIndex).Cells(6).Value = classNode.Value
                     End If
                 Catch ex As Exception
-                    'do nothing
+                    UtilityManager.DisplayException(ex, Me)
                 End Try
 
             End If

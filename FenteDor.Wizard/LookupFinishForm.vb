@@ -199,8 +199,8 @@ Public Class LookupFinishForm
                 fileName = UtilityManager.GetProjectDirectory(ProjectName) & "\Lookup\" & Me.txtName.Text & ".xml"
         End Select
 
-        ' The duplicate-file check runs only for new definitions, so editing can save over the
-        ' definition's own file.
+        ' The duplicate-file check runs for new definitions, and for an edit only when its name is
+        ' changed, so editing can save over the definition's own file.
         If (Program.ConnectionBuilderInstance.ExistingLookupDataSource Is Nothing) _
             AndAlso (Program.ConnectionBuilderInstance.ExistingLoginDataSource Is Nothing) Then
 
@@ -216,6 +216,11 @@ Public Class LookupFinishForm
                 Me.txtName.Focus()
                 Return False
             End If
+        ElseIf System.IO.File.Exists(fileName) AndAlso Not String.Equals(If(Program.ConnectionBuilderInstance.ExistingLookupDataSource IsNot Nothing, Program.ConnectionBuilderInstance.ExistingLookupDataSource.Name, Program.ConnectionBuilderInstance.ExistingLoginDataSource.Name), Me.txtName.Text, StringComparison.OrdinalIgnoreCase) Then
+
+            MessageBox.Show("Data source already exists")
+            Me.txtName.Focus()
+            Return False
         End If
 
         Return True

@@ -39,6 +39,31 @@ Public Class FlowTests
     End Sub
 
     <Fact>
+    Public Sub SelectCommandJoinsCompositeKeysAndKeepsAnUntickedKeyInItsColumns()
+        Ui.Behind(EnumerationManager.DataSourceType.DataEntry, "FlowSelect")
+        Program.CommandBuilderInstance = Ui.Open(Function() New CommandBuilderForm())
+        Dim builder = Program.CommandBuilderInstance
+        Dim orderId As New ColumnManager With {.ColumnName = "OrderID", .DataType = "System.Int32", .IsPrimaryKey = True}
+        ' Picking the table asks the database for its columns (the client's error here), so
+        ' they are listed as it would list them: two key columns, then one more, all ticked.
+        Ui.Run(Sub()
+                   builder.tvwTables.SelectedNode = builder.tvwTables.Nodes.Add("Order Details")
+                   For Each column In {orderId, New ColumnManager With {.ColumnName = "ProductID", .DataType = "System.Int32", .IsPrimaryKey = True},
+                                       New ColumnManager With {.ColumnName = "Quantity", .DataType = "System.Int16"}}
+                       builder.tvwColumns.Nodes.Add(New TreeNode(column.ColumnName) With {.Tag = column, .Checked = True})
+                   Next
+               End Sub)
+        Ui.Click(builder.btnNext)
+        Dim command = Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand
+        Assert.Equal("Select OrderID,ProductID,Quantity From [Order Details] Where OrderID = @OrderID AND ProductID = @ProductID", command.CommandText)
+        ' Built again with the first key unticked, that key stays in the columns that bind the Where.
+        Ui.Run(Sub() builder.tvwColumns.Nodes(0).Checked = False)
+        Ui.Click(builder.btnNext)
+        Assert.Equal("Select ProductID,Quantity From [Order Details] Where OrderID = @OrderID AND ProductID = @ProductID", command.CommandText)
+        Assert.Contains(orderId, command.ColumList)
+    End Sub
+
+    <Fact>
     Public Sub LookupSelectionOpensTheLookupBuilderForStoredProcedures()
         Ui.Behind(EnumerationManager.DataSourceType.Lookup, "FlowLookup")
         Dim selection = Ui.Open(Function() New SingleLookupSelectionForm())
@@ -109,6 +134,32 @@ Public Class FlowTests
         Assert.Equal({"Data source already exists"}, Ui.Click(finish.bntFinish).ToArray())
     End Sub
 
+    <Theory>
+    <InlineData("DataSource", "DataEntry")>
+    <InlineData("Lookup", "Lookup")>
+    Public Sub ReopenedDefinitionFinishRefusesTheNameOfAnotherOne(ByVal root As String, ByVal folder As String)
+        Dim project As String = "FlowRename" & root
+        Dim saved As String = Ui.ProjectFile(project, folder, "Saved")
+        Dim other As String = Ui.ProjectFile(project, folder, "Other")
+        Directory.CreateDirectory(Path.GetDirectoryName(saved))
+        File.Copy(Definitions.Write(root, "Saved"), saved, True)
+        File.Copy(Definitions.Write(root, "Other"), other, True)
+        Dim before As String = File.ReadAllText(other)
+        Ui.Behind(If(root = "Lookup", EnumerationManager.DataSourceType.Lookup, EnumerationManager.DataSourceType.DataEntry), project, saved)
+        Dim finish = Ui.Open(Of WizardTemplate)(Function()
+                                                    If root = "Lookup" Then
+                                                        Program.LookupFinishInstance = New LookupFinishForm()
+                                                        Return Program.LookupFinishInstance
+                                                    End If
+                                                    Program.FinishInstance = New FinishForm()
+                                                    Return Program.FinishInstance
+                                                End Function)
+        If root = "Lookup" Then Ui.Type(finish, "txtClassName", "SavedClass")
+        Ui.Type(finish, "txtName", "Other")
+        Assert.Equal({"Data source already exists"}, Ui.Click(finish.bntFinish).ToArray())
+        Assert.Equal(before, File.ReadAllText(other))
+    End Sub
+
     <Fact>
     Public Sub DataEntryFinishWritesTheDefinitionAndRunsTheStoredProcedureScript()
         Dim project As String = "FlowFinish"
@@ -139,6 +190,48 @@ Public Class FlowTests
         ' Previous goes back to the child data source screen.
         Ui.Click(finish.btnPrevious)
         Assert.Equal({"ChildDataSourceFormBuilder"}, Ui.VisibleScreens().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ChildRelationsFilterTheChildOnItsOwnColumnAndRemoveWithTheirChild()
+        ' The child OrderLines (key LineID, foreign key OrderRef) is saved in the project, and the
+        ' reopened parent (key OrderID) holds one relation from its OrderID to OrderRef.
+        Dim project As String = "FlowChild"
+        Dim childFile As String = Ui.ProjectFile(project, "DataEntry", "OrderLines")
+        Directory.CreateDirectory(Path.GetDirectoryName(childFile))
+        Dim lineId As New ColumnManager With {.ColumnName = "LineID", .DataType = "System.Int32", .IsPrimaryKey = True}
+        Dim orderRef As New ColumnManager With {.ColumnName = "OrderRef", .DataType = "System.Int32", .IsForeignKey = True}
+        Dim orderId As New ColumnManager With {.ColumnName = "OrderID", .DataType = "System.Int32", .IsPrimaryKey = True}
+        Dim child As New DataSourceManager With {.Name = "OrderLines", .BLClass = New BLClassManager With {.ClassName = "OrderLine"},
+            .DataEntryFormClass = New FormClassManager With {.PLMappingList = New List(Of PLMappingManager)},
+            .DLClass = New DLClassManager With {.ClassName = "DLOrderLine", .Connection = Definitions.Connection(), .SelectCommand = New CommandManager With {.ObjectName = "OrderLines"}}}
+        child.DLClass.SelectCommand.ColumList.AddRange({lineId, orderRef})
+        Using writer As New StreamWriter(childFile)
+            Call New System.Xml.Serialization.XmlSerializer(GetType(DataSourceManager)).Serialize(writer, child)
+        End Using
+        Dim form = Ui.Behind(EnumerationManager.DataSourceType.DataEntry, project)
+        Ui.Run(Sub()
+                   form.DataSource.DLClass.SelectCommand = New CommandManager
+                   form.DataSource.DLClass.SelectCommand.ColumList.AddRange({orderId, New ColumnManager With {.ColumnName = "Name", .DataType = "System.String"}})
+                   form.ExistingDataSource = New DataSourceManager With {.ChildDataSources = New List(Of ChildDataSourceManager) From {
+                       New ChildDataSourceManager With {.Name = "OrderLines", .ChildTable = "OrderLines", .CollectionClassName = "OrderLineCollection",
+                           .RelationshipList = New List(Of RelationManager) From {New RelationManager With {.ParentColumn = orderId, .ChildColumn = orderRef}}}}}
+               End Sub)
+        Program.ChildDataSourceInstance = Ui.Open(Function() New ChildDataSourceFormBuilder())
+        Dim children = Program.ChildDataSourceInstance
+        Dim built = form.DataSource.ChildDataSources
+        Assert.Equal("Select LineID From OrderLines Where OrderRef = @OrderID", Assert.Single(built).CommandText)
+        ' A second relation of the same child, added without choosing the child again.
+        Ui.Run(Sub()
+                   children.tvwParentColumns.SelectedNode = children.tvwParentColumns.Nodes("Name")
+                   children.tvwChildColumns.SelectedNode = children.tvwChildColumns.Nodes("LineID")
+               End Sub)
+        Ui.Click(children.btnAdd)
+        Assert.Equal("Select LineID From OrderLines Where LineID = @Name", built(1).CommandText)
+        ' Removing the first relation takes its child out of the data source.
+        Ui.Run(Sub() children.tvwRelation.SelectedNode = children.tvwRelation.Nodes(0))
+        Ui.Click(children.btnRemove)
+        Assert.Equal("Select LineID From OrderLines Where LineID = @Name", Assert.Single(built).CommandText)
     End Sub
 
     <Fact>

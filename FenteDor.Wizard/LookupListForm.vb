@@ -104,8 +104,8 @@ Public Class LookupListForm
                 ' Orders.ShipName,Orders.OrderID From Orders".
                 Dim FromClause As New StringBuilder("Select ")
 
-                FromClause.Append(LookupListGrid.Rows(i).Cells(1).Value & ",")
-                FromClause.Append(LookupListGrid.Rows(i).Cells(2).Value & " From ")
+                FromClause.Append(BracketColumn(LookupListGrid.Rows(i).Cells(1).Value) & ",")
+                FromClause.Append(BracketColumn(LookupListGrid.Rows(i).Cells(2).Value) & " From ")
 
                 ' This uses the same space rule as GetColumnTables, so the bracketed prefix in the
                 ' column names matches the FROM table. For example, "Order Details" gives "Select
@@ -729,6 +729,18 @@ Public Class LookupListForm
 
         Return (NewColumnName)
 
+    End Function
+
+    ''' <summary>
+    ''' Brackets the column part of "Table.Column" when it holds a space, so "Orders.Ship Name"
+    ''' becomes "Orders.[Ship Name]".
+    ''' </summary>
+    Private Function BracketColumn(ByVal ColumnName As Object) As String
+        Dim Name As String = GetColumnName(ColumnName)
+        If Name.IndexOf(" ") = -1 Then
+            Return ColumnName.ToString
+        End If
+        Return ColumnName.ToString.Remove(ColumnName.ToString.Length - Name.Length) & "[" & Name & "]"
     End Function
 
     ''' <summary>

@@ -356,7 +356,7 @@ Public Class RolesBuilderForm
                     For Each drowColumns In tblColumns.Rows
                         ' Only rows whose PROCEDURE_TYPE reads "3" are listed, with the same "sp_"
                         ' and "dt_" exclusions as SQL Server.
-                        If drowColumns("PROCEDURE_TYPE").ToString = "3" AndAlso drowColumns("PROCEDURE_NAME").ToString.Substring(0, 3) <> "sp_" AndAlso drowColumns("PROCEDURE_NAME").ToString.Substring(0, 3) <> "dt_" Then
+                        If drowColumns("PROCEDURE_TYPE").ToString = "3" AndAlso Not drowColumns("PROCEDURE_NAME").ToString.StartsWith("sp_", StringComparison.Ordinal) AndAlso Not drowColumns("PROCEDURE_NAME").ToString.StartsWith("dt_", StringComparison.Ordinal) Then
                             TreeNode = New TreeNode
                             TreeNode.Text = drowColumns("PROCEDURE_NAME").ToString
                             TreeNode.ImageIndex = 1

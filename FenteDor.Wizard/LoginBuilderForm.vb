@@ -1133,7 +1133,7 @@ Public Class LoginBuilderForm
                                         ' member name rather than its number. A non-numeric value
                                         ' throws and is reported by the Catch below.
                                         ParameterRow.DataType = UtilityManager.GetEnumFromValue(SchemaManager.GetDataType(Long.Parse((objTemprow("DATA_TYPE").ToString)))).ToString("G")
-                                        ParameterRow.NetDataType = UtilityManager.GetNETTypeFromOdbcType(ParameterRow.DataType)
+                                        ParameterRow.NetDataType = UtilityManager.GetNETTypeFromOleDbType(ParameterRow.DataType)
 
                                         Select Case objTemprow("PARAMETER_TYPE").ToString
                                             Case "1"

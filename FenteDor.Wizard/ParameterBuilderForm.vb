@@ -513,7 +513,7 @@ Public Class ParameterBuilderForm : Inherits WizardTemplate
                                     ' throws, the Catch below displays it, and rows added earlier
                                     ' stay in the dataset.
                                     newRow.DataType = SchemaManager.GetDataType(Long.Parse(drow2("DATA_TYPE").ToString)).ToString("G")
-                                    newRow.NetDataType = UtilityManager.GetNETTypeFromOdbcType(newRow.DataType)
+                                    newRow.NetDataType = UtilityManager.GetNETTypeFromOleDbType(newRow.DataType)
                                     Select Case drow2("PARAMETER_TYPE").ToString
                                         Case "1"
                                             newRow.Direction = ParameterDirection.Input.ToString("G")

@@ -513,6 +513,8 @@ Public Class RolesBuilderForm
                         colColumnManager.ColumnName = drowColumns("ColumnName").ToString()
                         colColumnManager.OracleDataType = drowColumns("ProviderType")
                         colColumnManager.DataType = GetNETTypeFromOracleType(colColumnManager.OracleDataType.ToString)
+                        bolIsPrimary = False
+                        BolIsforeign = False
                         ' Lookup errors are swallowed so that a failure on one column does not
                         ' stop the rest of the list from loading.
                         Try
@@ -594,6 +596,8 @@ Public Class RolesBuilderForm
                         colColumnManager.ColumnName = drowColumns("ColumnName").ToString()
                         colColumnManager.OdbcDataType = drowColumns("ProviderType")
                         colColumnManager.DataType = GetNETTypeFromOdbcType(colColumnManager.OdbcDataType.ToString)
+                        bolIsPrimary = False
+                        BolIsforeign = False
                         Try
                             bolIsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
                             BolIsforeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
@@ -673,6 +677,8 @@ Public Class RolesBuilderForm
                         colColumnManager.OleDbDataType = drowColumns("ProviderType")
                         colColumnManager.DataType = GetNETTypeFromOleDbType(colColumnManager.OleDbDataType.ToString)
 
+                        bolIsPrimary = False
+                        BolIsforeign = False
                         Try
                             bolIsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
                             BolIsforeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
@@ -917,6 +923,8 @@ Public Class RolesBuilderForm
                         colColumnManager.ColumnName = drowColumns("ColumnName").ToString()
                         colColumnManager.OracleDataType = drowColumns("ProviderType")
                         colColumnManager.DataType = GetNETTypeFromOracleType(colColumnManager.OracleDataType.ToString)
+                        bolIsPrimary = False
+                        BolIsforeign = False
                         Try
                             bolIsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
                             BolIsforeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
@@ -997,6 +1005,8 @@ Public Class RolesBuilderForm
                         colColumnManager.OdbcDataType = drowColumns("ProviderType")
                         colColumnManager.DataType = GetNETTypeFromOdbcType(colColumnManager.OdbcDataType.ToString)
 
+                        bolIsPrimary = False
+                        BolIsforeign = False
                         Try
                             bolIsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
                             BolIsforeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
@@ -1078,6 +1088,8 @@ Public Class RolesBuilderForm
                         colColumnManager.OleDbDataType = drowColumns("ProviderType")
                         colColumnManager.DataType = GetNETTypeFromOleDbType(colColumnManager.OleDbDataType.ToString)
 
+                        bolIsPrimary = False
+                        BolIsforeign = False
                         Try
                             bolIsPrimary = SchemaManager.IsPrimaryKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)
                             BolIsforeign = SchemaManager.IsForeignKey(ConnectionBuilderInstance.Connection.OledbConnectionString, drowColumns("ColumnName").ToString, Me.tvwTables.SelectedNode.Text)

@@ -178,6 +178,7 @@ Public Class TableXSDRelationsForm
     Private Sub CreateSQLServerTables()
         For Each _Table As TableClass In Tables
             Dim sb As New System.Text.StringBuilder
+            Dim pk As New List(Of String)
             For Each _Column As ColumnClass In _Table.Columns
 
                 sb.Append("[" & _Column.ColumnName & "] ")
@@ -195,13 +196,17 @@ Public Class TableXSDRelationsForm
                 End If
                 sb.Append(" ")
                 If _Column.IsPrimaryKey Then
-                    sb.Append("PRIMARY KEY, ")
+                    pk.Add("[" & _Column.ColumnName & "]")
+                    sb.Append(", ")
                 ElseIf _Column.Nullable = False Then
                     sb.Append("NOT NULL, ")
                 Else
                     sb.Append(", ")
                 End If
             Next
+            If pk.Count > 0 Then
+                sb.Append("PRIMARY KEY (" & String.Join(", ", pk.ToArray()) & "), ")
+            End If
             Dim SQL As String = sb.ToString
             SQL = SQL.Remove(sb.ToString.TrimEnd.Length - 1, 1)
             SQL = "CREATE Table [" & _Table.TableName & "] (" & SQL & ")"

@@ -289,4 +289,94 @@ Public Class FlowTests
         Assert.Null(Program.ConnectionBuilderInstance)
     End Sub
 
+    ' ---- The parameter, roles and table relations screens ----
+
+    <Fact>
+    Public Sub SqlTextCommandsKeepTheParametersNamedInTheirText()
+        Dim dl = Ui.Behind(EnumerationManager.DataSourceType.DataEntry, "FlowSqlText").DataSource.DLClass
+        dl.SelectCommand = New CommandManager With {.CommandType = EnumerationManager.CommandType.SQL, .CommandText = "select * from Shippers where ShipperID = @ShipperID"}
+        dl.SearchCommand = New CommandManager With {.CommandType = EnumerationManager.CommandType.SQL, .CommandText = "select * from Shippers"}
+        dl.UpdateCommand = New CommandManager With {.CommandType = EnumerationManager.CommandType.SQL, .CommandText = "update Shippers set CompanyName = @CompanyName where ShipperID = @ShipperID"}
+        dl.InsertCommand = New CommandManager With {.CommandType = EnumerationManager.CommandType.SQL, .CommandText = "insert into Shippers (CompanyName, Phone) values (@CompanyName, @Phone)"}
+        dl.DeleteCommand = Nothing
+        ' As the command screen's Next does.
+        Dim parameters = Ui.Open(Function()
+                                     Program.ParameterBuilderInstance = New ParameterBuilderForm()
+                                     Program.ParameterBuilderInstance.SetupParamersGrid()
+                                     Return Program.ParameterBuilderInstance
+                                 End Function)
+        ' The user types each parameter's type into the grids and goes on.
+        Ui.Run(Sub()
+                   For Each grid In {parameters.grdSelectParameters, parameters.grdUpdateParameters, parameters.grdInsertParameters}
+                       For Each row As DataRow In CType(grid.DataSource, DataTable).Rows
+                           row("DataType") = "NVarChar"
+                           row("NetDataType") = "System.String"
+                       Next
+                   Next
+               End Sub)
+        Ui.Click(parameters.btnNext)
+        Assert.Equal({"CompanyName", "ShipperID"}, dl.UpdateCommand.ParameterList.Select(Function(p) p.SourceColumn).ToArray())
+        Assert.Equal({"@CompanyName", "@Phone"}, dl.InsertCommand.ParameterList.Select(Function(p) p.Name).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SearchWithoutOperatorsLosesItsEarlierCriteria()
+        Dim dl = Ui.Behind(EnumerationManager.DataSourceType.DataEntry, "FlowSearch").DataSource.DLClass
+        Dim name As New ColumnManager With {.ColumnName = "CompanyName", .DataType = "System.String", .SqlDataType = SqlDbType.NVarChar, .IsSelected = True}
+        ' The command screen with the search column ticked, and the commands it hands on.
+        Program.CommandBuilderInstance = Ui.Open(Function() New CommandBuilderForm())
+        Ui.Run(Sub()
+                   Program.CommandBuilderInstance.Hide()
+                   Program.CommandBuilderInstance.tvwSearchColumns.Nodes.Add(New TreeNode("CompanyName") With {.Tag = name, .Checked = True})
+               End Sub)
+        dl.SelectCommand = New CommandManager With {.ObjectName = "Shippers"}
+        dl.SelectCommand.ColumList.Add(New ColumnManager With {.ColumnName = "ShipperID", .DataType = "System.Int32", .SqlDataType = SqlDbType.Int, .IsPrimaryKey = True})
+        dl.SearchCommand = New CommandManager With {.ObjectName = "Shippers"}
+        dl.SearchCommand.ColumList.Add(name)
+        dl.UpdateCommand = Nothing
+        dl.InsertCommand = Nothing
+        dl.DeleteCommand = Nothing
+        Dim parameters = Ui.Open(Function()
+                                     Program.ParameterBuilderInstance = New ParameterBuilderForm()
+                                     Program.ParameterBuilderInstance.SetupParamersGrid()
+                                     Return Program.ParameterBuilderInstance
+                                 End Function)
+        Dim criteria = CType(parameters.grdSearchParameters.DataSource, DataTable)
+        Ui.Run(Sub() criteria.Rows(0)("Operator") = "=")
+        Ui.Click(parameters.btnNext)
+        Assert.Equal("Select CompanyName From Shippers Where CompanyName = @CompanyName", dl.SearchCommand.CommandText)
+        ' Back on this screen the user takes the operator away again.
+        Ui.Click(Program.BLMappingBuilderInstance.btnPrevious)
+        Ui.Run(Sub() criteria.Rows(0)("Operator") = DBNull.Value)
+        Ui.Click(parameters.btnNext)
+        Assert.Equal("Select CompanyName From Shippers", dl.SearchCommand.CommandText)
+    End Sub
+
+    <Fact>
+    Public Sub RolesNextStaysWhileTheChosenTableHasNoColumnsChosen()
+        Ui.Behind(EnumerationManager.DataSourceType.Login, "FlowRoles")
+        Dim roles = Ui.Open(Function() New RolesBuilderForm())
+        Program.RolesBuilderInstance = roles
+        ' Choosing the table reads its columns from the database, which shows the client's error.
+        Ui.Run(Sub()
+                   roles.tvwTables.Nodes.Add("UserRoles")
+                   roles.tvwTables.SelectedNode = roles.tvwTables.Nodes(0)
+               End Sub)
+        Assert.Equal({"A user id column must be selected"}, Ui.Click(roles.btnNext).ToArray())
+        Assert.Equal({"RolesBuilderForm"}, Ui.VisibleScreens().ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TableRelationsFinishShowsWhyNoDefinitionWasWritten()
+        Ui.Behind(EnumerationManager.DataSourceType.DataEntry, "FlowRelations")
+        ' As the table list's Next does; the relations themselves are read through OleDb and stay empty.
+        Dim relations = Ui.Open(Function()
+                                    Program.TableRelationsInstance = New TableRelationsForm() With {.TableList = New Specialized.StringCollection From {"Shippers"}}
+                                    Return Program.TableRelationsInstance
+                                End Function)
+        ' Each table is read from SQL Server, which does not answer here.
+        Assert.Contains("SNI", Assert.Single(Ui.Click(relations.bntFinish)))
+        Assert.Null(Program.ConnectionBuilderInstance)
+    End Sub
+
 End Class

@@ -88,4 +88,13 @@ Public Class StartTests
         Assert.Equal({"ConnectionBuilderForm"}, Ui.VisibleScreens().ToArray())
     End Sub
 
+    <Fact>
+    Public Sub MainShowsWhyADefinitionCannotBeOpened()
+        Dim missing As String = Path.Combine(Path.GetTempPath(), "Missing-definition.xml")
+        File.Delete(missing)
+        Ui.Start(Program.WizardEnum.Datasource, "Missing", missing)
+        Assert.Contains("Missing-definition.xml", Assert.Single(Ui.Shown))
+        Assert.Empty(Ui.VisibleScreens())
+    End Sub
+
 End Class

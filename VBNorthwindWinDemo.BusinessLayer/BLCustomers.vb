@@ -487,7 +487,9 @@ Public Class BLCustomers
     Private Sub DataPortal_Fetch(ByVal criteria As Criteria)
         Using dr As SafeDataReader = New SafeDataReader( _
             DLCustomers.GetSelectOneReader(criteria.CustomerID))
-            dr.Read()
+            If Not dr.Read() Then
+                Throw New ArgumentException("Customer not found")
+            End If
             With dr
                 mCustomerID = .GetString("CustomerID")
                 mCompanyName = .GetString("CompanyName")

@@ -1031,7 +1031,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.CustomerIDTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "CustomerID", true));
             this.CustomerIDTextBox.Location = new System.Drawing.Point(129, 38);
-            this.CustomerIDTextBox.Name = "CustomerIDLabel";
+            this.CustomerIDTextBox.Name = "CustomerIDTextBox";
             this.CustomerIDTextBox.Size = new System.Drawing.Size(240, 20);
             this.CustomerIDTextBox.TabIndex = 2;
             // 
@@ -1048,7 +1048,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.CompanyNameTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "CompanyName", true));
             this.CompanyNameTextBox.Location = new System.Drawing.Point(129, 66);
-            this.CompanyNameTextBox.Name = "CompanyNameLabel";
+            this.CompanyNameTextBox.Name = "CompanyNameTextBox";
             this.CompanyNameTextBox.Size = new System.Drawing.Size(240, 20);
             this.CompanyNameTextBox.TabIndex = 3;
             // 
@@ -1065,7 +1065,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.ContactNameTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "ContactName", true));
             this.ContactNameTextBox.Location = new System.Drawing.Point(129, 94);
-            this.ContactNameTextBox.Name = "ContactNameLabel";
+            this.ContactNameTextBox.Name = "ContactNameTextBox";
             this.ContactNameTextBox.Size = new System.Drawing.Size(240, 20);
             this.ContactNameTextBox.TabIndex = 4;
             // 
@@ -1082,7 +1082,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.ContactTitleTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "ContactTitle", true));
             this.ContactTitleTextBox.Location = new System.Drawing.Point(129, 122);
-            this.ContactTitleTextBox.Name = "ContactTitleLabel";
+            this.ContactTitleTextBox.Name = "ContactTitleTextBox";
             this.ContactTitleTextBox.Size = new System.Drawing.Size(240, 20);
             this.ContactTitleTextBox.TabIndex = 5;
             // 
@@ -1099,7 +1099,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.AddressTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "Address", true));
             this.AddressTextBox.Location = new System.Drawing.Point(129, 150);
-            this.AddressTextBox.Name = "AddressLabel";
+            this.AddressTextBox.Name = "AddressTextBox";
             this.AddressTextBox.Size = new System.Drawing.Size(240, 20);
             this.AddressTextBox.TabIndex = 6;
             // 
@@ -1116,7 +1116,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.CityTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "City", true));
             this.CityTextBox.Location = new System.Drawing.Point(129, 178);
-            this.CityTextBox.Name = "CityLabel";
+            this.CityTextBox.Name = "CityTextBox";
             this.CityTextBox.Size = new System.Drawing.Size(240, 20);
             this.CityTextBox.TabIndex = 7;
             // 
@@ -1133,7 +1133,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.RegionTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "Region", true));
             this.RegionTextBox.Location = new System.Drawing.Point(129, 206);
-            this.RegionTextBox.Name = "RegionLabel";
+            this.RegionTextBox.Name = "RegionTextBox";
             this.RegionTextBox.Size = new System.Drawing.Size(240, 20);
             this.RegionTextBox.TabIndex = 8;
             // 
@@ -1150,7 +1150,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.PostalCodeTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "PostalCode", true));
             this.PostalCodeTextBox.Location = new System.Drawing.Point(129, 234);
-            this.PostalCodeTextBox.Name = "PostalCodeLabel";
+            this.PostalCodeTextBox.Name = "PostalCodeTextBox";
             this.PostalCodeTextBox.Size = new System.Drawing.Size(240, 20);
             this.PostalCodeTextBox.TabIndex = 9;
             // 
@@ -1167,7 +1167,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.CountryTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "Country", true));
             this.CountryTextBox.Location = new System.Drawing.Point(129, 262);
-            this.CountryTextBox.Name = "CountryLabel";
+            this.CountryTextBox.Name = "CountryTextBox";
             this.CountryTextBox.Size = new System.Drawing.Size(240, 20);
             this.CountryTextBox.TabIndex = 10;
             // 
@@ -1184,7 +1184,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.PhoneTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "Phone", true));
             this.PhoneTextBox.Location = new System.Drawing.Point(129, 290);
-            this.PhoneTextBox.Name = "PhoneLabel";
+            this.PhoneTextBox.Name = "PhoneTextBox";
             this.PhoneTextBox.Size = new System.Drawing.Size(240, 20);
             this.PhoneTextBox.TabIndex = 11;
             // 
@@ -1201,7 +1201,7 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
             // 
             this.FaxTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLCustomersBindingSource, "Fax", true));
             this.FaxTextBox.Location = new System.Drawing.Point(129, 318);
-            this.FaxTextBox.Name = "FaxLabel";
+            this.FaxTextBox.Name = "FaxTextBox";
             this.FaxTextBox.Size = new System.Drawing.Size(240, 20);
             this.FaxTextBox.TabIndex = 12;
             // 

@@ -90,7 +90,7 @@ partial class ProductsDataEntryForm
         // 
         this.ProductIDTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "ProductID", true));
         this.ProductIDTextBox.Location = new System.Drawing.Point(129, 38);
-        this.ProductIDTextBox.Name = "ProductIDLabel";
+        this.ProductIDTextBox.Name = "ProductIDTextBox";
         this.ProductIDTextBox.Size = new System.Drawing.Size(240, 20);
         this.ProductIDTextBox.TabIndex = 2;
         // 
@@ -107,7 +107,7 @@ partial class ProductsDataEntryForm
         // 
         this.ProductNameTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "ProductName", true));
         this.ProductNameTextBox.Location = new System.Drawing.Point(129, 66);
-        this.ProductNameTextBox.Name = "ProductNameLabel";
+        this.ProductNameTextBox.Name = "ProductNameTextBox";
         this.ProductNameTextBox.Size = new System.Drawing.Size(240, 20);
         this.ProductNameTextBox.TabIndex = 3;
         // 
@@ -133,7 +133,7 @@ partial class ProductsDataEntryForm
         // 
         this.SupplierIDComboBox.DataBindings.Add(new System.Windows.Forms.Binding("Text",this.BLProductsBindingSource,"SupplierID",true));
         this.SupplierIDComboBox.Location = new System.Drawing.Point(194, 94);
-        this.SupplierIDComboBox.Name = "SupplierIDLabel";
+        this.SupplierIDComboBox.Name = "SupplierIDComboBox";
         this.SupplierIDComboBox.Size = new System.Drawing.Size(175, 20);
       this.SupplierIDComboBox.TabIndex = 4;
         this.SupplierIDComboBox.FormattingEnabled = true;
@@ -161,7 +161,7 @@ partial class ProductsDataEntryForm
         // 
         this.CategoryIDComboBox.DataBindings.Add(new System.Windows.Forms.Binding("Text",this.BLProductsBindingSource,"CategoryID",true));
         this.CategoryIDComboBox.Location = new System.Drawing.Point(194, 122);
-        this.CategoryIDComboBox.Name = "CategoryIDLabel";
+        this.CategoryIDComboBox.Name = "CategoryIDComboBox";
         this.CategoryIDComboBox.Size = new System.Drawing.Size(175, 20);
       this.CategoryIDComboBox.TabIndex = 5;
         this.CategoryIDComboBox.FormattingEnabled = true;
@@ -180,7 +180,7 @@ partial class ProductsDataEntryForm
         // 
         this.QuantityPerUnitTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "QuantityPerUnit", true));
         this.QuantityPerUnitTextBox.Location = new System.Drawing.Point(129, 150);
-        this.QuantityPerUnitTextBox.Name = "QuantityPerUnitLabel";
+        this.QuantityPerUnitTextBox.Name = "QuantityPerUnitTextBox";
         this.QuantityPerUnitTextBox.Size = new System.Drawing.Size(240, 20);
         this.QuantityPerUnitTextBox.TabIndex = 6;
         // 
@@ -197,7 +197,7 @@ partial class ProductsDataEntryForm
         // 
         this.UnitPriceTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "UnitPrice", true));
         this.UnitPriceTextBox.Location = new System.Drawing.Point(129, 178);
-        this.UnitPriceTextBox.Name = "UnitPriceLabel";
+        this.UnitPriceTextBox.Name = "UnitPriceTextBox";
         this.UnitPriceTextBox.Size = new System.Drawing.Size(240, 20);
         this.UnitPriceTextBox.TabIndex = 7;
         // 
@@ -214,7 +214,7 @@ partial class ProductsDataEntryForm
         // 
         this.UnitsInStockTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "UnitsInStock", true));
         this.UnitsInStockTextBox.Location = new System.Drawing.Point(129, 206);
-        this.UnitsInStockTextBox.Name = "UnitsInStockLabel";
+        this.UnitsInStockTextBox.Name = "UnitsInStockTextBox";
         this.UnitsInStockTextBox.Size = new System.Drawing.Size(240, 20);
         this.UnitsInStockTextBox.TabIndex = 8;
         // 
@@ -231,7 +231,7 @@ partial class ProductsDataEntryForm
         // 
         this.UnitsOnOrderTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "UnitsOnOrder", true));
         this.UnitsOnOrderTextBox.Location = new System.Drawing.Point(129, 234);
-        this.UnitsOnOrderTextBox.Name = "UnitsOnOrderLabel";
+        this.UnitsOnOrderTextBox.Name = "UnitsOnOrderTextBox";
         this.UnitsOnOrderTextBox.Size = new System.Drawing.Size(240, 20);
         this.UnitsOnOrderTextBox.TabIndex = 9;
         // 
@@ -248,7 +248,7 @@ partial class ProductsDataEntryForm
         // 
         this.ReorderLevelTextBox.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.BLProductsBindingSource, "ReorderLevel", true));
         this.ReorderLevelTextBox.Location = new System.Drawing.Point(129, 262);
-        this.ReorderLevelTextBox.Name = "ReorderLevelLabel";
+        this.ReorderLevelTextBox.Name = "ReorderLevelTextBox";
         this.ReorderLevelTextBox.Size = new System.Drawing.Size(240, 20);
         this.ReorderLevelTextBox.TabIndex = 10;
         // 
@@ -265,7 +265,7 @@ partial class ProductsDataEntryForm
         // 
         this.DiscontinuedCheckBox.DataBindings.Add(new System.Windows.Forms.Binding("Checked", this.BLProductsBindingSource, "Discontinued", true));
         this.DiscontinuedCheckBox.Location = new System.Drawing.Point(129, 290);
-        this.DiscontinuedCheckBox.Name = "DiscontinuedLabel";
+        this.DiscontinuedCheckBox.Name = "DiscontinuedCheckBox";
         this.DiscontinuedCheckBox.TabIndex = 11;
         // 
         // Form

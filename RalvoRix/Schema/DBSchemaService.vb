@@ -1525,7 +1525,7 @@ Namespace Schema
 
                 'adInteger
                 Case 3
-                    Return DbType.Int16
+                    Return DbType.Int32
 
                 'adLongVarChar
                 Case 201
@@ -1549,7 +1549,7 @@ Namespace Schema
 
                 'adUnsignedBigInt
                 Case 21
-                    Return DbType.UInt32
+                    Return DbType.UInt64
 
                 'adDecimal
                 Case 14
@@ -1557,7 +1557,7 @@ Namespace Schema
 
                 'adUnsignedInt
                 Case 19
-                    Return DbType.UInt16
+                    Return DbType.UInt32
 
                 'adUnsignedSmallInt
                 Case 18
@@ -1565,7 +1565,7 @@ Namespace Schema
 
                 'adUnsignedTinyInt
                 Case 17
-                    Return DbType.UInt16
+                    Return DbType.Byte
 
                 'adVarChar
                 Case 200

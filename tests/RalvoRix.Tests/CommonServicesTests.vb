@@ -43,7 +43,7 @@ Public Class CommonServicesTests
         Assert.Equal(42, ConversionService.ConvertStringToInteger("42", Errors))
         Assert.Equal("2020-05-01T00:00:00", ConversionService.ConvertDateToString(New Date(2020, 5, 1), Errors))
         Assert.Equal("say 'hi'", ConversionService.CleanQuotes("say ""hi""", Errors))
-        Assert.Equal({"a" & vbLf, "b"}, ConversionService.ConvertByteArrayToStringArray(ConversionService.ConvertStringArrayToByteArray({"a" & vbLf, "b"}, Errors), Errors))
+        Assert.Equal({"a" & vbLf, "b" & ChrW(233)}, ConversionService.ConvertByteArrayToStringArray(ConversionService.ConvertStringArrayToByteArray({"a" & vbLf, "b" & ChrW(233)}, Errors), Errors))
         Assert.Equal(0, Errors.Count)
 
         Assert.Throws(Of ArgumentException)(Function() ConversionService.ConvertStringToInteger("x", Errors))
@@ -134,6 +134,16 @@ Public Class CommonServicesTests
         Dim table As New Hashtable From {{"a", 1}}
         XmlService.Serialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors)
         Assert.Equal(1, CInt(CType(XmlService.DeSerialize(Path.Combine(Folder, "table.bin"), table, SerialisationFormat.Binary, Errors), Hashtable)("a")))
+        ' A transfer command is stored with its update keys and the rules of its field mappings.
+        Dim transfer As New DBTransferCommand
+        transfer.UpdateKeys.Add(New DBUpdateKey("Id", "Id", DbType.Int32))
+        Dim rules As New DBRuleCollection
+        rules.Add(New DBRule(DBRuleEnum.MaxLength, 5))
+        transfer.FieldMappings.Add(New DBFieldMapping("Name", "Name", rules, DbType.String))
+        XmlService.Serialize(Path.Combine(Folder, "transfer.bin"), transfer, SerialisationFormat.Binary, Errors)
+        transfer = CType(XmlService.DeSerialize(Path.Combine(Folder, "transfer.bin"), transfer, SerialisationFormat.Binary, Errors), DBTransferCommand)
+        Assert.Equal("Id", transfer.UpdateKeys(0).UpdateSourceKey)
+        Assert.Equal(5, transfer.FieldMappings(0).DBRules(0).Value)
         Assert.True(Errors.Count = 0, Messages())
 
         Dim xsd As String = Path.Combine(Folder, "note.xsd")

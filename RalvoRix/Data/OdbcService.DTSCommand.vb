@@ -186,11 +186,13 @@ Namespace Data
                                     fldparm.Direction = ParameterDirection.Input
 
                                     Select Case mapping.FieldDataType
-                                        ' String parameters are sized to the value's length. All
-                                        ' other types get a fixed size of 50.
+                                        ' String and binary parameters are sized to the value's
+                                        ' length. All other types get a fixed size of 50.
                                         Case DbType.String, DbType.AnsiString, DbType.StringFixedLength, DbType.AnsiStringFixedLength
                                             Dim value As String = row.Item(sourceFieldName)
                                             fldparm.Size = value.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             fldparm.Size = 50
                                     End Select
@@ -298,6 +300,8 @@ Namespace Data
                                                 Case DbType.String, DbType.AnsiString, DbType.StringFixedLength, DbType.AnsiStringFixedLength
                                                     Dim value As String = row.Item(sourceFieldName)
                                                     fldparm.Size = value.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     fldparm.Size = 50
                                             End Select
@@ -328,6 +332,8 @@ Namespace Data
                                                 Case DbType.String, DbType.AnsiString, DbType.StringFixedLength, DbType.AnsiStringFixedLength
                                                     Dim value As String = row.Item(sourceFieldName)
                                                     fldparm.Size = value.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     fldparm.Size = 50
                                             End Select

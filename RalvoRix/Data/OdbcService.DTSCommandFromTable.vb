@@ -162,13 +162,15 @@ Namespace Data
                                     param.Direction = ParameterDirection.Input
 
 
-                                    ' String parameters are sized to the value's length; every
-                                    ' other type gets a fixed size of 50.
+                                    ' String and binary parameters are sized to the value's
+                                    ' length; every other type gets a fixed size of 50.
                                     Select Case fieldMapping.FieldDataType
                                         Case DbType.String, DbType.StringFixedLength, _
                                              DbType.AnsiString, DbType.AnsiStringFixedLength
                                             Dim data As String = CType(row(sourceField), String)
                                             param.Size = data.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             param.Size = 50
                                     End Select
@@ -281,6 +283,8 @@ Namespace Data
                                                    DbType.AnsiString, DbType.AnsiStringFixedLength
                                                 Dim data As String = CType(row(sourceField), String)
                                                 param.Size = data.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 param.Size = 50
                                         End Select
@@ -312,6 +316,8 @@ Namespace Data
                                                    DbType.AnsiString, DbType.AnsiStringFixedLength
                                                 Dim data As String = CType(row(sourceField), String)
                                                 param.Size = data.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 param.Size = 50
                                         End Select

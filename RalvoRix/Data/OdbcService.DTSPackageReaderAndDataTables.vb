@@ -222,8 +222,11 @@ Namespace Data
                                                     Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                                         Dim _param As String = row(SourceFieldName)
                                                         ' For strings, Size is the value's length; for
-                                                        ' example "Smith" gives 5. Other types get 50.
+                                                        ' example "Smith" gives 5. Binary values are sized
+                                                        ' the same way; other types get 50.
                                                         param.Size = _param.Length
+                                                    Case DbType.Binary
+                                                        ' Size is left unset, so the whole value is sent.
                                                     Case Else
                                                         param.Size = 50
                                                 End Select
@@ -332,6 +335,8 @@ Namespace Data
                                                             Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                                                 Dim _param As String = row(SourceFieldName)
                                                                 param.Size = _param.Length
+                                                            Case DbType.Binary
+                                                                ' Size is left unset, so the whole value is sent.
                                                             Case Else
                                                                 param.Size = 50
                                                         End Select
@@ -366,6 +371,8 @@ Namespace Data
                                                             Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                                                 Dim _param As String = row(SourceFieldName)
                                                                 param.Size = _param.Length
+                                                            Case DbType.Binary
+                                                                ' Size is left unset, so the whole value is sent.
                                                             Case Else
                                                                 param.Size = 50
                                                         End Select

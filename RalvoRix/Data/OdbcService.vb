@@ -295,8 +295,11 @@ Namespace Data
                                     Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                         Dim value As String = row(currentField)
                                         ' Size follows the actual string length, so an empty
-                                        ' string gets size 0. Non-string types get a fixed 50.
+                                        ' string gets size 0. Binary values are sized the same
+                                        ' way; other types get a fixed 50.
                                         odbcParam.Size = value.Length
+                                    Case DbType.Binary
+                                        ' Size is left unset, so the whole value is sent.
                                     Case Else
                                         odbcParam.Size = 50
                                 End Select
@@ -429,6 +432,8 @@ Namespace Data
                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                             Dim value As String = row(currentField)
                                             odbcParam.Size = value.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             odbcParam.Size = 50
                                     End Select
@@ -475,6 +480,8 @@ Namespace Data
                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                             Dim value As String = row(currentField)
                                             odbcParam.Size = value.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             odbcParam.Size = 50
                                     End Select

@@ -318,6 +318,7 @@ Namespace Data
                                             ' The reader is closed before _command runs, since
                                             ' both use the same connection.
                                             reader.Close()
+                                            keyCommand.Dispose()
 
                                             If Not UpdateFlag Then
                                                 sqlBuilder.Append("Insert Into " & command.TableName)

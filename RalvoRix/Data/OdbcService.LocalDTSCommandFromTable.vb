@@ -330,6 +330,7 @@ Namespace Data
                                 ' The reader is closed before _command runs on the same
                                 ' connection, because an open reader keeps the connection busy.
                                 datareader.Close()
+                                readerCommand.Dispose()
 
                                 ' With no match, the row is inserted exactly as on the plain
                                 ' insert path.

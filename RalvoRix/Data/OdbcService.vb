@@ -402,6 +402,7 @@ Namespace Data
                             ' Closed before _command runs on the same connection, since ADO.NET
                             ' allows no other command while a reader is open on it.
                             odbcReader.Close()
+                            odbcselectCommand.Dispose()
 
 
                             'If the record does not exist, let's insert one.

@@ -380,6 +380,7 @@ Namespace Data
                     End If
                 End If
 
+                EnlistAdapterCommands(adap)
                 ' Add the event handler.
                 AddHandler adap.RowUpdated, New Odbc.OdbcRowUpdatedEventHandler(AddressOf OnRowUpdated)
 
@@ -555,6 +556,7 @@ Namespace Data
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     ' Assign the select command transaction
                     _command.Transaction = _transaction
+                    EnlistAdapterCommands(adap)
                     _inTransaction = True
                 Else
                     _inTransaction = False
@@ -772,6 +774,7 @@ Namespace Data
                     End If
                 End If
 
+                EnlistAdapterCommands(adap)
                 ' Add the event handler.
                 AddHandler adap.RowUpdated, New Odbc.OdbcRowUpdatedEventHandler(AddressOf OnRowUpdated)
 

@@ -203,9 +203,10 @@ Namespace Data
                     '               execute batch command
                     '**********************************************************
                     Dim commandText As String
+                    Dim batchFailed As Boolean = False
                     ' Without a transaction, a failing statement is recorded and the loop goes on.
                     ' For example, with 3 statements where the 2nd fails, the 1st and 3rd still
-                    ' run, the status ends as Success and True is returned, with one entry in
+                    ' run, the status stays Fail and False is returned, with one entry in
                     ' exceptions.
                     For Each commandText In DBcommand.CommandText
                         Try
@@ -213,6 +214,7 @@ Namespace Data
                             _command.ExecuteNonQuery()
                         Catch ex As OdbcException
                             DBcommand.TransactionStatus = TransactionStatus.Fail
+                            batchFailed = True
                             Dim exDB As DBExceptionService = Me.BuildOdbcException(ex, _
                                                                                DBcommand, _
                                                                                "OdbcService:ExecuteBatchCommand")
@@ -228,6 +230,7 @@ Namespace Data
                             End If
                         Catch ex As System.Exception
                             DBcommand.TransactionStatus = TransactionStatus.Fail
+                            batchFailed = True
                             Dim exDB As DBExceptionService = Me.BuildException(ex, _
                                                                                DBcommand, _
                                                                                "OdbcService:ExecuteBatchCommand")
@@ -248,6 +251,7 @@ Namespace Data
                         _transactionFailed = False
                     End If
 
+                    If batchFailed Then Return False
                     DBcommand.TransactionStatus = TransactionStatus.Success
                     Return True
                 Catch exDB As OdbcException

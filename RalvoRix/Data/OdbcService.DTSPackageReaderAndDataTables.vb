@@ -92,6 +92,8 @@ Namespace Data
                             Dim ex As DBExceptionService = Me.BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OdbcService Class", command, "OdbcService:ExecuteDTSCommand")
                             exceptions.Add(ex)
                             ex = Nothing
+                            If Not Me._transactionFailed Then Me._transaction.Rollback()
+                            Me._transactionFailed = True
                             Exit For
                         Else
                             ' Transactional commands borrow the package connection, which is

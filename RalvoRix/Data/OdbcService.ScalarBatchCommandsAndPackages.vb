@@ -652,6 +652,8 @@ NextCommand:
                                                                "OdbcService:ExecuteUpdatePackage")
                             exceptions.Add(exError)
                             exError = Nothing
+                            If Not _transactionFailed Then _transaction.Rollback()
+                            _transactionFailed = True
                             Return False
                         End If
                         If command.UseTransaction Then

@@ -662,10 +662,13 @@ NextCommand:
                             _command.Connection.Open()
                         End If
                         adapter.SelectCommand = _command
+                        adapter.InsertCommand = Nothing
+                        adapter.UpdateCommand = Nothing
+                        adapter.DeleteCommand = Nothing
                         commandBuilder = Nothing
                         ' The builder supplies insert, update and delete commands from
                         ' SelectCommand. Any of them set explicitly from the package below take
-                        ' their place.
+                        ' their place for this command only.
                         commandBuilder = New OdbcCommandBuilder(adapter)
                         If Not command.InsertCommand Is Nothing Then
                             Dim insertCommand As OdbcCommand

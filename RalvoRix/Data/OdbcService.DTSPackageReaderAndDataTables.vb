@@ -520,11 +520,13 @@ Namespace Data
                 Dim ex As DBExceptionService = Me.BuildOdbcException(oe, DBcommand, "OdbcService:ExecuteReader")
                 exceptions.Add(ex)
                 ex = Nothing
+                If Not _command Is Nothing AndAlso _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                 Return Nothing
             Catch e As System.Exception
                 Dim ex As DBExceptionService = Me.BuildException(e, DBcommand, "OdbcService:ExecuteReader")
                 exceptions.Add(ex)
                 ex = Nothing
+                If Not _command Is Nothing AndAlso _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
                 Return Nothing
             Finally
             End Try

@@ -114,6 +114,16 @@ Public Class DataServiceTests
         batch.CommandText.Add("DELETE FROM Customer WHERE Email IS NULL")
         Assert.True(Data.ExecuteBatchCommand(batch, Errors), Messages())
         Assert.Equal(140L, CLng(Sql(Shop, "SELECT SUM(Age) FROM Customer")))
+
+        ' Without a transaction every statement runs, and a failed one is reported.
+        Dim loose As New DBBatchCommand
+        loose.ProviderType = ProviderEnum.ODBC
+        loose.ConnectionString = Shop
+        loose.CommandText.Add("UPDATE Nowhere SET Age = 1")
+        loose.CommandText.Add("UPDATE Customer SET Age = 1")
+        Assert.False(Data.ExecuteBatchCommand(loose, Errors))
+        Assert.Equal(TransactionStatus.Fail, loose.TransactionStatus)
+        Assert.Equal(2L, CLng(Sql(Shop, "SELECT SUM(Age) FROM Customer")))
     End Sub
 
     <Fact>
@@ -140,6 +150,31 @@ Public Class DataServiceTests
         t.Rows.Add(6, "Fay")
         Assert.True(Data.ExecuteUpdateCommand(cmd, t, Errors), Messages())
         Assert.Equal(4L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateInATransactionRunsCustomCommandsInIt()
+        Dim cmd As DBSelectCommand = SelectCommand("SELECT Id, Name, Email, Age FROM Customer ORDER BY Id", "Customer")
+        cmd.UseTransaction = True
+        cmd.UpdateCommand = Action(Shop, "UPDATE Customer SET Name = ? WHERE Id = ?")
+        cmd.UpdateCommand.Parameters.Add(Column("@Name", DbType.String, "Name"))
+        cmd.UpdateCommand.Parameters.Add(Column("@Id", DbType.Int32, "Id"))
+        For Each asTable As Boolean In {False, True}
+            ' The second row breaks NOT NULL, so the first one is rolled back with it.
+            Dim ds As DataSet = Data.ExecuteSelectCommand(cmd, Errors)
+            ds.Tables("Customer").Rows(0)("Name") = "Anna"
+            ds.Tables("Customer").Rows(1)("Name") = DBNull.Value
+            Assert.False(If(asTable, Data.ExecuteUpdateCommand(cmd, ds.Tables("Customer"), Errors), Data.ExecuteUpdateCommand(cmd, ds, Errors)))
+            Assert.Equal("Ann", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 1)))
+
+            ' In a local transaction, RollbackTransaction undoes them.
+            ds = Data.ExecuteSelectCommand(cmd, Errors)
+            ds.Tables("Customer").Rows(0)("Name") = "Anna"
+            Data.BeginTransaction()
+            Assert.True(If(asTable, Data.ExecuteUpdateCommand(cmd, ds.Tables("Customer"), Errors), Data.ExecuteUpdateCommand(cmd, ds, Errors)), Messages())
+            Data.RollbackTransaction(Errors)
+            Assert.Equal("Ann", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 1)))
+        Next
     End Sub
 
     Private Function Column(ByVal name As String, ByVal type As DbType, ByVal source As String) As DBParameter
@@ -200,6 +235,29 @@ Public Class DataServiceTests
         Assert.Equal(18L, CLng(Sql(Shop, "SELECT Age FROM Customer WHERE Id = ?", 7)))
     End Sub
 
+    <Fact>
+    Public Sub TransferWritesBinaryValuesLongerThan50Bytes()
+        Sql(Shop, "CREATE TABLE Picture(Id INTEGER PRIMARY KEY, Data BLOB)")
+        Dim rows As New DataTable
+        rows.Columns.Add("Id", GetType(Integer))
+        rows.Columns.Add("Data", GetType(Byte()))
+        rows.Rows.Add(1, New Byte(99) {})
+        Dim pictures As New DBTransferCommand
+        pictures.Name = "ToPicture"
+        pictures.ProviderType = ProviderEnum.ODBC
+        pictures.ConnectionString = Shop
+        pictures.TableName = "Picture"
+        pictures.FieldMappings.Add(New DBFieldMapping("Id", "Id", DbType.Int32))
+        pictures.FieldMappings.Add(New DBFieldMapping("Data", "Data", DbType.Binary))
+        Assert.True(Data.ExecuteDTSCommand(pictures, rows, Errors), Messages())
+
+        rows.Rows(0)("Id") = 2
+        Data.BeginTransaction()
+        Assert.True(Data.ExecuteDTSCommand(pictures, rows, Errors), Messages())
+        Data.CommitTransaction(Errors)
+        Assert.Equal("100,100", CStr(Sql(Shop, "SELECT group_concat(length(Data)) FROM (SELECT Data FROM Picture ORDER BY Id)")))
+    End Sub
+
     Private Function Scalar(ByVal connection As String, ByVal text As String) As DBScalarCommand
         Dim c As New DBScalarCommand
         c.ProviderType = ProviderEnum.ODBC
@@ -255,6 +313,56 @@ Public Class DataServiceTests
         transfers.Commands.Add(Transfer(SelectCommand("SELECT * FROM Staging", "Staging")))
         Assert.True(Data.ExecuteDTSPackage(transfers, Errors), Messages())
         Assert.Equal("Kim", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 20)))
+    End Sub
+
+    <Fact>
+    Public Sub UpdatePackageRollsBackAFailedTransactionalCommandAndReportsEveryTable()
+        Sql(Shop, "CREATE TABLE Orders(OrderId INTEGER PRIMARY KEY, CustomerId INTEGER, Total INTEGER NOT NULL)")
+        Sql(Shop, "INSERT INTO Orders VALUES (?,?,?),(?,?,?)", 100, 1, 5, 101, 1, 7)
+        Dim orders As DBSelectCommand = SelectCommand("SELECT * FROM Orders ORDER BY OrderId", "Orders")
+        orders.UseTransaction = True
+        orders.UpdateCommand = Action(Shop, "UPDATE Orders SET Total = ? WHERE OrderId = ?")
+        orders.UpdateCommand.Parameters.Add(Column("@Total", DbType.Int32, "Total"))
+        orders.UpdateCommand.Parameters.Add(Column("@OrderId", DbType.Int32, "OrderId"))
+        Dim updates As New DBSelectPackage
+        updates.Commands.Add(SelectCommand("SELECT * FROM Customer ORDER BY Id", "Customer"))
+        updates.Commands.Add(orders)
+        Dim ds As DataSet = Data.ExecuteSelectPackage(updates, Errors)
+        ' The customer row fails outside the transaction; the second order row fails inside it.
+        ds.Tables("Customer").Rows(0)("Name") = DBNull.Value
+        ds.Tables("Orders").Rows(0)("Total") = 50
+        ds.Tables("Orders").Rows(1)("Total") = DBNull.Value
+        Assert.False(Data.ExecuteUpdatePackage(updates, ds, Errors))
+        Assert.Equal(5L, CLng(Sql(Shop, "SELECT Total FROM Orders WHERE OrderId = ?", 100)))
+        Assert.Contains("Customer.Name", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub PackagesCommitNothingWhenALaterCommandCannotBeBuilt()
+        Dim actions As New DBActionPackage
+        actions.Commands.Add(Action(Shop, "DELETE FROM Customer WHERE Id = ?", 1))
+        actions.Commands.Add(Action(Shop, Nothing))
+        For Each c As DBActionCommand In actions.Commands
+            c.UseTransaction = True
+        Next
+        Assert.False(Data.ExecuteActionPackage(actions, Errors))
+
+        Dim customers As DBSelectCommand = SelectCommand("SELECT * FROM Customer", "Customer")
+        customers.UseTransaction = True
+        Dim updates As New DBSelectPackage
+        updates.Commands.Add(customers)
+        updates.Commands.Add(SelectCommand(Nothing, "Orders"))
+        Dim ds As DataSet = Data.ExecuteSelectCommand(customers, Errors)
+        ds.Tables("Customer").Rows(0).Delete()
+        Assert.False(Data.ExecuteUpdatePackage(updates, ds, Errors))
+
+        Dim transfers As New DBTransferPackage
+        transfers.Commands.Add(Transfer(SelectCommand("SELECT 9 AS Id, 'Zoe' AS Name, 'zoe@example.com' AS Email, 20 AS Age", "Zoe")))
+        transfers.Commands.Add(Transfer(SelectCommand("SELECT 10 AS Id", "Nobody")))
+        transfers.Commands(0).UseTransaction = True
+        transfers.Commands(1).TableName = Nothing
+        Assert.False(Data.ExecuteDTSPackage(transfers, Errors))
+        Assert.Equal(3L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer")))
     End Sub
 
     <Fact>

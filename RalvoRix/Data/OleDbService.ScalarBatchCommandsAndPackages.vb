@@ -560,6 +560,7 @@ Namespace Data
                             End If
 
                             _command.Transaction = _transaction
+                            EnlistAdapterCommands(_dataAdaptor)
                             _dataAdaptor.ContinueUpdateOnError = False
 
                             'add the rowupdated event handler

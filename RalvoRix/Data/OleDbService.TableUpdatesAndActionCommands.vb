@@ -285,6 +285,7 @@ Namespace Data
                 If useTransaction Then
                     _transaction = _command.Connection.BeginTransaction(IsolationLevel)
                     _command.Transaction = _transaction
+                    EnlistAdapterCommands(adapter)
                     _inTransaction = True
                 Else
                     _inTransaction = False
@@ -466,6 +467,7 @@ Namespace Data
                         adapter.DeleteCommand = DeleteCommand
                     End If
                 End If
+                If useTransaction Then EnlistAdapterCommands(adapter)
 
                 ' Initialize event handler
                 AddHandler adapter.RowUpdated, New OleDbRowUpdatedEventHandler(AddressOf OnRowUpdated)
@@ -633,6 +635,7 @@ Namespace Data
                         adapter.DeleteCommand = DeleteCommand
                     End If
                 End If
+                If useTransaction Then EnlistAdapterCommands(adapter)
 
                 ' Initialize event handler
                 AddHandler adapter.RowUpdated, New OleDbRowUpdatedEventHandler(AddressOf OnRowUpdated)

@@ -457,8 +457,8 @@ Namespace Data
         ''' </summary>
         Public Function ExecuteUpdatePackage(ByVal package As DBSelectPackage, ByVal dataSet As DataSet, ByVal exceptions As ExceptionCollection) As Boolean
             Dim _tableName As String = Nothing
-            ' One adapter serves every command in the package. Insert, update and delete commands
-            ' set for one command stay in place for later ones unless they are replaced.
+            ' One adapter serves every command in the package. Its insert, update and delete
+            ' commands are cleared before each command, so they never carry over to another table.
             Dim _dataAdaptor As New OleDbDataAdapter
             Dim _builder As OleDbCommandBuilder = Nothing
             Dim connection As OleDbConnection = Nothing
@@ -518,6 +518,9 @@ Namespace Data
                         End If
 
                         _dataAdaptor.SelectCommand = _command
+                        _dataAdaptor.InsertCommand = Nothing
+                        _dataAdaptor.UpdateCommand = Nothing
+                        _dataAdaptor.DeleteCommand = Nothing
                         _builder = Nothing
                         ' The builder generates insert, update or delete commands from the select
                         ' command for any the adapter lacks.
@@ -527,8 +530,8 @@ Namespace Data
                         If command.InsertCommand IsNot Nothing Then
                             Dim insertCmd As OleDbCommand
                             Dim useInsertTran As Boolean
-                            ' When BuildAdapterCommand returns Nothing, the adapter keeps whatever
-                            ' command it already had or the builder generates one.
+                            ' When BuildAdapterCommand returns Nothing, the builder generates the
+                            ' command.
                             insertCmd = BuildAdapterCommand(command.InsertCommand, useInsertTran, exceptions)
                             If insertCmd IsNot Nothing Then
                                 _dataAdaptor.InsertCommand = insertCmd

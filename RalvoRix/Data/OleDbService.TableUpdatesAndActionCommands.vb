@@ -229,6 +229,7 @@ Namespace Data
 
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
@@ -387,6 +388,7 @@ Namespace Data
 
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _
@@ -562,6 +564,7 @@ Namespace Data
 
                 ' If build SelectCommand failed then log exeption, errors, set return value, exit
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                                                                       "Failed to generate the SQL command", _
                                                                       "SqlServerService Class", _

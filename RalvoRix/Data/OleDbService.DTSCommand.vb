@@ -286,6 +286,7 @@ Namespace Data
                                 Dim rowexist As Boolean = dbreaderobj.HasRows
                                 'Important, release resources
                                 dbreaderobj.Close()
+                                key_cmd.Dispose()
                                 'If the record exits, do a update
                                 'If not exits, do a insert
 

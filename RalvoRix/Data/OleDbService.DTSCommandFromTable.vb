@@ -292,6 +292,7 @@ Partial Friend Class OleDbService
                         objRdr = selectCommand.ExecuteReader(CommandBehavior.SingleRow)
                         blnExists = objRdr.HasRows()
                         objRdr.Close()
+                        selectCommand.Dispose()
 
                         ' No row matched the keys, so this path builds the same insert as the
                         ' plain insert mode.

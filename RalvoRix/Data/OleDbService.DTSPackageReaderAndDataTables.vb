@@ -363,6 +363,7 @@ Namespace Data
                                 reader = selectCommand.ExecuteReader(CommandBehavior.SingleRow)
                                 hasRows = reader.HasRows
                                 reader.Close()
+                                selectCommand.Dispose()
 
                                 ' Upsert: the row is inserted when no row with its keys exists,
                                 ' and updated otherwise.

@@ -313,6 +313,7 @@ Friend Partial Class OleDbService
                             dataReader = selectCommand.ExecuteReader(CommandBehavior.SingleRow)
                             RecordExist = dataReader.HasRows
                             dataReader.Close()
+                            selectCommand.Dispose()
 
                             If RecordExist = False Then
 

@@ -382,6 +382,7 @@ Namespace Data
                             ' Only the presence of a row is used, not its values.
                             Dim hasRows As Boolean = dr.HasRows
                             dr.Close()
+                            cmd.Dispose()
                             'now check if the record exsit, if not, insert the data, else, update the data
                             If Not hasRows Then
                                 ' Builds the same "Insert Into T(A,B) Values(?,?)" shape as the

@@ -194,13 +194,16 @@ Namespace Data
                                         parameter.Value = sourceRow(key)
                                         parameter.Direction = ParameterDirection.Input
                                         Select Case field.FieldDataType
-                                            ' String parameters get the exact length of the
-                                            ' current value, and every other type gets size 50.
+                                            ' String and binary parameters get the exact length
+                                            ' of the current value, and every other type gets
+                                            ' size 50.
                                             ' Nulls were excluded above, so this conversion always
                                             ' sees a value.
                                             Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                 Dim keyval As String = sourceRow(key)
                                                 parameter.Size = keyval.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 parameter.Size = 50
                                         End Select
@@ -305,6 +308,8 @@ Namespace Data
                                                 Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                     Dim keyval As String = sourceRow(key)
                                                     parameter.Size = keyval.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     parameter.Size = 50
                                             End Select
@@ -340,6 +345,8 @@ Namespace Data
                                                 Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                     Dim keyval As String = sourceRow(key)
                                                     parameter.Size = keyval.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     parameter.Size = 50
                                             End Select

@@ -199,8 +199,10 @@ Partial Friend Class OleDbService
                                         ' String parameters are sized to the value's actual
                                         ' length, so "abcd" gives 4 and an empty string gives 0.
                                         insertParam.Size = strVal.Length()
+                                    Case DbType.Binary
+                                        ' Size is left unset, so the whole value is sent.
                                     Case Else
-                                        ' Every non-string type gets a fixed size of 50.
+                                        ' Every other type gets a fixed size of 50.
                                         insertParam.Size = 50
                                 End Select
 
@@ -320,6 +322,8 @@ Partial Friend Class OleDbService
                                         Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                             Dim strVal As String = CType(row.Item(strSourceFieldName), String)
                                             insertParam.Size = strVal.Length()
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             insertParam.Size = 50
                                     End Select
@@ -364,6 +368,8 @@ Partial Friend Class OleDbService
                                         Case DbType.String, DbType.StringFixedLength, DbType.AnsiString, DbType.AnsiStringFixedLength
                                             Dim strVal As String = CType(row.Item(strSourceFieldName), String)
                                             insertParam.Size = strVal.Length()
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             insertParam.Size = 50
                                     End Select

@@ -273,10 +273,13 @@ Namespace Data
                                                 DbType.AnsiStringFixedLength, _
                                                 DbType.StringFixedLength
                                                 ' String parameters are sized to the value itself,
-                                                ' e.g. "abc" gives Size 3. All other types get a
-                                                ' fixed size of 50.
+                                                ' e.g. "abc" gives Size 3, and binary values by
+                                                ' their byte length. All other types get a fixed
+                                                ' size of 50.
                                                 Dim parSize As String = CType(row(fieldName), String)
                                                 parameter.Size = parSize.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 parameter.Size = 50
                                         End Select
@@ -389,6 +392,8 @@ Namespace Data
                                                     DbType.StringFixedLength
                                                     Dim parSize As String = CType(row(fieldName), String)
                                                     parameter.Size = parSize.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     parameter.Size = 50
                                             End Select
@@ -429,6 +434,8 @@ Namespace Data
                                                     DbType.StringFixedLength
                                                     Dim parSize As String = CType(row(fieldName), String)
                                                     parameter.Size = parSize.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     parameter.Size = 50
                                             End Select

@@ -215,6 +215,10 @@ Friend Partial Class OleDbService
                                             sizeTemp = row(sourceFieldName)
                                             parameter.Size = sizeTemp.Length
 
+                                        Case DbType.Binary
+
+                                            ' Size is left unset, so the whole value is sent.
+
                                         Case Else
 
                                             parameter.Size = 50
@@ -336,6 +340,10 @@ Friend Partial Class OleDbService
                                                 sizeTemp = row(sourceFieldName)
                                                 parameter.Size = sizeTemp.Length
 
+                                            Case DbType.Binary
+
+                                                ' Size is left unset, so the whole value is sent.
+
                                             Case Else
 
                                                 parameter.Size = 50
@@ -379,6 +387,10 @@ Friend Partial Class OleDbService
                                                 Dim sizeTemp As String
                                                 sizeTemp = row(sourceFieldName)
                                                 parameter.Size = sizeTemp.Length
+
+                                            Case DbType.Binary
+
+                                                ' Size is left unset, so the whole value is sent.
 
                                             Case Else
 

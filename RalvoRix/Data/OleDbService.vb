@@ -289,11 +289,13 @@ Namespace Data
 
                                 'Assign the parameter size if the paramter is a string type
                                 Select Case fieldMapping.FieldDataType
-                                    ' String parameters are sized to the exact length of the
-                                    ' current value. All other types get a fixed size of 50.
+                                    ' String and binary parameters are sized to the exact length
+                                    ' of the current value. All other types get a fixed size of 50.
                                     Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                         Dim strValue As String = CStr(drDataRow.Item(strSourceName))
                                         oledbParam.Size = strValue.Length
+                                    Case DbType.Binary
+                                        ' Size is left unset, so the whole value is sent.
                                     Case Else
                                         oledbParam.Size = 50
                                 End Select
@@ -411,6 +413,8 @@ Namespace Data
                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                             Dim strValue As String = CStr(drDataRow.Item(strSourceName))
                                             oledbParam.Size = strValue.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             oledbParam.Size = 50
                                     End Select
@@ -455,6 +459,8 @@ Namespace Data
                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                             Dim strValue As String = CStr(drDataRow.Item(strSourceName))
                                             oledbParam.Size = strValue.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             oledbParam.Size = 50
                                     End Select

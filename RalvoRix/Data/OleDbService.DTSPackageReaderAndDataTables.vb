@@ -578,7 +578,7 @@ Namespace Data
         ''' <returns> return data reader if success</returns>
         ''' <remarks></remarks>
         Public Function ExecuteReader(ByVal DBcommand As DBSelectCommand, ByVal exceptions As ExceptionCollection) As OleDbDataReader
-            Dim reader As OleDbDataReader
+            Dim reader As OleDbDataReader = Nothing
 
             Try
                 _command = BuildReaderCommand(DBcommand, exceptions)
@@ -625,6 +625,8 @@ Namespace Data
                 dbException = Nothing
                 Return Nothing
             Finally
+                ' Without a reader nothing else closes the connection opened above.
+                If reader Is Nothing AndAlso Not _command Is Nothing AndAlso _command.Connection.State = ConnectionState.Open Then _command.Connection.Close()
             End Try
         End Function
 

@@ -38,4 +38,25 @@ Public Class ProviderErrorTests
         Assert.Null(value)
         AssertProviderError()
     End Sub
+
+    <Fact>
+    Public Sub OleDbTransferOfNoTableReportsOnlyThat()
+        Dim transfer As New DBTransferCommand
+        transfer.ProviderType = ProviderEnum.OLEDB
+        Assert.False(New DataService().ExecuteDTSCommand(transfer, Nothing, Errors))
+        Assert.Equal("The data table supplied is null", Assert.IsType(Of DBExceptionService)(Assert.Single(Errors)).Message)
+    End Sub
+
+    <Fact>
+    Public Sub OleDbUpdateThatCannotBeBuiltMarksTheCommandFailed()
+        Dim update As New DBSelectCommand
+        update.ProviderType = ProviderEnum.OLEDB
+        update.TableName = "Customer"
+        update.TransactionStatus = TransactionStatus.Success
+        Assert.False(New DataService().ExecuteUpdateCommand(update, New DataSet, Errors))
+        Assert.Equal(TransactionStatus.Fail, update.TransactionStatus)
+        update.TransactionStatus = TransactionStatus.Success
+        Assert.False(New DataService().ExecuteUpdateCommand(update, New DataTable, Errors))
+        Assert.Equal(TransactionStatus.Fail, update.TransactionStatus)
+    End Sub
 End Class

@@ -205,6 +205,8 @@ Namespace Data
                             ' already loaded remain.
                             _transaction.Rollback()
                             _transactionFailed = True
+                        ElseIf _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
                         End If
                         ' Each command carries its own failure status, so a caller can tell which
                         ' command failed even when the package result is True.
@@ -217,6 +219,8 @@ Namespace Data
                         If command.UseTransaction Then
                             _transaction.Rollback()
                             _transactionFailed = True
+                        ElseIf _command IsNot Nothing AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
                         End If
                         command.TransactionStatus = TransactionStatus.Fail
                         dbEx = BuildException(ex, command, "OledbService:ExecuteActionPackage")

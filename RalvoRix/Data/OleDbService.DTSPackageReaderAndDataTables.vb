@@ -93,9 +93,8 @@ Namespace Data
 
                     dsDatas = dataService.ExecuteSelectCommand(command.SourceCommand, exceptions)
                     ' A source counts as failed only when it returns no dataset and errors were
-                    ' collected. Exit For skips the remaining commands, and the Finally block
-                    ' still commits or rolls back, by _transactionFailed, what earlier commands
-                    ' wrote.
+                    ' collected. Exit For skips the remaining commands, and the package is marked
+                    ' failed so that the Finally block rolls back what earlier commands wrote.
                     If dsDatas Is Nothing AndAlso exceptions.Count > 0 Then
                         Dim exception As DBExceptionService = BuildRuleException(ExceptionCodeEnum.CONFIGURATION_SETTING, _
                                                                                  "Failed to generate the data for the source command", _
@@ -104,6 +103,7 @@ Namespace Data
                                                                                  "OleDbService:ExecuteDTSCommand")
                         exceptions.Add(exception)
                         exception = Nothing
+                        _transactionFailed = True
                         Exit For
                     End If
 
@@ -116,6 +116,7 @@ Namespace Data
                                                                                  "OleDbService:ExecuteDTSCommand")
                         exceptions.Add(exception)
                         exception = Nothing
+                        _transactionFailed = True
                         Exit For
                     End If
 

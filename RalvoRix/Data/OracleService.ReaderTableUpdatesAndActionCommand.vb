@@ -469,6 +469,8 @@ Namespace Data
                     End If
                 End If
 
+                If useTransaction Then EnlistAdapterCommands(dataAdapter)
+
                 ' Set row update event
                 AddHandler dataAdapter.RowUpdated, AddressOf Me.OnRowUpdated
                 ' Update DataSet
@@ -852,6 +854,8 @@ Namespace Data
                         dataAdapter.DeleteCommand = deleteCommand
                     End If
                 End If
+
+                If useTransaction Then EnlistAdapterCommands(dataAdapter)
 
                 ' Set row update event
                 AddHandler dataAdapter.RowUpdated, AddressOf Me.OnRowUpdated

@@ -325,6 +325,8 @@ Partial Friend Class SqlServerService
                 End If
             End If
 
+            If requiresTransaction Then EnlistAdapterCommands(Adapter)
+
             ' ContinueUpdateOnError keeps its default of False in this method, so the first
             ' failing row raises an exception and the call returns False.
             AddHandler Adapter.RowUpdated, AddressOf OnRowUpdated
@@ -614,6 +616,8 @@ Partial Friend Class SqlServerService
                     Adapter.DeleteCommand = AdapterCommand
                 End If
             End If
+
+            If requiresTransaction Then EnlistAdapterCommands(Adapter)
 
             ' ContinueUpdateOnError is not set here either, so the first failing row raises an
             ' exception.

@@ -67,16 +67,19 @@ Namespace Data
                     Try
                         'set the database command.
                         _command = Nothing
-                        ' This call overwrites tableName and maxRecords for each command. The
-                        ' row-error scan in Finally uses the tableName of the last command built.
+                        ' This call overwrites tableName and maxRecords for each command.
                         _command = BuildSelectCommand(DBcommand, tableName, maxRecords, exceptions)
 
                         If _command Is Nothing Then
                             Dim err As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the command object", "SqlService Class", DBcommand, "SqlService:ExecuteUpdatePackage")
                             exceptions.Add(err)
                             err = Nothing
-                            ' Returning here still runs Finally, which commits the work done so
-                            ' far when no earlier transactional command has failed.
+                            ' The work done so far is rolled back and flagged, so Finally does
+                            ' not commit it.
+                            If Not _transactionFailed Then
+                                _transactionFailed = True
+                                _transaction.Rollback()
+                            End If
                             Return False
                         End If
 
@@ -98,6 +101,9 @@ Namespace Data
                         ' One adapter serves every command in the package. The command builder
                         ' below generates its SQL from this SelectCommand.
                         dataAdapter.SelectCommand = _command
+                        dataAdapter.InsertCommand = Nothing
+                        dataAdapter.UpdateCommand = Nothing
+                        dataAdapter.DeleteCommand = Nothing
 
                         'build the data adapter . 'We are using the command builder as well .
                         'If you . provide insert, delete or update commands the command .
@@ -158,6 +164,7 @@ Namespace Data
                             ' transaction unless its Transaction property is set to that
                             ' transaction.
                             _command.Transaction = _transaction
+                            RemoveHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler dataAdapter.RowUpdated, New SqlRowUpdatedEventHandler(AddressOf OnRowUpdated)
                             ' ContinueUpdateOnError is not set on this path. Unless an earlier
                             ' non-transactional command in the same package set it on the shared
@@ -185,6 +192,7 @@ Namespace Data
                             ' adapter for every later command.
                             dataAdapter.ContinueUpdateOnError = True
 
+                            RemoveHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler dataAdapter.RowUpdated, New SqlRowUpdatedEventHandler(AddressOf OnRowUpdated)
                             dataAdapter.Update(dataSet, tableName)
                             ' Closing here does not lose output values; they stay on the
@@ -236,7 +244,13 @@ Namespace Data
                         exceptions.Add(err)
                         err = Nothing
 
-
+                    Finally
+                        ' A command outside the transaction releases its own connection here,
+                        ' also when the adapter throws.
+                        If _command IsNot Nothing AndAlso Not DBcommand.UseTransaction _
+                            AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
+                        End If
                     End Try
                 Next
                 ' The result reflects only transactional failures. Non-transactional failures show
@@ -256,24 +270,25 @@ Namespace Data
                 If connection IsNot Nothing AndAlso connection.State = ConnectionState.Open Then
                     connection.Close()
                 End If
-                ' HasErrors covers every table, but only the table of the last command built is
-                ' scanned for row errors.
+                ' Every table of the set is scanned for row errors.
                 If dataSet.HasErrors Then
                     Dim row As DataRow
-                    For Each row In dataSet.Tables(tableName).Rows
-                        If row.HasErrors Then
+                    For Each table As DataTable In dataSet.Tables
+                        For Each row In table.Rows
+                            If row.HasErrors Then
 
 
-                            Dim exceptionObject As New ExceptionService
-                            exceptionObject.Message = row.RowError
-                            exceptionObject.ErrorSource = "ExecuteUpdatePackage"
-                            exceptionObject.LineNumber = 0
-                            exceptionObject.ErrorNumber = 0
-                            exceptions.Add(exceptionObject)
+                                Dim exceptionObject As New ExceptionService
+                                exceptionObject.Message = row.RowError
+                                exceptionObject.ErrorSource = "ExecuteUpdatePackage"
+                                exceptionObject.LineNumber = 0
+                                exceptionObject.ErrorNumber = 0
+                                exceptions.Add(exceptionObject)
 
-                        End If
+                            End If
 
 
+                        Next
                     Next
                 End If
                 ' Removing a handler that is not attached has no effect, so this is harmless when

@@ -182,11 +182,11 @@ Namespace Data
                             End If
                         End If
 
-                        ' This path does not set ContinueUpdateOnError. While it is False, a
-                        ' failing row throws into the catch below, which rolls back the whole
-                        ' transaction. The non-transactional path sets it to True, so failing rows
-                        ' are marked with RowError and skipped. Those row errors are reported from
-                        ' the Finally block.
+                        ' This path sets ContinueUpdateOnError to False, so a failing row throws
+                        ' into the catch below, which rolls back the whole transaction. The
+                        ' non-transactional path sets it to True, so failing rows are marked with
+                        ' RowError and skipped. Those row errors are reported from the Finally
+                        ' block.
                         If DBcommand.UseTransaction Then
                             'exit if transaction failure
                             If _transactionFailed Then
@@ -198,6 +198,8 @@ Namespace Data
 
                             'assign command to transaction
                             _command.Transaction = _transaction
+                            EnlistAdapterCommands(dataAdapter)
+                            dataAdapter.ContinueUpdateOnError = False
 
                             'add event handler for row updated so that we can 
                             'populate record count and process errors

@@ -164,11 +164,12 @@ Namespace Data
                             ' transaction unless its Transaction property is set to that
                             ' transaction.
                             _command.Transaction = _transaction
+                            EnlistAdapterCommands(dataAdapter)
+                            dataAdapter.ContinueUpdateOnError = False
                             RemoveHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated
                             AddHandler dataAdapter.RowUpdated, New SqlRowUpdatedEventHandler(AddressOf OnRowUpdated)
-                            ' ContinueUpdateOnError is not set on this path. Unless an earlier
-                            ' non-transactional command in the same package set it on the shared
-                            ' adapter, a failing row throws here and the catch below rolls back.
+                            ' ContinueUpdateOnError is cleared on this path, so a failing row
+                            ' throws here and the catch below rolls back.
                             dataAdapter.Update(dataSet, tableName)
 
                             'Read in  output parameter values.
@@ -188,8 +189,8 @@ Namespace Data
 
                         Else
                             ' Row failures are stored on the rows instead of thrown. The Finally
-                            ' block turns them into exceptions. The setting stays on the shared
-                            ' adapter for every later command.
+                            ' block turns them into exceptions. Transactional commands clear the
+                            ' setting again before their own update.
                             dataAdapter.ContinueUpdateOnError = True
 
                             RemoveHandler dataAdapter.RowUpdated, AddressOf OnRowUpdated

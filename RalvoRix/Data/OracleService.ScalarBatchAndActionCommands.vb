@@ -542,6 +542,12 @@ Namespace Data
                             exceptions.Add(exception)
                             exception = Nothing
 
+                            ' The work of the commands already run is rolled back and flagged, so
+                            ' the Finally block does not commit it.
+                            If Not _transactionFailed Then
+                                _transactionFailed = True
+                                _transaction.Rollback()
+                            End If
                             Return False
                         End If
 
@@ -611,6 +617,13 @@ Namespace Data
                         exception = BuildException(ex, actionCommand, "OracleService:ExecuteActionPackage")
                         exceptions.Add(exception)
                         exception = Nothing
+                    Finally
+                        ' A command outside the transaction releases its own connection here,
+                        ' also when it throws.
+                        If _command IsNot Nothing AndAlso Not actionCommand.UseTransaction _
+                            AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
+                        End If
                     End Try
                 Next
 
@@ -620,9 +633,8 @@ Namespace Data
 
                 Return False
             Finally
-                ' This Finally also runs on every early Return. After the Return at 487,
-                ' _transactionFailed can still be False, so the commands that already ran are
-                ' committed before the connection closes.
+                ' This Finally also runs on every early Return. The commit is skipped once a
+                ' failure was flagged.
                 If connection IsNot Nothing Then
                     If Not _transactionFailed AndAlso connection.State = ConnectionState.Open Then
                         _transaction.Commit()

@@ -291,6 +291,7 @@ Namespace Data
 
                 ' One OracleCommand is reused for every statement. Only CommandText changes, so
                 ' every statement runs with the same parameters and transaction.
+                Dim statementFailed As Boolean = False
                 For Each sqlstring In DBcommand.CommandText
                     Try
                         _command.CommandText = sqlstring
@@ -300,14 +301,15 @@ Namespace Data
                         Dim exception As DBExceptionService
 
                         DBcommand.TransactionStatus = TransactionStatus.Fail
+                        statementFailed = True
                         exception = BuildOracleException(oraEx, DBcommand, "OracleService:ExecuteBatchCommand")
                         exceptions.Add(exception)
                         exception = Nothing
 
                         ' Inside a transaction the first failing statement ends the batch, and the
                         ' connection stays open because the Finally block only closes when not in
-                        ' a transaction. Without a transaction the error is recorded and the next
-                        ' statement still runs.
+                        ' a transaction. Without a transaction the error is recorded, the next
+                        ' statement still runs and the batch reports failure at the end.
                         If _inTransaction Then
                             _transactionFailed = True
                             DBcommand.TransactionStatus = TransactionStatus.Fail
@@ -318,6 +320,7 @@ Namespace Data
                         Dim exception As DBExceptionService
 
                         DBcommand.TransactionStatus = TransactionStatus.Fail
+                        statementFailed = True
                         exception = BuildException(ex, DBcommand, "OracleService:ExecuteBatchCommand")
                         exceptions.Add(exception)
                         exception = Nothing
@@ -338,6 +341,8 @@ Namespace Data
                 Else
                     _transactionFailed = False
                 End If
+
+                If statementFailed Then Return False
 
                 DBcommand.TransactionStatus = TransactionStatus.Success
                 Return True

@@ -170,9 +170,11 @@ Namespace Data
                               Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                  Dim v As String
                                  v = row.Item(sourceColumn)
-                                 ' String sizes are set from the actual value length. Every other
-                                 ' type gets a fixed size of 50.
+                                 ' String and binary sizes are set from the actual value length.
+                                 ' Every other type gets a fixed size of 50.
                                  p.Size = v.Length
+                              Case DbType.Binary
+                                 ' Size is left unset, so the whole value is sent.
                               Case Else
                                  p.Size = 50
                            End Select
@@ -280,6 +282,8 @@ Namespace Data
                                        Dim v As String
                                        v = row.Item(sourceColumn)
                                        p.Size = v.Length
+                                    Case DbType.Binary
+                                       ' Size is left unset, so the whole value is sent.
                                     Case Else
                                        p.Size = 50
                                  End Select
@@ -327,6 +331,8 @@ Namespace Data
                                           Dim v As String
                                           v = row.Item(sourceColumn)
                                           p.Size = v.Length
+                                       Case DbType.Binary
+                                          ' Size is left unset, so the whole value is sent.
                                        Case Else
                                           p.Size = 50
                                     End Select

@@ -151,12 +151,14 @@ Partial Friend Class OracleService
 									dbp.Value = row(sourceField)
 									dbp.Direction = ParameterDirection.Input
 
-									' Strings are sized to the value's current length. Every other
-									' type gets a fixed size of 50.
+									' Strings and binary values are sized to the value's current
+									' length. Every other type gets a fixed size of 50.
 									Select Case dbFieldMapping.FieldDataType
 										Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
 											Dim temp As String = row(sourceField)
 											dbp.Size = temp.Length
+										Case DbType.Binary
+											' Size is left unset, so the whole value is sent.
 										Case Else
 											dbp.Size = 50
 									End Select
@@ -261,6 +263,8 @@ Partial Friend Class OracleService
 											Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
 												Dim temp As String = row(sourceField)
 												dbp.Size = temp.Length
+											Case DbType.Binary
+												' Size is left unset, so the whole value is sent.
 											Case Else
 												dbp.Size = 50
 										End Select
@@ -310,6 +314,8 @@ Partial Friend Class OracleService
 											Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
 												Dim temp As String = row(sourceField)
 												dbp.Size = temp.Length
+											Case DbType.Binary
+												' Size is left unset, so the whole value is sent.
 											Case Else
 												dbp.Size = 50
 										End Select

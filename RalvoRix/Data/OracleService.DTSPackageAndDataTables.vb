@@ -261,10 +261,12 @@ Namespace Data
                                         Select Case mapping.FieldDataType
                                             Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                 ' Size is the length of this row's string, so "ABC"
-                                                ' gives Size 3. Every non-string type gets a fixed
-                                                ' Size of 50.
+                                                ' gives Size 3, or of its bytes. Every other type
+                                                ' gets a fixed Size of 50.
                                                 Dim mystring As String = dtsDataRow.Item(fieldName)
                                                 param.Size = mystring.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 param.Size = 50
                                         End Select
@@ -394,6 +396,8 @@ Namespace Data
                                                 Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                     Dim mystring As String = dtsDataRow.Item(fieldName)
                                                     param.Size = mystring.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     param.Size = 50
                                             End Select
@@ -450,6 +454,8 @@ Namespace Data
                                                     Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                         Dim mystring As String = dtsDataRow.Item(fieldName)
                                                         param.Size = mystring.Length
+                                                    Case DbType.Binary
+                                                        ' Size is left unset, so the whole value is sent.
                                                     Case Else
                                                         param.Size = 50
                                                 End Select

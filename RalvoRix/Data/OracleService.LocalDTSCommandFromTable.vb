@@ -169,12 +169,14 @@ Namespace Data
                                     param.Value = row(SourceField)
                                     param.Direction = ParameterDirection.Input
 
-                                    ' A string parameter is sized to its value, for example "ABC"
-                                    ' gets Size 3. Every other type gets 50.
+                                    ' A string or binary parameter is sized to its value, for
+                                    ' example "ABC" gets Size 3. Every other type gets 50.
                                     Select Case map.FieldDataType
                                         Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                             Dim strvalue As String = row(SourceField)
                                             param.Size = strvalue.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             param.Size = 50
                                     End Select
@@ -286,6 +288,8 @@ Namespace Data
                                             Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                 Dim strvalue As String = row(SourceField)
                                                 param.Size = strvalue.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 param.Size = 50
                                         End Select
@@ -338,6 +342,8 @@ Namespace Data
                                                 Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                     Dim strvalue As String = row(SourceField)
                                                     param.Size = strvalue.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     param.Size = 50
                                             End Select

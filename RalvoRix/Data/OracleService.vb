@@ -251,9 +251,11 @@ Partial Class OracleService
                                 Select Case field.FieldDataType
                                     Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                         Dim value As String = row(SourceField)
-                                        ' String parameters are sized to the exact length of the
-                                        ' value. Every other type gets a size of 50.
+                                        ' String and binary parameters are sized to the exact
+                                        ' length of the value. Every other type gets a size of 50.
                                         parameter.Size = value.Length
+                                    Case DbType.Binary
+                                        ' Size is left unset, so the whole value is sent.
                                     Case Else
                                         parameter.Size = 50
                                 End Select
@@ -352,6 +354,8 @@ Partial Class OracleService
                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                             Dim value As String = row(SourceField)
                                             parameter.Size = value.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             parameter.Size = 50
                                     End Select
@@ -399,6 +403,8 @@ Partial Class OracleService
                                         Case DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                             Dim value As String = row(SourceField)
                                             parameter.Size = value.Length
+                                        Case DbType.Binary
+                                            ' Size is left unset, so the whole value is sent.
                                         Case Else
                                             parameter.Size = 50
                                     End Select

@@ -175,12 +175,14 @@ Partial Friend Class SqlServerService
                                         Param.Value = record(SourceFieldName)
                                         Param.Direction = ParameterDirection.Input
                                         Select Case DBField.FieldDataType
-                                            ' String parameters are sized to the actual value, so
-                                            ' "abc" gives Size 3. Every other type gets a fixed
-                                            ' 50.
+                                            ' String and binary parameters are sized to the actual
+                                            ' value, so "abc" gives Size 3. Every other type gets a
+                                            ' fixed 50.
                                             Case Is = DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                 ValueString = CType(record(SourceFieldName), String)
                                                 Param.Size = ValueString.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 Param.Size = 50
                                         End Select
@@ -279,6 +281,8 @@ Partial Friend Class SqlServerService
                                                     Case Is = DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                         ValueString = CType(record(SourceFieldName), String)
                                                         Param.Size = ValueString.Length
+                                                    Case DbType.Binary
+                                                        ' Size is left unset, so the whole value is sent.
                                                     Case Else
                                                         Param.Size = 50
                                                 End Select
@@ -319,6 +323,8 @@ Partial Friend Class SqlServerService
                                                     Case Is = DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.String, DbType.StringFixedLength
                                                         ValueString = CType(record(SourceFieldName), String)
                                                         Param.Size = ValueString.Length
+                                                    Case DbType.Binary
+                                                        ' Size is left unset, so the whole value is sent.
                                                     Case Else
                                                         Param.Size = 50
                                                 End Select

@@ -220,11 +220,13 @@ Namespace Data
                                         sqlParameter.Value = dataRow.Item(sourceField)
                                         sqlParameter.Direction = ParameterDirection.Input
                                         Select Case fieldMapping.FieldDataType
-                                            ' String parameters are sized to the actual value
-                                            ' length. Every other type is given size 50.
+                                            ' String and binary parameters are sized to the actual
+                                            ' value length. Every other type is given size 50.
                                             Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                 Dim temp As String = dataRow.Item(sourceField)
                                                 sqlParameter.Size = temp.Length
+                                            Case DbType.Binary
+                                                ' Size is left unset, so the whole value is sent.
                                             Case Else
                                                 sqlParameter.Size = 50
                                         End Select
@@ -317,6 +319,8 @@ Namespace Data
                                                 Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                     Dim temp As String = dataRow.Item(sourceField)
                                                     sqlParameter.Size = temp.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     sqlParameter.Size = 50
                                             End Select
@@ -351,6 +355,8 @@ Namespace Data
                                                 Case DbType.String, DbType.AnsiString, DbType.AnsiStringFixedLength, DbType.StringFixedLength
                                                     Dim temp As String = dataRow.Item(sourceField)
                                                     sqlParameter.Size = temp.Length
+                                                Case DbType.Binary
+                                                    ' Size is left unset, so the whole value is sent.
                                                 Case Else
                                                     sqlParameter.Size = 50
                                             End Select

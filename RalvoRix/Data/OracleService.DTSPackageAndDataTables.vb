@@ -85,12 +85,14 @@ Namespace Data
                     sourceDataSet = ds.ExecuteSelectCommand(DBTransferCommand.SourceCommand, exceptions)
 
                     ' A null data set jumps to exitPoint only when an error was also reported. The
-                    ' jump skips the remaining commands, but the result and the commit still
-                    ' depend only on _transactionFailed.
+                    ' jump skips the remaining commands, and the work already done is rolled back
+                    ' and flagged, so the package returns False and nothing is committed.
                     If sourceDataSet Is Nothing AndAlso exceptions.Count > 0 Then
                         Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the data for the source command", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
                         exceptions.Add(exception)
                         exception = Nothing
+                        If Not _transactionFailed Then _transaction.Rollback()
+                        _transactionFailed = True
                         GoTo exitPoint
                     End If
 
@@ -101,6 +103,8 @@ Namespace Data
                         Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "Failed to generate the DTS command", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
                         exceptions.Add(exception)
                         exception = Nothing
+                        If Not _transactionFailed Then _transaction.Rollback()
+                        _transactionFailed = True
                         GoTo exitPoint
                     End If
 
@@ -295,12 +299,14 @@ Namespace Data
 
                             Else
 
-                                ' Exit Function still runs the Finally block. That block commits
-                                ' the earlier rows if no row has failed so far.
+                                ' Exit Function still runs the Finally block. The earlier rows are
+                                ' rolled back and flagged here, so that block does not commit them.
                                 If DBTransferCommand.UpdateKeys Is Nothing OrElse DBTransferCommand.UpdateKeys.Count = 0 Then
                                     Dim exception As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, "The primary key for updating the data must be provided", "OracleService Class", DBTransferCommand, "OracleService:ExecuteDTSCommand")
                                     exceptions.Add(exception)
                                     exception = Nothing
+                                    If Not _transactionFailed Then _transaction.Rollback()
+                                    _transactionFailed = True
                                     ExecuteDTSPackage = False
                                     Exit Function
                                 End If

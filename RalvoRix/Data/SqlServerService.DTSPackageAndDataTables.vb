@@ -89,13 +89,15 @@ Namespace Data
                     dataService = New DataService
                     dataSet = dataService.ExecuteSelectCommand(dbCommand.SourceCommand, exceptions)
                     ' A missing data set ends all remaining commands only when exceptions is
-                    ' non-empty. Exit For does not set _transactionFailed, so the return value and
-                    ' the commit still depend on earlier failures only.
+                    ' non-empty. The work already done is then rolled back and flagged, so the
+                    ' package returns False and nothing is committed.
                     If dataSet Is Nothing AndAlso exceptions.Count > 0 Then
                         Dim dbException As DBExceptionService
                         dbException = BuildRuleException(RuleException.EMPTY_RULE, "Failed to generate the data for the source command", "SqlServerService Class", dbCommand, "SqlServerService:ExecuteDTSCommand")
                         exceptions.Add(dbException)
                         dbException = Nothing
+                        If Not _transactionFailed Then _transaction.Rollback()
+                        _transactionFailed = True
                         Exit For
                     End If
 
@@ -105,6 +107,8 @@ Namespace Data
                         dbException = BuildRuleException(RuleException.EMPTY_RULE, "Failed to generate the DTS command", "SqlServerService Class", dbCommand, "SqlServerService:ExecuteDTSCommand")
                         exceptions.Add(dbException)
                         dbException = Nothing
+                        If Not _transactionFailed Then _transaction.Rollback()
+                        _transactionFailed = True
                         Exit For
                     End If
 
@@ -248,13 +252,15 @@ Namespace Data
                                 _command.ExecuteNonQuery()
                             Else
                                 ' This returns from the whole package, not just this command. The
-                                ' Finally block still runs and commits if no earlier failure set
-                                ' _transactionFailed.
+                                ' work already done is rolled back and flagged, so the Finally
+                                ' block does not commit it.
                                 If dbCommand.UpdateKeys Is Nothing OrElse dbCommand.UpdateKeys.Count = 0 Then
                                     Dim ex As DBExceptionService
                                     ex = BuildRuleException(RuleException.EMPTY_RULE, "The primary key for updating the data must be provided", "SqlServerService Class", dbCommand, "SqlServerService:ExecuteDTSCommand")
                                     exceptions.Add(ex)
                                     ex = Nothing
+                                    If Not _transactionFailed Then _transaction.Rollback()
+                                    _transactionFailed = True
                                     Return False
                                 End If
                                 Dim pk As DBUpdateKey

@@ -260,6 +260,7 @@ Namespace Data
                         Dim hasRow As Boolean
                         hasRow = returnedResult.HasRows
                         returnedResult.Close()
+                        checkCmd.Dispose()
                         If Not hasRow Then
 
                            'perform insert

@@ -367,6 +367,7 @@ Namespace Data
                                 Dim reader As OracleDataReader = tempCmd.ExecuteReader(CommandBehavior.SingleRow)
                                 Dim hasRows As Boolean = reader.HasRows
                                 reader.Close()
+                                tempCmd.Dispose()
 
                                 If hasRows = False Then
 

@@ -328,6 +328,7 @@ Partial Class OracleService
                         Dim reader As System.Data.OracleClient.OracleDataReader = validationCommand.ExecuteReader(CommandBehavior.SingleRow)
                         Dim recordExist As Boolean = reader.HasRows
                         reader.Close()
+                        validationCommand.Dispose()
 
                         ' With no matching key, the row is inserted instead of updated, and the
                         ' loop moves on to the next row.

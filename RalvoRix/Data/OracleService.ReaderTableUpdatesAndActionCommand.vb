@@ -159,6 +159,7 @@ Namespace Data
                 useTransaction = DBcommand.UseTransaction
 
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
                         ExceptionNumberType.GeneralException, _
@@ -370,6 +371,7 @@ Namespace Data
                 ' Errors from both UpdateLocal overloads are reported under the UpdateDataTable
                 ' source name.
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
                         ExceptionNumberType.GeneralException, _
@@ -581,6 +583,7 @@ Namespace Data
                 useTransaction = DBcommand.UseTransaction
 
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
                         ExceptionNumberType.GeneralException, _
@@ -766,6 +769,7 @@ Namespace Data
                 useTransaction = DBcommand.UseTransaction
 
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException( _
                         ExceptionNumberType.GeneralException, _

@@ -100,6 +100,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
+                DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                 Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
@@ -255,6 +256,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
+                DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                 Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
@@ -417,6 +419,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
+                DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                 Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")
@@ -556,6 +559,7 @@ Partial Friend Class SqlServerService
             Dim requiresTransaction As Boolean = DBcommand.UseTransaction
 
             If _command Is Nothing Then
+                DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                 Dim ex As DBExceptionService = BuildRuleException(ExceptionNumberType.GeneralException, _
                 "Failed to generate the SQL command", "SqlServerService Class", _
                 DBcommand, "SqlServerService:UpdateDataTable")

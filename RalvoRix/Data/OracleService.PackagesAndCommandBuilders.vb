@@ -628,6 +628,13 @@ Namespace Data
                         exceptions.Add(exception)
                         exception = Nothing
 
+                    Finally
+                        ' A command outside the transaction releases its own connection here,
+                        ' also when the fill throws.
+                        If _command IsNot Nothing AndAlso Not DBcommand.UseTransaction _
+                            AndAlso _command.Connection.State = ConnectionState.Open Then
+                            _command.Connection.Close()
+                        End If
                     End Try
 
                 Next DBcommand

@@ -256,6 +256,9 @@ Partial Module GlobalModule
         'start and read cs designer apsx
 
         DesignerProjectItem = CurrentSolution.FindProjectItem(SourceFile & ".aspx")
+        ' A page of this name in another project is passed over for CurrentProject's own, as in
+        ' GenerateWebLoginForm.
+        DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
             DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
@@ -420,6 +423,9 @@ Partial Module GlobalModule
         'start and read cs designer apsx
 
         DesignerProjectItem = CurrentSolution.FindProjectItem(SourceFile & ".aspx")
+        ' A page of this name in another project is passed over for CurrentProject's own, as in
+        ' GenerateWebLoginForm.
+        DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
             DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
@@ -747,6 +753,9 @@ Partial Module GlobalModule
         'start and read cs designer apsx
 
         DesignerProjectItem = CurrentSolution.FindProjectItem(SourceFile & ".aspx")
+        ' A page of this name in another project is passed over for CurrentProject's own, as in
+        ' GenerateWebLoginForm.
+        DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
             DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")

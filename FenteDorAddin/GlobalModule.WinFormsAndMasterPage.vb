@@ -820,6 +820,9 @@ Partial Module GlobalModule
 
         ' Try to find file PageName.master exists
         masterPageItem = vsSolution.FindProjectItem(FormName & ".master")
+        ' FindProjectItem searches the whole solution: a master page of this name in another
+        ' project is passed over for the target project's own, if it has one.
+        masterPageItem = OwnProjectItem(masterPageItem, FormName & ".master", project)
         If Not masterPageItem Is Nothing Then
 
             'Make sure that file is open because FindProjItem dosen't open file automatically

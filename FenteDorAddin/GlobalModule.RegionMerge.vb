@@ -245,7 +245,7 @@ Partial Module GlobalModule
             End While
 
             StartLine = sel.TopPoint.Line
-            StartCol = sel.TopPoint.AtStartOfLine
+            StartCol = 1
 
             ' The block must be read before DeleteContent removes it from Content.
             YContent = GetYContent(Content, sel.Text.Trim)
@@ -284,7 +284,7 @@ Partial Module GlobalModule
 
         If sel.FindPattern(PrivateRegion) Then
             StartLine = sel.TopPoint.Line
-            StartCol = sel.TopPoint.AtStartOfLine
+            StartCol = 1
 
             If sel.FindPattern(EndRegion) Then
                 sel.SwapAnchor()
@@ -333,7 +333,7 @@ Partial Module GlobalModule
 
         If sel.FindPattern(PublicRegion) Then
             StartLine = sel.TopPoint.Line
-            StartCol = sel.TopPoint.AtStartOfLine
+            StartCol = 1
 
             If sel.FindPattern(EndRegion) Then
                 sel.SwapAnchor()
@@ -358,7 +358,7 @@ Partial Module GlobalModule
 
         If sel.FindPattern(CriteriaRegion, vsFindOptions.vsFindOptionsWildcards) Then
             StartLine = sel.TopPoint.Line
-            StartCol = sel.TopPoint.AtStartOfLine - 1
+            StartCol = 1
 
             If sel.FindPattern("<end_overwrite>", vsFindOptions.vsFindOptionsWildcards) Then
                 sel.SwapAnchor()
@@ -561,7 +561,7 @@ Partial Module GlobalModule
         If sel.FindPattern("#Region") Then
             While sel.FindPattern("<summary>", vsFindOptions.vsFindOptionsWildcards)
                 StartLine = sel.TopPoint.Line
-                StartCol = sel.TopPoint.AtStartOfLine
+                StartCol = 1
 
                 If sel.FindPattern("<end_overwrite>", vsFindOptions.vsFindOptionsWildcards) Then
                     sel.SwapAnchor()

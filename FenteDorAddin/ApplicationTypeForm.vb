@@ -109,6 +109,8 @@ Public Class ApplicationTypeForm
             End If
 
         Catch ex As Exception
+            Me.Show()
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 

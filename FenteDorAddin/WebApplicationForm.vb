@@ -19,6 +19,8 @@ Public Class WebApplicationForm
                 DataSourceFormInstance.Show()
             End If
         Catch ex As Exception
+            Me.Show()
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 

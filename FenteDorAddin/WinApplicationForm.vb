@@ -20,6 +20,8 @@ Public Class WinApplicationForm
                 GlobalModule.DataSourceFormInstance.Show()
             End If
         Catch ex As Exception
+            Me.Show()
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 

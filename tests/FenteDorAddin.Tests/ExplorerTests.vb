@@ -20,6 +20,19 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub AMalformedDefinitionLeavesTheTreeShowing()
+        Dim Broken As String = Path.Combine(AddinHost.ProjectsDir, "Miscelleneous/Broken.xml")
+        File.WriteAllText(Broken, "<Broken>")
+        Try
+            Using Host As New AddinHost
+                Assert.True(Host.Tree.Nodes(0).IsVisible)
+            End Using
+        Finally
+            File.Delete(Broken)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OpenShowsTheDefinitionInTheEditor()
         Using Host As New AddinHost
             Host.SelectNode("Projects", "AddinTests", "Lookup", "Categories")

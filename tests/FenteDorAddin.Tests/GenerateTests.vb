@@ -154,6 +154,26 @@ Public Class GenerateTests
     End Sub
 
     <Fact>
+    Public Sub AWebPageGoesIntoTheChosenSiteThoughAnotherSiteHasAPageOfThatName()
+        Using Host As New AddinHost
+            Dim Sln As EnvDTE80.Solution2 = Host.Solution("Win.vbproj", "Old/", "Site/", "BL.vbproj", "DL.vbproj")
+            Host.Templates("\VB.NET\Web\WebLoginForm.XSL", "\VB.NET\Web\WebLoginFormDesigner.XSL")
+            Sln.Projects.Item("Old").ProjectItems.AddFromTemplate("WebForm.zip", "WebLoginFormClass.aspx")
+            File.WriteAllText(Path.Combine(Host.Work, "Old/WebLoginFormClass.aspx"), "old page")
+            AnswerProjectSelection(Host)
+            Host.SelectNode("Projects", "Miscellenous", "WebLoginForm")
+            Host.Menu("mnuGenerateWebLoginForm")
+            Assert.Equal("\VB.NET\Web\WebLoginFormDesigner.XSL WebLoginForm", Host.Text("Site/WebLoginFormClass.aspx"))
+            ' Made again, the site's own page is found: with no overwrite marker it is kept.
+            Host.Dte.ExecuteCommand("Window.CloseAllDocuments")
+            File.WriteAllText(Path.Combine(Host.Work, "Site/WebLoginFormClass.aspx"), "edited page")
+            Host.Menu("mnuGenerateWebLoginForm")
+            Assert.Equal("edited page", Host.Text("Site/WebLoginFormClass.aspx"))
+            Assert.Equal("old page", Host.Text("Old/WebLoginFormClass.aspx"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OverwritingTheSiteMapRewritesTheSiteMapAndNotTheActiveDocument()
         Using Host As New AddinHost
             Host.Solution("Site/")

@@ -43,4 +43,19 @@ Public Class RegenerateTests
             Assert.Empty(Host.Said)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub RegeneratingACSharpClassAddsItsNewRegion()
+        Using Host As New AddinHost
+            Host.Solution("Shop.csproj")
+            Dim Head As String = String.Join(vbLf, New String() {"// <overwrite_me>N</overwrite_me>", "#region ""Class Header Comments""", "#endregion", "public class Orders", "{",
+                                                                 "    private class Criteria", "    {", "    }", "    //<end_overwrite>", ""})
+            Host.Template("\CSharp\BusinessLayer\BLClass.XSL", Head & "}")
+            Host.SelectNode("Projects", "AddinTests", "Data Entry", "Orders")
+            Host.Menu("mnuGenerateBLParentClass")
+            Host.Template("\CSharp\BusinessLayer\BLClass.XSL", Head & "    #region ""Totals""" & vbLf & "    int {Name}Count;" & vbLf & "    #endregion" & vbLf & "}")
+            Host.Menu("mnuGenerateBLParentClass")
+            Assert.Contains("int OrdersCount;", Host.Text("Shop/BusinessLayer/Orders.cs"))
+        End Using
+    End Sub
 End Class

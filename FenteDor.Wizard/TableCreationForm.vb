@@ -88,6 +88,7 @@ Public Class TableCreationForm
                                 Dim attstr As String = XColumn.Attributes("type").Value.Replace(xsdPrefix & ":", "")
                                 CC.DataType = UtilityManager.GetSQLServerTypeFromXSDType(attstr)
                                 CC.Size = UtilityManager.GetSize(attstr)
+                                CC.Nullable = True
                                 TC.Columns.Add(CC)
                             End If
                         Next

@@ -184,8 +184,10 @@ Public Class UtilityManager
     ''' </summary>
     Public Shared Function GetNETTypeFromOdbcType(ByVal OdbcTypeName As String) As String
         Select Case OdbcTypeName.ToUpper
-            Case "BINARY", "VARBINARY", "LONGVARBINARY", "TINYINT"
+            Case "BINARY", "VARBINARY", "LONGVARBINARY"
                 Return "System.Byte[]"
+            Case "TINYINT"
+                Return "System.Byte"
             Case "LONG_VARCHAR", "NCHAR", "WCHAR", "WLONGVARCHAR", "WVARCHAR", "NVARCHAR", "NVARCHAR2"
                 Return "System.String"
             Case "BIT"
@@ -295,7 +297,7 @@ Public Class UtilityManager
             Case "unsignedint"
                 Return "int"
             Case "unsignedlong"
-                Return "long"
+                Return "bigint"
             Case "unsignedshort"
                 Return "smallint"
         End Select

@@ -458,11 +458,11 @@ Public Class RolesBuilderForm
                         tvwColumns.Nodes.Add(TreeNode)
 
                     Next
-                    tvwColumns.EndUpdate()
 
                 Catch ex As Exception
                     DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If SqlConnection.State = ConnectionState.Open Then
                         SqlConnection.Close()
                     End If
@@ -490,7 +490,7 @@ Public Class RolesBuilderForm
                     tvwColumns.BeginUpdate()
 
                     'Create the SQL command 
-                    Dim OracleCommand As New OracleClient.OracleCommand("Select * from " + TableName, OracleConnection)
+                    Dim OracleCommand As New OracleClient.OracleCommand("Select * from " + TableName.Replace("[", """").Replace("]", """"), OracleConnection)
 
 
                     ' Execute the command and output results
@@ -542,11 +542,11 @@ Public Class RolesBuilderForm
                         tvwColumns.Nodes.Add(TreeNode)
 
                     Next
-                    tvwColumns.EndUpdate()
 
                 Catch ex As Exception
                     DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If OracleConnection.State = ConnectionState.Open Then
                         OracleConnection.Close()
                     End If
@@ -623,11 +623,11 @@ Public Class RolesBuilderForm
                         tvwColumns.Nodes.Add(TreeNode)
 
                     Next
-                    tvwColumns.EndUpdate()
 
                 Catch ex As Exception
                     DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If OdbcConnection.State = ConnectionState.Open Then
                         OdbcConnection.Close()
                     End If
@@ -703,11 +703,11 @@ Public Class RolesBuilderForm
 
                     Next
 
-                    tvwColumns.EndUpdate()
 
                 Catch ex As Exception
                     DisplayException(ex, Me)
                 Finally
+                    tvwColumns.EndUpdate()
                     If OleDbConnection.State = ConnectionState.Open Then
                         OleDbConnection.Close()
                     End If

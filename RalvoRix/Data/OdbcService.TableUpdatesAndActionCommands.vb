@@ -54,6 +54,7 @@ Namespace Data
 
                 ' Check if the select is successful
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
@@ -281,6 +282,7 @@ Namespace Data
 
                 ' Check if the select is successful
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
@@ -498,6 +500,7 @@ Namespace Data
 
                 ' Check if the select is successful
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _
@@ -680,6 +683,7 @@ Namespace Data
 
                 ' Check if the select is successful
                 If _command Is Nothing Then
+                    DBcommand.TransactionStatus = EnumerationService.TransactionStatus.Fail
                     Dim dbException As DBExceptionService
                     dbException = BuildRuleException(ExceptionNumberType.GeneralException, _
                                 "Failed to generate the SQL command", _

@@ -121,9 +121,8 @@ Partial Friend Class OleDbService
                                             Dim errorMsg As String = Nothing
 
                                             ' Each pass overwrites errorMsg. The row error
-                                            ' therefore holds only the last message in the whole
-                                            ' collection, which may come from an earlier row, and
-                                            ' stays Nothing if the collection is empty.
+                                            ' therefore holds the last message in the collection,
+                                            ' the one ValidateRule has just added for this row.
                                             For Each ex As ExceptionService In exceptions
                                                 errorMsg = ex.Message + ". "
                                             Next

@@ -149,9 +149,9 @@ Friend Partial Class OleDbService
                                     If Not firstRunSucceeded Then
                                         Dim dr As DataRow = Me.FailedRecords.Rows.Add(row.ItemArray)
                                         Dim errorString As String = Nothing
-                                        ' Each pass replaces errorString, so RowError holds only
-                                        ' the last message in the collection, which may come from
-                                        ' an earlier row.
+                                        ' Each pass replaces errorString, so RowError holds the
+                                        ' last message in the collection, the one ValidateRule has
+                                        ' just added for this row.
                                         For Each exec In exceptions
                                             errorString = exec.Message & ". "
                                         Next

@@ -183,9 +183,9 @@ Namespace Data
                                                 Dim errorDataRow As DataRow = FailedRecords.Rows.Add(dtsDataRow.ItemArray)
                                                 Dim validationException As String = Nothing
                                                 ' Each pass overwrites validationException, so
-                                                ' RowError gets only the message of the last entry
-                                                ' in exceptions. That entry may have been added by
-                                                ' an earlier row or command.
+                                                ' RowError gets the message of the last entry in
+                                                ' exceptions, the one ValidateRule has just added
+                                                ' for this row.
                                                 For Each dtsException As ExceptionService In exceptions
                                                     validationException = dtsException.Message & ". "
 

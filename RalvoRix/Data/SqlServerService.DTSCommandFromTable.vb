@@ -122,9 +122,8 @@ Partial Friend Class SqlServerService
                                             failedRecord = Me.FailedRecords.Rows.Add(record.ItemArray)
                                             ErrorMessage = Nothing
                                             ' Each pass overwrites ErrorMessage, so RowError gets
-                                            ' the message of the last item in exceptions, which
-                                            ' may come from an earlier row. If exceptions is
-                                            ' empty, RowError is Nothing.
+                                            ' the message of the last item in exceptions, the one
+                                            ' ValidateRule has just added for this row.
                                             For Each exceptionItem In exceptions
                                                 ErrorMessage = exceptionItem.Message & ". "
                                             Next

@@ -107,8 +107,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -211,8 +211,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -319,8 +319,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -425,8 +425,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -536,8 +536,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -658,8 +658,8 @@ Namespace Schema
                     data = myByteStream.GetBuffer()
                     Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                     Dim chars(data.Length - 1) As Char
-                    decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                    newdata = New String(chars)
+                    Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                    newdata = New String(chars, 0, charCount)
 
                     xmlwriter.Close()
                     myByteStream.Close()
@@ -767,8 +767,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -874,8 +874,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -978,8 +978,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -1099,8 +1099,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -1272,8 +1272,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -1365,8 +1365,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()
@@ -1455,8 +1455,8 @@ Namespace Schema
                 data = myByteStream.GetBuffer()
                 Dim decoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
                 Dim chars(data.Length - 1) As Char
-                decoder.GetChars(data, 2, data.Length - 2, chars, 0)
-                newdata = New String(chars)
+                Dim charCount As Integer = decoder.GetChars(data, 3, CInt(myByteStream.Length) - 3, chars, 0)
+                newdata = New String(chars, 0, charCount)
 
                 xmlwriter.Close()
                 myByteStream.Close()

@@ -107,12 +107,12 @@ Public Class CryptoService
             For i As Integer = 0 To passwordLength - 1
                 If toggle Then
                     If Math.IEEERemainder(i, 2) = 0 Then
-                        generated = NextRandom(r, 6, 26)
+                        generated = NextRandom(r, 5, 26)
                     Else
-                        generated = NextRandom(r, 1, 5)
+                        generated = NextRandom(r, 0, 5)
                     End If
                 Else
-                    generated = NextRandom(r, 1, 26)
+                    generated = NextRandom(r, 0, 26)
                 End If
                 returnCharacters &= allowedChars.Substring(generated, 1)
             Next
@@ -207,7 +207,7 @@ Public Class CryptoService
             cryptStream.FlushFinalBlock()
             cryptStream.Close()
 
-            Return returnStream
+            Return New MemoryStream(returnStream.ToArray())
 
         Catch ex As System.Exception
             Dim errorService As RalvoRix.Exception.ExceptionService = RalvoRix.Common.CommonService.BuildException(ex, "EncryptionService:EncryptStream")
@@ -385,7 +385,7 @@ Public Class CryptoService
                 streamWriter = File.CreateText(tmpFile)
                 streamWriter.Close()
             End If
-            encryptedfs = File.OpenWrite(tmpFile)
+            encryptedfs = File.Create(tmpFile)
 
             Dim aes As RijndaelManaged = New RijndaelManaged
             aes.Key = Key
@@ -415,6 +415,8 @@ Public Class CryptoService
             exceptions.Add(errorService)
             Return False
         Finally
+            If unencryptedfs IsNot Nothing Then unencryptedfs.Close()
+            If encryptedfs IsNot Nothing Then encryptedfs.Close()
             unencryptedfs = Nothing
             encryptedfs = Nothing
             encryptedfs = Nothing
@@ -461,7 +463,7 @@ Public Class CryptoService
                 st.Close()
             End If
 
-            unencryptedfs = File.OpenWrite(tmpFile)
+            unencryptedfs = File.Create(tmpFile)
 
             Dim aes As RijndaelManaged = New RijndaelManaged
             aes.Key = Key
@@ -488,7 +490,11 @@ Public Class CryptoService
             cryptStream.Close()
 
             If isSameFile = True Then
-                Return ReplaceFile(tmpFile, destinationFile)
+                Try
+                    Return ReplaceFile(tmpFile, destinationFile)
+                Finally
+                    File.Delete(tmpFile)
+                End Try
             Else
                 Return True
             End If
@@ -497,6 +503,8 @@ Public Class CryptoService
             exceptions.Add(errorService)
             Return False
         Finally
+            If encryptedfs IsNot Nothing Then encryptedfs.Close()
+            If unencryptedfs IsNot Nothing Then unencryptedfs.Close()
             encryptedfs = Nothing
             unencryptedfs = Nothing
             unencryptedfs = Nothing

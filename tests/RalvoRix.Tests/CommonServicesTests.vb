@@ -107,14 +107,25 @@ Public Class CommonServicesTests
         Dim plain As New MemoryStream(Text.Encoding.ASCII.GetBytes("stream data"))
         Dim decrypted As MemoryStream = crypto.Decrypt(New MemoryStream(crypto.Encrypt(plain, Errors).ToArray()), Errors)
         Assert.Equal("stream data", Text.Encoding.ASCII.GetString(decrypted.ToArray()))
+        ' The encrypted stream is returned open, so it can be read as it is.
+        Assert.Equal("stream data", Text.Encoding.ASCII.GetString(crypto.Decrypt(crypto.Encrypt(plain, Errors), Errors).ToArray()))
 
         Dim source As String = Path.Combine(Folder, "plain.txt")
         File.WriteAllText(source, "file data")
         Assert.True(crypto.Encrypt(source, Path.Combine(Folder, "cipher.bin"), Errors))
         Assert.True(crypto.Decrypt(Path.Combine(Folder, "cipher.bin"), Path.Combine(Folder, "back.txt"), Errors))
         Assert.Equal("file data", File.ReadAllText(Path.Combine(Folder, "back.txt")).TrimEnd(ChrW(0)))
+        ' Files longer than the new output keep none of their old bytes.
+        File.WriteAllText(source, "new")
+        File.WriteAllText(Path.Combine(Folder, "cipher.bin"), New String("x"c, 40))
+        Assert.True(crypto.Encrypt(source, Path.Combine(Folder, "cipher.bin"), Errors))
+        Assert.True(crypto.Decrypt(Path.Combine(Folder, "cipher.bin"), Path.Combine(Folder, "back.txt"), Errors))
+        Assert.Equal("new", File.ReadAllText(Path.Combine(Folder, "back.txt")).TrimEnd(ChrW(0)))
 
         Assert.Equal(8, crypto.GeneratePassword(8, Errors).Length)
+        ' The first vowel and the first consonant are drawn too.
+        Dim password As String = crypto.GeneratePassword(1000, Errors)
+        Assert.True(password.Contains("A") AndAlso password.Contains("B"), password)
         Dim sha1 As Byte() = Cryptography.SHA1.Create().ComputeHash(Text.Encoding.Unicode.GetBytes("abc"))
         Assert.Equal(BitConverter.ToString(sha1).Replace("-", ""), crypto.GenerateHashString("abc", Errors), ignoreCase:=True)
         Assert.True(Errors.Count = 0, Messages())

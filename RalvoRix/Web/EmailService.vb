@@ -18,6 +18,8 @@ Namespace Web
 
 #Region "Ctor"
 
+        Private Shared ReadOnly smtpLock As New Object
+
         Public Sub New()
             CommonService.IsEvaluation()
         End Sub
@@ -56,7 +58,9 @@ Namespace Web
                 ' This call uses SmtpMail.SmtpServer, which is static and shared by the whole
                 ' process. A host set by an earlier call to the other overload or to
                 ' ExecuteMailCommand stays in effect here.
-                System.Web.Mail.SmtpMail.Send(message)
+                SyncLock smtpLock
+                    System.Web.Mail.SmtpMail.Send(message)
+                End SyncLock
 
                 Return True
 
@@ -97,13 +101,15 @@ Namespace Web
                 message.Body = body
                 ' A host that is Nothing or empty leaves SmtpServer as it was. A non-empty host
                 ' replaces it for every later send in the process.
-                If (Not host Is Nothing) Then
-                    If (Not host = String.Empty) Then
-                        System.Web.Mail.SmtpMail.SmtpServer = host
+                SyncLock smtpLock
+                    If (Not host Is Nothing) Then
+                        If (Not host = String.Empty) Then
+                            System.Web.Mail.SmtpMail.SmtpServer = host
+                        End If
                     End If
-                End If
 
-                System.Web.Mail.SmtpMail.Send(message)
+                    System.Web.Mail.SmtpMail.Send(message)
+                End SyncLock
 
                 Return True
 
@@ -217,17 +223,19 @@ Namespace Web
                 End Select
 
                 ' This changes the process-wide SmtpServer, the same as the host overload of Send.
-                If Not (command.Host Is Nothing) Then
-                    If Not command.Host = String.Empty Then
-                        System.Web.Mail.SmtpMail.SmtpServer = command.Host
+                SyncLock smtpLock
+                    If Not (command.Host Is Nothing) Then
+                        If Not command.Host = String.Empty Then
+                            System.Web.Mail.SmtpMail.SmtpServer = command.Host
+                        End If
                     End If
-                End If
 
-                message.From = command.From
-                message.Subject = command.Subject
-                message.Body = command.Body
+                    message.From = command.From
+                    message.Subject = command.Subject
+                    message.Body = command.Body
 
-                System.Web.Mail.SmtpMail.Send(message)
+                    System.Web.Mail.SmtpMail.Send(message)
+                End SyncLock
 
                 Return True
 

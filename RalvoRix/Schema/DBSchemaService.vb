@@ -1077,9 +1077,9 @@ Namespace Schema
                         If paramdirection = 4 Then
                             xmlwriter.WriteElementString("ParameterDirection", ParameterDirection.ReturnValue.ToString("G"))
                         ElseIf paramdirection = 3 Then
-                            xmlwriter.WriteElementString("ParameterDirection", ParameterDirection.InputOutput.ToString("G"))
-                        ElseIf paramdirection = 2 Then
                             xmlwriter.WriteElementString("ParameterDirection", ParameterDirection.Output.ToString("G"))
+                        ElseIf paramdirection = 2 Then
+                            xmlwriter.WriteElementString("ParameterDirection", ParameterDirection.InputOutput.ToString("G"))
                         ElseIf paramdirection = 1 Then
                             xmlwriter.WriteElementString("ParameterDirection", ParameterDirection.Input.ToString("G"))
                         End If

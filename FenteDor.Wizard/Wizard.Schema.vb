@@ -450,10 +450,12 @@ Friend Class SchemaManager
                         ' ADO returns the return type as an input parameter, just as ODBC
                         writer.WriteElementString("ParameterDirection", "Return")
 
-                    Case ADODB.ParameterDirectionEnum.adParamInputOutput
+                    ' The schema rowset gives OLE DB's codes, where 2 is input-output and 3 output,
+                    ' the other way round from ADO's adParamOutput and adParamInputOutput.
+                    Case 2
                         writer.WriteElementString("ParameterDirection", "InputOutput")
 
-                    Case ADODB.ParameterDirectionEnum.adParamOutput
+                    Case 3
                         writer.WriteElementString("ParameterDirection", "Output")
 
                     Case ADODB.ParameterDirectionEnum.adParamInput

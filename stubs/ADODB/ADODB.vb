@@ -9,8 +9,6 @@ End Enum
 Public Enum ParameterDirectionEnum
     adParamUnknown = 0
     adParamInput = 1
-    adParamOutput = 2
-    adParamInputOutput = 3
     adParamReturnValue = 4
 End Enum
 

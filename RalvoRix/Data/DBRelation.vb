@@ -34,13 +34,13 @@ Namespace Data
         ''' Nested stays False. The two key arrays are not compared for length or checked for
         ''' Nothing here.
         ''' </summary>
-        Sub New(ByVal name_Renamed As String, ByVal parentTable_Renamed As String, ByVal childTable_Renamed As String, ByVal primaryKey_Renamed As String(), ByVal foreignKey_Renamed As String())
+        Sub New(ByVal name As String, ByVal parentTable As String, ByVal childTable As String, ByVal primaryKey As String(), ByVal foreignKey As String())
 
-            _name = name_Renamed
-            _parentTable = parentTable_Renamed
-            _chilTable = childTable_Renamed
-            _primaryKey = primaryKey_Renamed
-            _foreignKey = foreignKey_Renamed
+            _name = name
+            _parentTable = parentTable
+            _chilTable = childTable
+            _primaryKey = primaryKey
+            _foreignKey = foreignKey
 
 
         End Sub

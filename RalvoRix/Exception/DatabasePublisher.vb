@@ -18,10 +18,10 @@ Namespace Exception
 		Public Sub New()
 		End Sub
 
-		Public Sub New(ByVal connectionString_Renamed As String, ByVal tableName_Renamed As String, ByVal dbProvider_Renamed As ProviderEnum)
-			_connectionString = connectionString_Renamed
-			_tableName = tableName_Renamed
-			_provider = dbProvider_Renamed
+		Public Sub New(ByVal connectionString As String, ByVal tableName As String, ByVal dbProvider As ProviderEnum)
+			_connectionString = connectionString
+			_tableName = tableName
+			_provider = dbProvider
 		End Sub
 
 		Public Property ConnectionString() As String

@@ -63,18 +63,18 @@ Namespace Exception
         ''' <summary>
         ''' Stores the given values as they are; Nothing is kept, not replaced.
         ''' </summary>
-        Public Sub New(ByVal machineName_Renamed As String, ByVal threadIdentity As String, ByVal windowsIdentity As String, ByVal applicationDomain As String, ByVal assemblyName_Renamed As String)
+        Public Sub New(ByVal machineName As String, ByVal threadIdentity As String, ByVal windowsIdentity As String, ByVal applicationDomain As String, ByVal assemblyName As String)
             CommonService.IsEvaluation()
-            InitializeEnvironmentInformation(machineName_Renamed, threadIdentity, windowsIdentity, applicationDomain, assemblyName_Renamed)
+            InitializeEnvironmentInformation(machineName, threadIdentity, windowsIdentity, applicationDomain, assemblyName)
         End Sub
 
-        Private Sub InitializeEnvironmentInformation(ByVal machineName_Renamed As String, ByVal threadIdentity As String, ByVal windowsIdentity As String, ByVal applicationDomain As String, ByVal assemblyName_Renamed As String)
+        Private Sub InitializeEnvironmentInformation(ByVal machineName As String, ByVal threadIdentity As String, ByVal windowsIdentity As String, ByVal applicationDomain As String, ByVal assemblyName As String)
             Try
-                _machineName = machineName_Renamed
+                _machineName = machineName
                 _threadIdentity = threadIdentity
                 _windowsIdentity = windowsIdentity
                 _appDomainName = applicationDomain
-                _assemblyName = assemblyName_Renamed
+                _assemblyName = assemblyName
             Catch
                 'we just ignore exceptions that could occur here, since this
                 'method is only trying to add richness to the Exception Block

@@ -243,9 +243,9 @@ Namespace Data
                     Catch ex As System.Exception
                         ' A transaction opened before this exception is neither committed nor
                         ' rolled back here.
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         ' Outside a distributed transaction, the connection of a service that
@@ -303,9 +303,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -353,9 +353,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -403,9 +403,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -533,9 +533,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -586,9 +586,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -636,9 +636,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -686,9 +686,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1292,9 +1292,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1337,9 +1337,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1382,9 +1382,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1427,9 +1427,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1561,9 +1561,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteUpdateCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteUpdateCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1608,9 +1608,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1655,9 +1655,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1702,9 +1702,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1832,9 +1832,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteUpdateCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteUpdateCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1879,9 +1879,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1926,9 +1926,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -1973,9 +1973,9 @@ Namespace Data
                         End If
 
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteSelectPackage")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -2086,9 +2086,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -2131,9 +2131,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -2176,9 +2176,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -2221,9 +2221,9 @@ Namespace Data
                             End If
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "ExecuteActionCommand")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                         Return False
                     Finally
                         If _globalTransactionStarted = False Then
@@ -2416,9 +2416,9 @@ Namespace Data
                             ret = service.ExecuteDTSPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -2430,9 +2430,9 @@ Namespace Data
                             ret = service.ExecuteDTSPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -2444,9 +2444,9 @@ Namespace Data
                             ret = service.ExecuteDTSPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -2458,9 +2458,9 @@ Namespace Data
                             ret = service.ExecuteDTSPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -2633,9 +2633,9 @@ Namespace Data
                                 ' below are still attempted.
                                 Dim ret As Boolean = XmlService.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return False
                             Finally
 
@@ -2646,9 +2646,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return False
                             Finally
                                 service = Nothing
@@ -2659,9 +2659,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return False
                             Finally
                                 service = Nothing
@@ -2672,9 +2672,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return False
                             Finally
                                 service = Nothing
@@ -2685,9 +2685,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return False
                             Finally
                                 service = Nothing
@@ -2849,9 +2849,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = XmlService.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return Nothing
                             Finally
 
@@ -2862,9 +2862,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return Nothing
                             Finally
                                 service = Nothing
@@ -2875,9 +2875,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return Nothing
                             Finally
                                 service = Nothing
@@ -2888,9 +2888,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return Nothing
                             Finally
                                 service = Nothing
@@ -2901,9 +2901,9 @@ Namespace Data
                             Try
                                 Dim ret As Boolean = service.ExecuteSelectPackage(package, ds, exceptions)
                             Catch ex As System.Exception
-                                Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
-                                exceptions.Add(xmlService)
-                                xmlService = Nothing
+                                Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteSelectPackage")
+                                exceptions.Add(errorService)
+                                errorService = Nothing
                                 Return Nothing
                             Finally
                                 service = Nothing
@@ -3168,9 +3168,9 @@ Namespace Data
                             ret = service.ExecuteActionPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3182,9 +3182,9 @@ Namespace Data
                             ret = service.ExecuteActionPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3196,9 +3196,9 @@ Namespace Data
                             ret = service.ExecuteActionPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3210,9 +3210,9 @@ Namespace Data
                             ret = service.ExecuteActionPackage(package, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteActionPackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3429,9 +3429,9 @@ Namespace Data
                             ret = service.ExecuteUpdatePackage(package, ds, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3443,9 +3443,9 @@ Namespace Data
                             ret = service.ExecuteUpdatePackage(package, ds, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3457,9 +3457,9 @@ Namespace Data
                             ret = service.ExecuteUpdatePackage(package, ds, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -3471,9 +3471,9 @@ Namespace Data
                             ret = service.ExecuteUpdatePackage(package, ds, exceptions)
                             Return ret
                         Catch ex As System.Exception
-                            Dim xmlService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
-                            exceptions.Add(xmlService)
-                            xmlService = Nothing
+                            Dim errorService As ExceptionService = BuildException(ex, "DataService::ExecuteUpdatePackage")
+                            exceptions.Add(errorService)
+                            errorService = Nothing
                             Return False
                         Finally
                             service = Nothing
@@ -4253,9 +4253,9 @@ Namespace Data
                             sql.Transaction.Rollback()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "RollBackTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "RollBackTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         ' Command must still be set on every held service. The execute methods
                         ' clear it only when no distributed transaction is active, which is
@@ -4272,9 +4272,9 @@ Namespace Data
                             ole.Transaction.Rollback()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "RollBackTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "RollBackTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If ole.Command.Connection.State = ConnectionState.Open Then
                             ole.Command.Connection.Close()
@@ -4288,9 +4288,9 @@ Namespace Data
                             orc.Transaction.Rollback()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "RollBackTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "RollBackTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If orc.Command.Connection.State = ConnectionState.Open Then
                             orc.Command.Connection.Close()
@@ -4304,9 +4304,9 @@ Namespace Data
                             odbc.Transaction.Rollback()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "RollBackTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "RollBackTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If odbc.Command.Connection.State = ConnectionState.Open Then
                             odbc.Command.Connection.Close()
@@ -4337,9 +4337,9 @@ Namespace Data
                             sql.Transaction.Commit()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "CommitTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "CommitTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If sql.Command.Connection.State = ConnectionState.Open Then
                             sql.Command.Connection.Close()
@@ -4353,9 +4353,9 @@ Namespace Data
                             ole.Transaction.Commit()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "CommitTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "CommitTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If ole.Command.Connection.State = ConnectionState.Open Then
                             ole.Command.Connection.Close()
@@ -4369,9 +4369,9 @@ Namespace Data
                             orc.Transaction.Commit()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "CommitTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "CommitTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If orc.Command.Connection.State = ConnectionState.Open Then
                             orc.Command.Connection.Close()
@@ -4385,9 +4385,9 @@ Namespace Data
                             odbc.Transaction.Commit()
                         End If
                     Catch ex As System.Exception
-                        Dim xmlService As ExceptionService = BuildException(ex, "CommitTransactions")
-                        exceptions.Add(xmlService)
-                        xmlService = Nothing
+                        Dim errorService As ExceptionService = BuildException(ex, "CommitTransactions")
+                        exceptions.Add(errorService)
+                        errorService = Nothing
                     Finally
                         If odbc.Command.Connection.State = ConnectionState.Open Then
                             odbc.Command.Connection.Close()

@@ -406,10 +406,10 @@ Namespace Data
                     _transactionFailed = False
                 End If
                 Return True
-            Catch oledbex As OdbcException
+            Catch odbcEx As OdbcException
                 _transactionFailed = True
                 Dim dbe As Exception.DBExceptionService = Nothing
-                dbe = BuildOdbcException(oledbex, DBcommand, "OdbcService:ExecuteActionCommand")
+                dbe = BuildOdbcException(odbcEx, DBcommand, "OdbcService:ExecuteActionCommand")
                 exceptions.Add(dbe) : dbe = Nothing
                 Return False
             Catch ex As System.Exception

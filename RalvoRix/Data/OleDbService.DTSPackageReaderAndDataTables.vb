@@ -643,7 +643,7 @@ Namespace Data
         ''' <returns>true if succeeded</returns>
         ''' <remarks></remarks>
         Public Function GeterateDataTable(ByVal DBcommand As DBSelectCommand, ByVal dataSet As DataSet, ByVal exceptions As ExceptionCollection) As Boolean
-            Dim sqlAdapter As OleDbDataAdapter
+            Dim adapter As OleDbDataAdapter
 
             Try
                 Dim returnRows As Integer
@@ -669,8 +669,8 @@ Namespace Data
 
                 _command.Connection.Open()
 
-                sqlAdapter = New OleDbDataAdapter
-                sqlAdapter.SelectCommand = _command
+                adapter = New OleDbDataAdapter
+                adapter.SelectCommand = _command
                 ' The table is created when missing so BeginLoadData and Fill have a target of
                 ' that name.
                 If Not dataSet.Tables.Contains(tableName) Then
@@ -683,10 +683,10 @@ Namespace Data
                 ' startRecord is zero-based, so Fill(dataSet, 0, numCount, ...) loads the first
                 ' numCount result rows. With numCount zero or less, all rows are loaded.
                 If numCount > 0 Then
-                    returnRows = sqlAdapter.Fill(dataSet, 0, numCount, tableName)
+                    returnRows = adapter.Fill(dataSet, 0, numCount, tableName)
 
                 Else
-                    returnRows = sqlAdapter.Fill(dataSet, tableName)
+                    returnRows = adapter.Fill(dataSet, tableName)
 
                 End If
 
@@ -696,7 +696,7 @@ Namespace Data
 
                 ' The schema is read after the data, using the source's own column names.
                 If DBcommand.FillSchema Then
-                    sqlAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
+                    adapter.FillSchema(dataSet, SchemaType.Source, tableName)
                 End If
 
                 ' Output values are copied only after Fill has consumed the result. Errors while
@@ -732,7 +732,7 @@ Namespace Data
                     End If
 
                     _command = Nothing
-                    sqlAdapter = Nothing
+                    adapter = Nothing
                 End If
 
             End Try
@@ -748,7 +748,7 @@ Namespace Data
         ''' <returns>true if succeeded</returns>
         ''' <remarks></remarks>
         Public Function GeterateLocalDataTable(ByVal DBcommand As DBSelectCommand, ByVal dataSet As DataSet, ByVal exceptions As ExceptionCollection) As Boolean
-            Dim sqlAdapter As OleDbDataAdapter
+            Dim adapter As OleDbDataAdapter
 
             Try
                 Dim returnRows As Integer
@@ -801,8 +801,8 @@ Namespace Data
                     End If
                 End If
 
-                sqlAdapter = New OleDbDataAdapter
-                sqlAdapter.SelectCommand = _command
+                adapter = New OleDbDataAdapter
+                adapter.SelectCommand = _command
                 If Not dataSet.Tables.Contains(tableName) Then
                     dataSet.Tables.Add(New DataTable(tableName))
                 End If
@@ -811,16 +811,16 @@ Namespace Data
                 dataSet.Tables(tableName).BeginLoadData()
 
                 If numCount > 0 Then
-                    returnRows = sqlAdapter.Fill(dataSet, 0, numCount, tableName)
+                    returnRows = adapter.Fill(dataSet, 0, numCount, tableName)
                 Else
-                    returnRows = sqlAdapter.Fill(dataSet, tableName)
+                    returnRows = adapter.Fill(dataSet, tableName)
 
                 End If
 
                 dataSet.Tables(tableName).EndLoadData()
 
                 If DBcommand.FillSchema Then
-                    sqlAdapter.FillSchema(dataSet, SchemaType.Source, tableName)
+                    adapter.FillSchema(dataSet, SchemaType.Source, tableName)
                 End If
 
                 Try
@@ -849,7 +849,7 @@ Namespace Data
                 ' Unlike GeterateDataTable, this leaves the connection open and keeps _command and
                 ' _transaction for the next call.
                 If _command IsNot Nothing Then
-                    sqlAdapter = Nothing
+                    adapter = Nothing
                 End If
 
             End Try

@@ -332,7 +332,7 @@ Namespace Data
 
             Dim commandTimeOut As Integer
             Dim commandKind As CommandEnum
-            Dim sqlConnection As OleDbConnection
+            Dim connection As OleDbConnection
             Dim connectionString As String
             Dim counter As Integer
             Dim parameter As OleDbParameter
@@ -371,13 +371,13 @@ Namespace Data
                     Return Nothing
                 End If
 
-                sqlConnection = New OleDbConnection
-                sqlConnection.ConnectionString = connectionString
+                connection = New OleDbConnection
+                connection.ConnectionString = connectionString
 
                 'Get ADO Command 
                 oCommand = New OleDbCommand
                 oCommand.CommandTimeout = commandTimeOut
-                oCommand.Connection = sqlConnection
+                oCommand.Connection = connection
 
                 ' Any other CommandEnum value leaves CommandType at the OleDbCommand default,
                 ' which is Text.
@@ -438,7 +438,7 @@ Namespace Data
                 Return Nothing
             Finally
                 oCommand = Nothing
-                sqlConnection = Nothing
+                connection = Nothing
                 parameter = Nothing
             End Try
 
@@ -457,7 +457,7 @@ Namespace Data
 
             Dim commandTimeOut As Integer
             Dim commandKind As CommandEnum
-            Dim sqlConnection As OleDbConnection
+            Dim connection As OleDbConnection
             Dim connectionString As String
             Dim counter As Integer
             Dim parameter As OleDbParameter
@@ -514,13 +514,13 @@ Namespace Data
                     Return Nothing
                 End If
 
-                sqlConnection = New OleDbConnection
-                sqlConnection.ConnectionString = connectionString
+                connection = New OleDbConnection
+                connection.ConnectionString = connectionString
 
                 'Get ADO Command 
                 oCommand = New OleDbCommand
                 oCommand.CommandTimeout = commandTimeOut
-                oCommand.Connection = sqlConnection
+                oCommand.Connection = connection
 
                 Select Case commandKind
                     Case CommandEnum.Sql
@@ -567,7 +567,7 @@ Namespace Data
                 Return Nothing
             Finally
                 oCommand = Nothing
-                sqlConnection = Nothing
+                connection = Nothing
                 parameter = Nothing
             End Try
 
@@ -585,7 +585,7 @@ Namespace Data
 
             Dim commandTimeOut As Integer
             Dim commandKind As CommandEnum
-            Dim sqlConnection As OleDbConnection
+            Dim connection As OleDbConnection
             Dim connectionString As String
             Dim parameter As OleDbParameter
             Dim parameters As DBParameterCollection = Nothing
@@ -625,13 +625,13 @@ Namespace Data
                     Return Nothing
                 End If
 
-                sqlConnection = New OleDbConnection
-                sqlConnection.ConnectionString = connectionString
+                connection = New OleDbConnection
+                connection.ConnectionString = connectionString
 
                 'Get ADO Command 
                 oCommand = New OleDbCommand
                 oCommand.CommandTimeout = commandTimeOut
-                oCommand.Connection = sqlConnection
+                oCommand.Connection = connection
 
                 Select Case commandKind
                     Case CommandEnum.Sql
@@ -679,7 +679,7 @@ Namespace Data
                 Return Nothing
             Finally
                 oCommand = Nothing
-                sqlConnection = Nothing
+                connection = Nothing
                 parameter = Nothing
             End Try
 
@@ -698,7 +698,7 @@ Namespace Data
 
             Dim commandTimeOut As Integer
             Dim commandKind As CommandEnum
-            Dim sqlConnection As OleDbConnection
+            Dim connection As OleDbConnection
             Dim connectionString As String
             Dim counter As Integer
             Dim parameter As OleDbParameter
@@ -738,13 +738,13 @@ Namespace Data
                     Return Nothing
                 End If
 
-                sqlConnection = New OleDbConnection
-                sqlConnection.ConnectionString = connectionString
+                connection = New OleDbConnection
+                connection.ConnectionString = connectionString
 
                 'Get ADO Command
                 oCommand = New OleDbCommand
                 oCommand.CommandTimeout = commandTimeOut
-                oCommand.Connection = sqlConnection
+                oCommand.Connection = connection
 
                 Select Case commandKind
                     Case CommandEnum.Sql
@@ -793,7 +793,7 @@ Namespace Data
                 Return Nothing
             Finally
                 oCommand = Nothing
-                sqlConnection = Nothing
+                connection = Nothing
                 parameter = Nothing
             End Try
 
@@ -810,7 +810,7 @@ Namespace Data
 
             Dim commandTimeOut As Integer
             Dim commandKind As CommandEnum
-            Dim sqlConnection As OleDbConnection
+            Dim connection As OleDbConnection
             Dim connectionString As String
             Dim parameter As OleDbParameter
             Dim parameters As DBParameterCollection = Nothing
@@ -849,13 +849,13 @@ Namespace Data
                     Return Nothing
                 End If
 
-                sqlConnection = New OleDbConnection
-                sqlConnection.ConnectionString = connectionString
+                connection = New OleDbConnection
+                connection.ConnectionString = connectionString
 
                 'Get ADO Command
                 oCommand = New OleDbCommand
                 oCommand.CommandTimeout = commandTimeOut
-                oCommand.Connection = sqlConnection
+                oCommand.Connection = connection
 
                 Select Case commandKind
                     Case CommandEnum.Sql
@@ -894,7 +894,7 @@ Namespace Data
                 Return Nothing
             Finally
                 oCommand = Nothing
-                sqlConnection = Nothing
+                connection = Nothing
                 parameter = Nothing
             End Try
 

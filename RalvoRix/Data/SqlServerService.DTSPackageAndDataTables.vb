@@ -24,7 +24,7 @@ Namespace Data
             Dim sourceField As String = Nothing
             Dim fieldList As New System.Text.StringBuilder
             Dim valueList As New System.Text.StringBuilder
-            Dim SqlCommand As New System.Text.StringBuilder
+            Dim sqlStringCommand As New System.Text.StringBuilder
             Dim sqlParameter As SqlParameter = Nothing
             Dim dataService As DataService
             Dim fieldMapping As DBFieldMapping
@@ -204,14 +204,14 @@ Namespace Data
                                 Continue For
                             End If
                             _command.Parameters.Clear()
-                            SqlCommand = Nothing
+                            sqlStringCommand = Nothing
                             fieldList = Nothing
                             valueList = Nothing
-                            SqlCommand = New StringBuilder
+                            sqlStringCommand = New StringBuilder
                             fieldList = New StringBuilder
                             valueList = New StringBuilder
                             If Not dbCommand.UpdateData Then
-                                SqlCommand.Append("Insert Into " & dbCommand.TableName)
+                                sqlStringCommand.Append("Insert Into " & dbCommand.TableName)
                                 For Each fieldMapping In dbCommand.FieldMappings
                                     sourceField = fieldMapping.SourceFieldName
                                     destinationField = fieldMapping.DestinationFieldName
@@ -246,9 +246,9 @@ Namespace Data
                                 ' by the catch below.
                                 Dim strFieldList As String = fieldList.Remove(fieldList.Length - 1, 1).ToString.Insert(0, "(").Insert(fieldList.Length + 1, ")")
                                 Dim strValueList As String = valueList.Remove(valueList.Length - 1, 1).ToString.Insert(0, "(").Insert(valueList.Length + 1, ")")
-                                SqlCommand.Append(strFieldList & " Values" & strValueList)
+                                sqlStringCommand.Append(strFieldList & " Values" & strValueList)
 
-                                _command.CommandText = SqlCommand.ToString
+                                _command.CommandText = sqlStringCommand.ToString
                                 _command.ExecuteNonQuery()
                             Else
                                 ' This returns from the whole package, not just this command. The
@@ -311,7 +311,7 @@ Namespace Data
 
                                 ''''' Determine if we should insert or update.
                                 If Not hasRows Then
-                                    SqlCommand.Append("Insert Into " & dbCommand.TableName)
+                                    sqlStringCommand.Append("Insert Into " & dbCommand.TableName)
                                     For Each fieldMapping In dbCommand.FieldMappings
                                         sourceField = fieldMapping.SourceFieldName
                                         destinationField = fieldMapping.DestinationFieldName
@@ -336,12 +336,12 @@ Namespace Data
                                     Next
                                     Dim strFieldList As String = fieldList.Remove(fieldList.Length - 1, 1).ToString.Insert(0, "(").Insert(fieldList.Length + 1, ")")
                                     Dim strValueList As String = valueList.Remove(valueList.Length - 1, 1).ToString.Insert(0, "(").Insert(valueList.Length + 1, ")")
-                                    SqlCommand.Append(strFieldList & " Values" & strValueList)
-                                    _command.CommandText = SqlCommand.ToString
+                                    sqlStringCommand.Append(strFieldList & " Values" & strValueList)
+                                    _command.CommandText = sqlStringCommand.ToString
                                     _command.ExecuteNonQuery()
                                 Else
                                     Dim field As String
-                                    SqlCommand.Append("Update " & dbCommand.TableName & " SET ")
+                                    sqlStringCommand.Append("Update " & dbCommand.TableName & " SET ")
                                     For Each fieldMapping In dbCommand.FieldMappings
                                         sourceField = fieldMapping.SourceFieldName
                                         destinationField = fieldMapping.DestinationFieldName
@@ -371,7 +371,7 @@ Namespace Data
                                         End If
                                     Next
                                     field = fieldList.ToString.Remove(fieldList.Length - 1, 1)
-                                    SqlCommand.Append(field)
+                                    sqlStringCommand.Append(field)
                                     ' The WHERE clause is rebuilt with fresh parameters because
                                     ' the existence-check parameters belong to rowCheckCommand,
                                     ' not _command.
@@ -392,8 +392,8 @@ Namespace Data
                                     Next
                                     rowCheck = rowCheckWhereClause.Remove(rowCheckWhereClause.Length - 5, 5)
 
-                                    SqlCommand.Append(rowCheck)
-                                    _command.CommandText = SqlCommand.ToString
+                                    sqlStringCommand.Append(rowCheck)
+                                    _command.CommandText = sqlStringCommand.ToString
                                     _command.ExecuteNonQuery()
                                 End If
                             End If

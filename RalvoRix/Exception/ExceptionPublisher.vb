@@ -121,17 +121,17 @@ Namespace Exception
 
             Try
 
-                'Get all the values from the Logger object and add it to the LogPublisher. That would minimize 
-                'the number of errors while calling the constructor of Log publisher.
-                Dim eventSource As String = subscriber.From
-                Dim publisher As String = subscriber.To
+                'Get all the values from the Logger object and add it to the EmailPublisher. That would minimize 
+                'the number of errors while calling the constructor of EmailPublisher.
+                Dim fromAddress As String = subscriber.From
+                Dim toAddress As String = subscriber.To
                 Dim host As String = subscriber.Host
                 Dim subject As String = subscriber.Subject
                 Dim additionalInfo As System.Collections.Specialized.NameValueCollection = subscriber.AdditionalInfo
                 ' From, To, Host and Subject are passed in that order; none is checked here.
-                Dim logPublisher As New EmailPublisher(eventSource, publisher, host, subject)
+                Dim mailPublisher As New EmailPublisher(fromAddress, toAddress, host, subject)
 
-                logPublisher.Publish(exception, additionalInfo, exceptions)
+                mailPublisher.Publish(exception, additionalInfo, exceptions)
 
                 If exceptions.Count > 0 Then Return False
 

@@ -87,14 +87,14 @@ Namespace EnvDTE
 #Region "Lines"
         Private ReadOnly Property LineCount() As Integer
             Get
-                Return Doc.Text.Split(ChrW(10)).Length
+                Return Doc.Text.Split(ControlChars.Lf).Length
             End Get
         End Property
 
         Private Function LineOf(ByVal Offset As Integer) As Integer
             Dim Line As Integer = 1
             For i As Integer = 0 To Offset - 1
-                If Doc.Text.Chars(i) = ChrW(10) Then Line += 1
+                If Doc.Text.Chars(i) = ControlChars.Lf Then Line += 1
             Next
             Return Line
         End Function
@@ -103,13 +103,13 @@ Namespace EnvDTE
             Line = Math.Max(1, Math.Min(Line, LineCount))
             Dim Offset As Integer = 0
             For i As Integer = 2 To Line
-                Offset = Doc.Text.IndexOf(ChrW(10), Offset) + 1
+                Offset = Doc.Text.IndexOf(ControlChars.Lf, Offset) + 1
             Next
             Return Offset
         End Function
 
         Private Function LineEnd(ByVal Line As Integer) As Integer
-            Dim Offset As Integer = Doc.Text.IndexOf(ChrW(10), LineStart(Line))
+            Dim Offset As Integer = Doc.Text.IndexOf(ControlChars.Lf, LineStart(Line))
             Return If(Offset = -1, Doc.Text.Length, Offset)
         End Function
 
@@ -177,7 +177,7 @@ Namespace EnvDTE
         Public Sub DeleteWhitespace(ByVal Direction As vsWhitespaceOptions)
             Dim First As Integer = LineOf(Math.Min(Anchor, Active))
             Dim Last As Integer = LineOf(Math.Max(Anchor, Active))
-            Dim Lines As New List(Of String)(Doc.Text.Split(ChrW(10)))
+            Dim Lines As New List(Of String)(Doc.Text.Split(ControlChars.Lf))
             If First = Last Then
                 While First > 1 AndAlso Lines(First - 2).Trim = String.Empty
                     First -= 1

@@ -114,13 +114,13 @@ Public Class CommonServicesTests
         File.WriteAllText(source, "file data")
         Assert.True(crypto.Encrypt(source, Path.Combine(Folder, "cipher.bin"), Errors))
         Assert.True(crypto.Decrypt(Path.Combine(Folder, "cipher.bin"), Path.Combine(Folder, "back.txt"), Errors))
-        Assert.Equal("file data", File.ReadAllText(Path.Combine(Folder, "back.txt")).TrimEnd(ChrW(0)))
+        Assert.Equal("file data", File.ReadAllText(Path.Combine(Folder, "back.txt")).TrimEnd(ControlChars.NullChar))
         ' Files longer than the new output keep none of their old bytes.
         File.WriteAllText(source, "new")
         File.WriteAllText(Path.Combine(Folder, "cipher.bin"), New String("x"c, 40))
         Assert.True(crypto.Encrypt(source, Path.Combine(Folder, "cipher.bin"), Errors))
         Assert.True(crypto.Decrypt(Path.Combine(Folder, "cipher.bin"), Path.Combine(Folder, "back.txt"), Errors))
-        Assert.Equal("new", File.ReadAllText(Path.Combine(Folder, "back.txt")).TrimEnd(ChrW(0)))
+        Assert.Equal("new", File.ReadAllText(Path.Combine(Folder, "back.txt")).TrimEnd(ControlChars.NullChar))
 
         Assert.Equal(8, crypto.GeneratePassword(8, Errors).Length)
         ' The first vowel and the first consonant are drawn too.

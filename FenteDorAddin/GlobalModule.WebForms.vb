@@ -71,7 +71,7 @@ Partial Module GlobalModule
         DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ApplicationObject.ExecuteCommand("View.ViewCode")
             '2. check file existence and prompt user to overwrite files
@@ -141,7 +141,7 @@ Partial Module GlobalModule
         TemplatesDir = GetTemplatesDirectory()
 
         'Start and read code aspx
-        ProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+        ProjectItem.Open(Constants.vsViewKindPrimary)
         ProjectItem.Document.Activate()
 
         ' CurrentDate is passed only to the code template; the markup transform below gets no
@@ -176,7 +176,7 @@ Partial Module GlobalModule
         End Try
         If OverwriteDesigner Then
             'start and read cs designer apsx
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ' Switching to the markup view makes ActiveDocument.Selection the .aspx text.
             ApplicationObject.ExecuteCommand("View.ViewMarkup")
@@ -261,7 +261,7 @@ Partial Module GlobalModule
         DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ApplicationObject.ExecuteCommand("View.ViewCode")
             '2. check file existence and prompt user to overwrite files
@@ -320,7 +320,7 @@ Partial Module GlobalModule
         TemplatesDir = GetTemplatesDirectory()
 
         'Start and read code aspx
-        ProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+        ProjectItem.Open(Constants.vsViewKindPrimary)
         ProjectItem.Document.Activate()
 
         XmlManager.Transform(CommandPath, TemplatesDir & CodeTemplate, ProjectsDirectory & "\temp.txt", Args)
@@ -348,7 +348,7 @@ Partial Module GlobalModule
         End Try
         If OverwriteDesigner Then
             'start and read cs designer apsx
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ApplicationObject.ExecuteCommand("View.ViewMarkup")
 
@@ -428,7 +428,7 @@ Partial Module GlobalModule
         DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ApplicationObject.ExecuteCommand("View.ViewCode")
             '2. check file existence and prompt user to overwrite files
@@ -487,7 +487,7 @@ Partial Module GlobalModule
         TemplatesDir = GetTemplatesDirectory()
 
         'Start and read code aspx
-        ProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+        ProjectItem.Open(Constants.vsViewKindPrimary)
         ProjectItem.Document.Activate()
 
         XmlManager.Transform(CommandPath, TemplatesDir & CodeTemplate, ProjectsDirectory & "\temp.txt", Args)
@@ -515,7 +515,7 @@ Partial Module GlobalModule
         End Try
         If OverwriteDesigner Then
             'start and read cs designer apsx
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ApplicationObject.ExecuteCommand("View.ViewMarkup")
 
@@ -661,7 +661,7 @@ Partial Module GlobalModule
                 TemplatesDir = GetTemplatesDirectory()
 
                 'Start and read code aspx
-                ProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+                ProjectItem.Open(Constants.vsViewKindPrimary)
                 ProjectItem.Document.Activate()
                 XmlManager.Transform(CommandPath, TemplatesDir & CodeTemplate, ProjectsDirectory & "\temp.txt", Args)
                 objSel = ApplicationObject.ActiveDocument.Selection
@@ -685,7 +685,7 @@ Partial Module GlobalModule
                 End Try
                 If OverwriteDesigner Then
                     'start and read cs designer apsx
-                    DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+                    DesignerProjectItem.Open(Constants.vsViewKindPrimary)
                     DesignerProjectItem.Document.Activate()
                     ApplicationObject.ExecuteCommand("View.ViewMarkup")
 
@@ -758,7 +758,7 @@ Partial Module GlobalModule
         DesignerProjectItem = OwnProjectItem(DesignerProjectItem, SourceFile & ".aspx", CurrentProject)
         If Not DesignerProjectItem Is Nothing Then
             'designer file exists
-            DesignerProjectItem.Open("{00000000-0000-0000-0000-000000000000}")
+            DesignerProjectItem.Open(Constants.vsViewKindPrimary)
             DesignerProjectItem.Document.Activate()
             ApplicationObject.ExecuteCommand("View.ViewCode")
             '2. check file existence and prompt user to overwrite files

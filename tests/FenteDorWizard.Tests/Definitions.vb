@@ -26,8 +26,7 @@ Friend Module Definitions
                 lookup.LPClass.Connection = Connection()
                 definition = lookup
             Case Else
-                Dim login As New LoginDataSourceManager With {.Name = name, .DLClass = New DLLoginClassManager With {.Connection = Connection()}}
-                definition = login
+                definition = New LoginDataSourceManager With {.Name = name, .DLClass = New DLLoginClassManager With {.Connection = Connection()}}
         End Select
         Dim folder As String = Path.Combine(Path.GetTempPath(), "wizard-definitions")
         Directory.CreateDirectory(folder)

@@ -96,17 +96,17 @@ Public Class Solution
     ''' VSWebSite; a mismatch fails the cast and is only shown in a message box.
     ''' </summary>
     Public Shared Sub AddReference(ByVal Proj As Project, ByVal AssemblyPath As String, ByVal IsWebProject As Boolean)
-        Dim ojbCSharpProjRefs As References
-        Dim objCSharpProj As VSProject
-        Dim objVbProj As VsWebSite.VSWebSite
+        Dim objReferences As References
+        Dim objVSProject As VSProject
+        Dim objWebSite As VsWebSite.VSWebSite
         Try
             If IsWebProject = False Then
-                objCSharpProj = Proj.Object
-                ojbCSharpProjRefs = objCSharpProj.References
-                ojbCSharpProjRefs.Add(AssemblyPath)
+                objVSProject = Proj.Object
+                objReferences = objVSProject.References
+                objReferences.Add(AssemblyPath)
             Else
-                objVbProj = Proj.Object
-                objVbProj.References.AddFromFile(AssemblyPath)
+                objWebSite = Proj.Object
+                objWebSite.References.AddFromFile(AssemblyPath)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
@@ -116,17 +116,17 @@ Public Class Solution
     ''' Same flag rule as the assembly overload, but this one adds a reference to another project.
     ''' </summary>
     Public Shared Sub AddReference(ByVal Proj As Project, ByVal ProjRef As Project, ByVal IsWebProject As Boolean)
-        Dim ojbCSharpProjRefs As References
-        Dim objCSharpProj As VSProject
-        Dim objVbProj As VsWebSite.VSWebSite
+        Dim objReferences As References
+        Dim objVSProject As VSProject
+        Dim objWebSite As VsWebSite.VSWebSite
         Try
             If IsWebProject = False Then
-                objCSharpProj = Proj.Object
-                ojbCSharpProjRefs = objCSharpProj.References
-                ojbCSharpProjRefs.AddProject(ProjRef)
+                objVSProject = Proj.Object
+                objReferences = objVSProject.References
+                objReferences.AddProject(ProjRef)
             Else
-                objVbProj = Proj.Object
-                objVbProj.References.AddFromProject(ProjRef)
+                objWebSite = Proj.Object
+                objWebSite.References.AddFromProject(ProjRef)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
@@ -137,16 +137,16 @@ Public Class Solution
     ''' </summary>
     Public Shared Sub AddWebReference(ByVal Proj As Project, ByVal WebFolder As String, ByVal WebUrl As String, ByVal IsWebProject As Boolean)
         Dim objRefItem As ProjectItem
-        Dim objCSharpProj2 As VSLangProj80.VSProject2
-        Dim objVbProj As VsWebSite.VSWebSite
+        Dim objVSProject2 As VSLangProj80.VSProject2
+        Dim objWebSite As VsWebSite.VSWebSite
         Try
             If IsWebProject = False Then
-                objCSharpProj2 = Proj.Object
-                objRefItem = objCSharpProj2.AddWebReference(WebUrl)
+                objVSProject2 = Proj.Object
+                objRefItem = objVSProject2.AddWebReference(WebUrl)
                 objRefItem.Name = WebFolder
             Else
-                objVbProj = Proj.Object
-                objVbProj.WebReferences.Add(WebUrl, "")
+                objWebSite = Proj.Object
+                objWebSite.WebReferences.Add(WebUrl, "")
             End If
         Catch ex As Exception
             MessageBox.Show(ex.ToString)

@@ -817,8 +817,8 @@ Public Class DataSourcesForm
         Dim MasterPageTempFilePath As String = GlobalModule.GetMiscDirectory & "\WebMasterPage.xml"
 
         Dim ElementName As String = String.Empty
-        Dim LoginClassPath As String = String.Empty
-        Dim CSharpPage As XmlDocument = Nothing
+        Dim DefinitionPath As String = String.Empty
+        Dim DefinitionDoc As XmlDocument = Nothing
         Dim PageName As String = String.Empty
 
         DisplayMessage("Generating code...")
@@ -865,15 +865,15 @@ Public Class DataSourcesForm
         For Each node As TreeNode In DataSourceCollection
 
             If node.Checked Then
-                LoginClassPath = CType(node.Tag, String)
-                CSharpPage = New XmlDocument
+                DefinitionPath = CType(node.Tag, String)
+                DefinitionDoc = New XmlDocument
                 Try
-                    CSharpPage.Load(LoginClassPath)
-                    ElementName = CSharpPage.DocumentElement.Name
-                    PageName = CSharpPage.DocumentElement.SelectSingleNode("//Name").InnerText
+                    DefinitionDoc.Load(DefinitionPath)
+                    ElementName = DefinitionDoc.DocumentElement.Name
+                    PageName = DefinitionDoc.DocumentElement.SelectSingleNode("//Name").InnerText
                 Catch ex As Exception
                 End Try
-                If Not CSharpPage Is Nothing Then
+                If Not DefinitionDoc Is Nothing Then
                     'both web and win generated code
                     If ElementName = "DataSource" Then
 
@@ -882,13 +882,13 @@ Public Class DataSourcesForm
                             'Search Form code
                             DisplayMessage("Generating " & PageName & " web search form code...")
                             If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                GenerateWebSearchForm(LoginClassPath, WebProj.Name, "VB")
+                                GenerateWebSearchForm(DefinitionPath, WebProj.Name, "VB")
                             Else
                                 ' ProjExt and FileExt are shared values set before each C#
                                 ' generator call; the VB branches leave them unchanged.
                                 ProjExt = "CSharp"
                                 FileExt = ".cs"
-                                GenerateWebSearchForm(LoginClassPath, WebProj.Name, "CSharp")
+                                GenerateWebSearchForm(DefinitionPath, WebProj.Name, "CSharp")
                             End If
 
 
@@ -904,11 +904,11 @@ Public Class DataSourcesForm
                             'Data Entry code
                             DisplayMessage("Generating " & PageName & " web data entry form code...")
                             If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                GenerateWebDataEntryForm(LoginClassPath, WebProj.Name, "VB")
+                                GenerateWebDataEntryForm(DefinitionPath, WebProj.Name, "VB")
                             Else
                                 ProjExt = "CSharp"
                                 FileExt = ".cs"
-                                GenerateWebDataEntryForm(LoginClassPath, WebProj.Name, "CSharp")
+                                GenerateWebDataEntryForm(DefinitionPath, WebProj.Name, "CSharp")
                             End If
 
                         Catch ex As Exception
@@ -929,7 +929,7 @@ Public Class DataSourcesForm
                             ' The url is "~/" plus the SearchScreenClass ClassName plus ".aspx".
                             ' For example, ClassName "CustomerSearch" gives
                             ' "~/CustomerSearch.aspx".
-                            UrlAttribute.Value = "~/" & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".aspx"
+                            UrlAttribute.Value = "~/" & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".aspx"
 
                             TitleAttribute.Value = PageName
 
@@ -945,7 +945,7 @@ Public Class DataSourcesForm
                         End Try
 
                         'dispose doc
-                        CSharpPage = Nothing
+                        DefinitionDoc = Nothing
                     End If
 
                     ' ElementName is still "DataSource" after the block above, so a data entry
@@ -958,11 +958,11 @@ Public Class DataSourcesForm
                             Try
                                 DisplayMessage("Generating " & PageName & " lookup code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateLookupClass(LoginClassPath, WebProj.Name, "VB")
+                                    GenerateLookupClass(DefinitionPath, WebProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateLookupClass(LoginClassPath, WebProj.Name, "CSharp")
+                                    GenerateLookupClass(DefinitionPath, WebProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -973,11 +973,11 @@ Public Class DataSourcesForm
 
                                 DisplayMessage("Generating " & PageName & " login code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateDLLoginClass(LoginClassPath, WebProj.Name, "VB")
+                                    GenerateDLLoginClass(DefinitionPath, WebProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateDLLoginClass(LoginClassPath, WebProj.Name, "CSharp")
+                                    GenerateDLLoginClass(DefinitionPath, WebProj.Name, "CSharp")
                                 End If
 
 
@@ -985,7 +985,7 @@ Public Class DataSourcesForm
                                 ' principal and identity classes are generated only for a login
                                 ' source whose code was produced. With several login sources
                                 ' checked, the last one wins.
-                                LoginDataSource = LoginClassPath
+                                LoginDataSource = DefinitionPath
 
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1000,17 +1000,17 @@ Public Class DataSourcesForm
                                 If chkSP.Checked Then
                                     Try
                                         'generate stored procedures if user wants
-                                        GenerateStoredProcedures(LoginClassPath, DLProj)
+                                        GenerateStoredProcedures(DefinitionPath, DLProj)
                                     Catch ex As Exception
 
                                     End Try
                                 End If
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateDLClass(LoginClassPath, WebProj.Name, "VB")
+                                    GenerateDLClass(DefinitionPath, WebProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateDLClass(LoginClassPath, WebProj.Name, "CSharp")
+                                    GenerateDLClass(DefinitionPath, WebProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1023,13 +1023,13 @@ Public Class DataSourcesForm
                                 DisplayMessage("Generating " & PageName & " business layer code...")
 
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateBLClass(LoginClassPath, WebProj.Name, Nothing, "VB", False)
-                                    GenerateBLChildAndCollectionClasses(LoginClassPath, WebProj.Name, WebProj.Name, "VB")
+                                    GenerateBLClass(DefinitionPath, WebProj.Name, Nothing, "VB", False)
+                                    GenerateBLChildAndCollectionClasses(DefinitionPath, WebProj.Name, WebProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateBLClass(LoginClassPath, WebProj.Name, Nothing, "CSharp", False)
-                                    GenerateBLChildAndCollectionClasses(LoginClassPath, WebProj.Name, WebProj.Name, "CSharp")
+                                    GenerateBLClass(DefinitionPath, WebProj.Name, Nothing, "CSharp", False)
+                                    GenerateBLChildAndCollectionClasses(DefinitionPath, WebProj.Name, WebProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1286,8 +1286,8 @@ Public Class DataSourcesForm
         Dim LoginFormTempFilePath As String = GetAssemblyDirectory() & "\Projects\Miscelleneous\WinLoginForm.xml"
 
         Dim ElementName As String = String.Empty
-        Dim LoginClassPath As String = String.Empty
-        Dim CSharpPage As XmlDocument = Nothing
+        Dim DefinitionPath As String = String.Empty
+        Dim DefinitionDoc As XmlDocument = Nothing
         Dim PageName As String = String.Empty
 
         DisplayMessage("Generating code...")
@@ -1321,15 +1321,15 @@ Public Class DataSourcesForm
         For Each node As TreeNode In DataSourceCollection
 
             If node.Checked Then
-                LoginClassPath = CType(node.Tag, String)
-                CSharpPage = New XmlDocument
+                DefinitionPath = CType(node.Tag, String)
+                DefinitionDoc = New XmlDocument
                 Try
-                    CSharpPage.Load(LoginClassPath)
-                    ElementName = CSharpPage.DocumentElement.Name
-                    PageName = CSharpPage.DocumentElement.SelectSingleNode("//Name").InnerText
+                    DefinitionDoc.Load(DefinitionPath)
+                    ElementName = DefinitionDoc.DocumentElement.Name
+                    PageName = DefinitionDoc.DocumentElement.SelectSingleNode("//Name").InnerText
                 Catch ex As Exception
                 End Try
-                If Not CSharpPage Is Nothing Then
+                If Not DefinitionDoc Is Nothing Then
                     'both web and win generated code
                     If ElementName = "DataSource" Then
 
@@ -1338,11 +1338,11 @@ Public Class DataSourcesForm
                             'Search Form code
                             DisplayMessage("Generating " & PageName & " win search form code...")
                             If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                GenerateWinSearchForm(LoginClassPath, WinProj.Name, "VB")
+                                GenerateWinSearchForm(DefinitionPath, WinProj.Name, "VB")
                             Else
                                 ProjExt = "CSharp"
                                 FileExt = ".cs"
-                                GenerateWinSearchForm(LoginClassPath, WinProj.Name, "CSharp")
+                                GenerateWinSearchForm(DefinitionPath, WinProj.Name, "CSharp")
                             End If
 
 
@@ -1358,11 +1358,11 @@ Public Class DataSourcesForm
                             'Data Entry code
                             DisplayMessage("Generating " & PageName & " win data entry form code...")
                             If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                GenerateWinDataEntryForm(LoginClassPath, WinProj.Name, "VB")
+                                GenerateWinDataEntryForm(DefinitionPath, WinProj.Name, "VB")
                             Else
                                 ProjExt = "CSharp"
                                 FileExt = ".cs"
-                                GenerateWinDataEntryForm(LoginClassPath, WinProj.Name, "CSharp")
+                                GenerateWinDataEntryForm(DefinitionPath, WinProj.Name, "CSharp")
                             End If
 
 
@@ -1397,9 +1397,9 @@ Public Class DataSourcesForm
                                 VBContent = VBContent & "string MethodName = " & """" & "mnu" & PageName & "_Click" & """" & ";" & System.Environment.NewLine
                                 VBContent = VBContent & "try" & System.Environment.NewLine
                                 VBContent = VBContent & "{" & System.Environment.NewLine
-                                VBContent = VBContent & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & " " & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & " = " & "new" & " " & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & "();" & System.Environment.NewLine
-                                VBContent = VBContent & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".MdiParent = this;" & System.Environment.NewLine
-                                VBContent = VBContent & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".Show();" & System.Environment.NewLine
+                                VBContent = VBContent & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & " " & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & " = " & "new" & " " & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & "();" & System.Environment.NewLine
+                                VBContent = VBContent & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".MdiParent = this;" & System.Environment.NewLine
+                                VBContent = VBContent & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".Show();" & System.Environment.NewLine
                                 VBContent = VBContent & "}" & System.Environment.NewLine
                                 VBContent = VBContent & "catch(Exception ex)" & System.Environment.NewLine
                                 VBContent = VBContent & "{" & System.Environment.NewLine
@@ -1409,8 +1409,8 @@ Public Class DataSourcesForm
                             Else
                                 VBContent = VBContent & "Dim MethodName As String = " & """" & "mnu" & PageName & "_Click" & """" & System.Environment.NewLine
                                 VBContent = VBContent & "Try" & System.Environment.NewLine
-                                VBContent = VBContent & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".MdiParent = Me" & System.Environment.NewLine
-                                VBContent = VBContent & CSharpPage.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".Show()" & System.Environment.NewLine
+                                VBContent = VBContent & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".MdiParent = Me" & System.Environment.NewLine
+                                VBContent = VBContent & DefinitionDoc.DocumentElement.SelectSingleNode("SearchScreenClass/@ClassName").Value & ".Show()" & System.Environment.NewLine
                                 VBContent = VBContent & "Catch ex As Exception" & System.Environment.NewLine
                                 VBContent = VBContent & "PublishException(ex, MethodName)" & System.Environment.NewLine
                                 VBContent = VBContent & "End Try"
@@ -1436,7 +1436,7 @@ Public Class DataSourcesForm
                         End Try
 
                         'dispose doc
-                        CSharpPage = Nothing
+                        DefinitionDoc = Nothing
                     End If
                     ' As in the web case, a "DataSource" element also falls into the Else branch,
                     ' so in a Win solution it gets data layer and business layer classes in the
@@ -1447,11 +1447,11 @@ Public Class DataSourcesForm
                             Try
                                 DisplayMessage("Generating " & PageName & " lookup code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateLookupClass(LoginClassPath, WinProj.Name, "VB")
+                                    GenerateLookupClass(DefinitionPath, WinProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateLookupClass(LoginClassPath, WinProj.Name, "CSharp")
+                                    GenerateLookupClass(DefinitionPath, WinProj.Name, "CSharp")
                                 End If
 
                             Catch ex As Exception
@@ -1463,14 +1463,14 @@ Public Class DataSourcesForm
 
                                 DisplayMessage("Generating " & PageName & " login code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateDLLoginClass(LoginClassPath, WinProj.Name, "VB")
+                                    GenerateDLLoginClass(DefinitionPath, WinProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateDLLoginClass(LoginClassPath, WinProj.Name, "CSharp")
+                                    GenerateDLLoginClass(DefinitionPath, WinProj.Name, "CSharp")
                                 End If
 
-                                LoginDataSource = LoginClassPath
+                                LoginDataSource = DefinitionPath
 
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1485,17 +1485,17 @@ Public Class DataSourcesForm
                                 If chkSP.Checked Then
                                     Try
                                         'generate stored procedures if user wants
-                                        GenerateStoredProcedures(LoginClassPath, DLProj)
+                                        GenerateStoredProcedures(DefinitionPath, DLProj)
                                     Catch ex As Exception
 
                                     End Try
                                 End If
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateDLClass(LoginClassPath, WinProj.Name, "VB")
+                                    GenerateDLClass(DefinitionPath, WinProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateDLClass(LoginClassPath, WinProj.Name, "CSharp")
+                                    GenerateDLClass(DefinitionPath, WinProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1509,15 +1509,15 @@ Public Class DataSourcesForm
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
 
                                     'criteria, Projectname, DatalayerName, Language   
-                                    GenerateBLClass(LoginClassPath, WinProj.Name, Nothing, "VB", False)
-                                    GenerateBLChildAndCollectionClasses(LoginClassPath, WinProj.Name, WinProj.Name, "VB")
+                                    GenerateBLClass(DefinitionPath, WinProj.Name, Nothing, "VB", False)
+                                    GenerateBLChildAndCollectionClasses(DefinitionPath, WinProj.Name, WinProj.Name, "VB")
                                 Else
 
                                     'criteria, Projectname, DatalayerName, Language
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateBLClass(LoginClassPath, WinProj.Name, WinProj.Name, "CSharp", False)
-                                    GenerateBLChildAndCollectionClasses(LoginClassPath, WinProj.Name, WinProj.Name, "CSharp")
+                                    GenerateBLClass(DefinitionPath, WinProj.Name, WinProj.Name, "CSharp", False)
+                                    GenerateBLChildAndCollectionClasses(DefinitionPath, WinProj.Name, WinProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1673,8 +1673,8 @@ Public Class DataSourcesForm
         Dim LoginDataSourcePath As String = String.Empty
 
         Dim ElementName As String = String.Empty
-        Dim LoginClassPath As String = String.Empty
-        Dim CSharpPage As XmlDocument = Nothing
+        Dim DefinitionPath As String = String.Empty
+        Dim DefinitionDoc As XmlDocument = Nothing
         Dim PageName As String = String.Empty
 
 
@@ -1686,29 +1686,29 @@ Public Class DataSourcesForm
         For Each node As TreeNode In DataSourceCollection
 
             If node.Checked Then
-                LoginClassPath = CType(node.Tag, String)
-                CSharpPage = New XmlDocument
+                DefinitionPath = CType(node.Tag, String)
+                DefinitionDoc = New XmlDocument
                 Try
-                    CSharpPage.Load(LoginClassPath)
-                    ElementName = CSharpPage.DocumentElement.Name
-                    PageName = CSharpPage.DocumentElement.SelectSingleNode("//Name").InnerText
+                    DefinitionDoc.Load(DefinitionPath)
+                    ElementName = DefinitionDoc.DocumentElement.Name
+                    PageName = DefinitionDoc.DocumentElement.SelectSingleNode("//Name").InnerText
                 Catch ex As Exception
                 End Try
 
 
                 ' Nothing is generated here outside Tier.
-                If Not CSharpPage Is Nothing Then
+                If Not DefinitionDoc Is Nothing Then
                     'Generate Tier Assembly
                     If AppType = Enumeration.ApplicationEnum.Tier Then
                         If ElementName = "Lookup" Then
                             Try
                                 DisplayMessage("Generating " & PageName & " lookup code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateLookupClass(LoginClassPath, DLProj.Name, "VB")
+                                    GenerateLookupClass(DefinitionPath, DLProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateLookupClass(LoginClassPath, DLProj.Name, "CSharp")
+                                    GenerateLookupClass(DefinitionPath, DLProj.Name, "CSharp")
                                 End If
 
                             Catch ex As Exception
@@ -1720,14 +1720,14 @@ Public Class DataSourcesForm
                             Try
                                 DisplayMessage("Generating " & PageName & " login code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateDLLoginClass(LoginClassPath, DLProj.Name, "VB")
+                                    GenerateDLLoginClass(DefinitionPath, DLProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateDLLoginClass(LoginClassPath, DLProj.Name, "CSharp")
+                                    GenerateDLLoginClass(DefinitionPath, DLProj.Name, "CSharp")
                                 End If
 
-                                LoginDataSourcePath = LoginClassPath
+                                LoginDataSourcePath = DefinitionPath
 
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1742,17 +1742,17 @@ Public Class DataSourcesForm
                                 If chkSP.Checked Then
                                     Try
                                         'generate stored procedures if user wants
-                                        GenerateStoredProcedures(LoginClassPath, DLProj)
+                                        GenerateStoredProcedures(DefinitionPath, DLProj)
                                     Catch ex As Exception
 
                                     End Try
                                 End If
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateDLClass(LoginClassPath, DLProj.Name, "VB")
+                                    GenerateDLClass(DefinitionPath, DLProj.Name, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
-                                    GenerateDLClass(LoginClassPath, DLProj.Name, "CSharp")
+                                    GenerateDLClass(DefinitionPath, DLProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
@@ -1777,8 +1777,8 @@ Public Class DataSourcesForm
         oSolution = CType(GlobalModule.ApplicationObject.Solution, EnvDTE80.Solution2)
 
         Dim ElementName As String = String.Empty
-        Dim LoginClassPath As String = String.Empty
-        Dim CSharpPage As XmlDocument = Nothing
+        Dim DefinitionPath As String = String.Empty
+        Dim DefinitionDoc As XmlDocument = Nothing
         Dim PageName As String = String.Empty
         Dim LoginDataSourcePath As String = String.Empty
 
@@ -1789,22 +1789,22 @@ Public Class DataSourcesForm
         For Each node As TreeNode In DataSourceCollection
 
             If node.Checked Then
-                LoginClassPath = CType(node.Tag, String)
-                CSharpPage = New XmlDocument
+                DefinitionPath = CType(node.Tag, String)
+                DefinitionDoc = New XmlDocument
                 Try
-                    CSharpPage.Load(LoginClassPath)
-                    ElementName = CSharpPage.DocumentElement.Name
-                    PageName = CSharpPage.DocumentElement.SelectSingleNode("//Name").InnerText
+                    DefinitionDoc.Load(DefinitionPath)
+                    ElementName = DefinitionDoc.DocumentElement.Name
+                    PageName = DefinitionDoc.DocumentElement.SelectSingleNode("//Name").InnerText
                 Catch ex As Exception
                 End Try
 
 
-                If Not CSharpPage Is Nothing Then
+                If Not DefinitionDoc Is Nothing Then
                     'Generate Tier Assembly
                     If AppType = Enumeration.ApplicationEnum.Tier Then
                         If ElementName = "LoginDataSource" Then
                             Try
-                                LoginDataSourcePath = LoginClassPath
+                                LoginDataSourcePath = DefinitionPath
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)
                             End Try
@@ -1812,16 +1812,16 @@ Public Class DataSourcesForm
                             Try
                                 DisplayMessage("Generating " & PageName & " business layer code...")
                                 If Solution.ProjectLanguage = Solution.LanguageEnum.VisualBasic Then
-                                    GenerateBLClass(LoginClassPath, BLProj.Name, Nothing, "VB", False)
-                                    GenerateBLChildAndCollectionClasses(LoginClassPath, BLProj.Name, Nothing, "VB")
+                                    GenerateBLClass(DefinitionPath, BLProj.Name, Nothing, "VB", False)
+                                    GenerateBLChildAndCollectionClasses(DefinitionPath, BLProj.Name, Nothing, "VB")
                                 Else
                                     ProjExt = "CSharp"
                                     FileExt = ".cs"
                                     ' The C# branch reads DLProj.Name, so without a data layer
                                     ' project it throws and the error only shows in the status
                                     ' strip. The VB branch passes Nothing instead.
-                                    GenerateBLClass(LoginClassPath, BLProj.Name, DLProj.Name, "CSharp", False)
-                                    GenerateBLChildAndCollectionClasses(LoginClassPath, BLProj.Name, DLProj.Name, "CSharp")
+                                    GenerateBLClass(DefinitionPath, BLProj.Name, DLProj.Name, "CSharp", False)
+                                    GenerateBLChildAndCollectionClasses(DefinitionPath, BLProj.Name, DLProj.Name, "CSharp")
                                 End If
                             Catch ex As Exception
                                 DisplayMessage("Error occured : " & ex.Message)

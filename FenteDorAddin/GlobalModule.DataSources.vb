@@ -785,15 +785,15 @@ Partial Module GlobalModule
         ' script is not run.
         If ObjectName = String.Empty Then Exit Sub
 
-        Using PermissionCon As New SqlConnection(ConnectionString)
+        Using connection As New SqlConnection(ConnectionString)
             ' Open sits outside the inner Try, so a connection failure propagates to the caller
             ' with no message box and no rollback.
-            PermissionCon.Open()
+            connection.Open()
 
-            Dim PermissionCmd As SqlCommand = PermissionCon.CreateCommand
-            Dim Trans As SqlTransaction = PermissionCon.BeginTransaction
-            PermissionCmd.Connection = PermissionCon
-            PermissionCmd.Transaction = Trans
+            Dim cmd As SqlCommand = connection.CreateCommand
+            Dim Trans As SqlTransaction = connection.BeginTransaction
+            cmd.Connection = connection
+            cmd.Transaction = Trans
 
             Try
                 ' Every piece runs on the same connection and transaction. A failure in any piece
@@ -802,8 +802,8 @@ Partial Module GlobalModule
 
                 For Each sql1 As String In sqlString
                     If sql1.Trim().Length = 0 Then Continue For
-                    PermissionCmd.CommandText = sql1.Trim
-                    PermissionCmd.ExecuteNonQuery()
+                    cmd.CommandText = sql1.Trim
+                    cmd.ExecuteNonQuery()
                 Next
 
                 'Change command object names to stored procedures
@@ -866,9 +866,9 @@ Partial Module GlobalModule
                 ' XmlDoc belongs to the caller. Renames made in memory before a failure stay in
                 ' it, even though the file on disk is left as it was.
                 Trans.Rollback()
-                ' PermissionCmd.CommandText holds the last piece sent to the server. When the
+                ' cmd.CommandText holds the last piece sent to the server. When the
                 ' error came from the script, that is the failing statement.
-                MessageBox.Show(ex.Message & Environment.NewLine & PermissionCmd.CommandText)
+                MessageBox.Show(ex.Message & Environment.NewLine & cmd.CommandText)
             End Try
         End Using
     End Sub

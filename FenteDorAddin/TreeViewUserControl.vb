@@ -144,7 +144,7 @@ Public Class TreeViewUserControl
         Try
             If Not Me.trrwDataSources.SelectedNode Is Nothing Then
                 Dim DSNode As DataSourceNode = Me.trrwDataSources.SelectedNode
-                Dim Ext As String
+                Dim CommandPath As String
                 Select Case DSNode.NodeType
                     Case FenteDorAddin.DataSourceNode.NodeEnum.DataEntry
                     Case FenteDorAddin.DataSourceNode.NodeEnum.Lookup
@@ -157,9 +157,9 @@ Public Class TreeViewUserControl
                 ' grandparent's text is the project name.
                 Program.ProjectName = DSNode.Parent.Parent.Text
 
-                Ext = Me.trrwDataSources.SelectedNode.Tag.ToString
+                CommandPath = Me.trrwDataSources.SelectedNode.Tag.ToString
                 Program.WizardType = Program.WizardEnum.DataSource
-                Program.Main(Ext)
+                Program.Main(CommandPath)
 
             End If
 

@@ -1,9 +1,9 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Does the host's part for the add-in (005): starts the Visual Studio stand-in, loads the add-in
-''' through Connect.OnConnection (which places its commands and shows the FenteDor Explorer),
-''' and runs the message loop until the host's window is closed.
+''' Does the host's part for the add-in (FenteDorAddin): starts the Visual Studio stand-in, loads
+''' the add-in through Connect.OnConnection (which places its commands and shows the FenteDor
+''' Explorer), and runs the message loop until the host's window is closed.
 ''' </summary>
 Module Program
     <STAThread()>

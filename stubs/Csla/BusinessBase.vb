@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's BusinessBase(Of T): an editable business object with new/dirty state,
 ' validation and authorization rules, n-level undo, data binding support and Save through the
-' data portal (written from its callers in VBNorthwindWinDemo and 006's FenteDor.Wizard.vb).
+' data portal (written from its callers in VBNorthwindWinDemo and the wizard's FenteDor.Wizard.vb).
 Imports System.Runtime.CompilerServices
 Imports System.Runtime.Serialization
 

@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's BusinessListBase(Of T, C): an editable, bindable list of child business
 ' objects that keeps the removed ones for deletion and takes part in its parent's n-level undo
-' (written from its callers in VBNorthwindWinDemo and 006's FenteDor.Wizard.vb).
+' (written from its callers in VBNorthwindWinDemo and the wizard's FenteDor.Wizard.vb).
 <Serializable()> _
 Public MustInherit Class BusinessListBase(Of T As BusinessListBase(Of T, C), C As Core.IEditableBusinessObject)
   Inherits BindingList(Of C)

@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's DataPortal (local, in-process): creates the business object and calls its
 ' DataPortal_XYZ method that takes the given criteria (written from its callers in
-' VBNorthwindWinDemo and 006's FenteDor.Wizard.vb).
+' VBNorthwindWinDemo and the wizard's FenteDor.Wizard.vb).
 Imports System.Runtime.ExceptionServices
 
 Public NotInheritable Class DataPortal

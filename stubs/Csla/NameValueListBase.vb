@@ -1,6 +1,6 @@
 ' Stand-in for CSLA .NET's NameValueListBase(Of K, V): a read-only list of key/value pairs for
-' lookups and combo boxes (written from its callers in VBNorthwindWinDemo and 006's
-' FenteDor.Wizard.vb).
+' lookups and combo boxes (written from its callers in VBNorthwindWinDemo and the
+' wizard's FenteDor.Wizard.vb).
 <Serializable()> _
 Public MustInherit Class NameValueListBase(Of K, V)
   Inherits BindingList(Of NameValueListBase(Of K, V).NameValuePair)

@@ -1,6 +1,6 @@
 Imports FenteDor.Wizard
 
-''' <summary>The explorer's toolbar: the solution wizard, opening a solution and the 006 wizard.</summary>
+''' <summary>The explorer's toolbar: the solution wizard, opening a solution and the wizard (FenteDor.Wizard).</summary>
 Public Class WizardTests
 
     <Fact>
@@ -55,7 +55,7 @@ Public Class WizardTests
     End Sub
 
     <Fact>
-    Public Sub ProjectDataSourceAndTableItemsStartThe006WizardOfTheirKind()
+    Public Sub ProjectDataSourceAndTableItemsStartTheWizardOfTheirKind()
         Using Host As New AddinHost
             Dim Started As New List(Of String)
             Dim Start As Action(Of Action) = Sub(Click)

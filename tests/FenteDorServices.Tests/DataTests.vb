@@ -41,7 +41,7 @@ Public Class DataTests
     Public Sub DataManagerReadsAndUpdatesThroughAWizardDefinitionFile()
         Dim connectionString As String = NewDatabase("definition.db")
         Dim definition As String = Path.GetFullPath("Customers.xml")
-        ' The form the wizard (006) serialises a DataSourceManager in.
+        ' The form the wizard (FenteDor.Wizard) serialises a DataSourceManager in.
         Dim wizardFile = <DataSource>
                              <Name>Customers</Name>
                              <DLClass ClassName="DLCustomers" DLNamespace="Northwind">

@@ -59,27 +59,27 @@ Public Class DataManager
             Dim oDBCommand As OracleClient.OracleCommand = CType(DBCommand, OracleClient.OracleCommand)
             Using oDBCommand
                 If oDBCommand.Connection.State = ConnectionState.Closed Then oDBCommand.Connection.Open()
-                Dim oSqlReader As OracleClient.OracleDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                Dim schemaTable As DataTable = oSqlReader.GetSchemaTable
-                oSqlReader.Close()
+                Dim oOracleReader As OracleClient.OracleDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Dim schemaTable As DataTable = oOracleReader.GetSchemaTable
+                oOracleReader.Close()
                 Return schemaTable
             End Using
         ElseIf TypeOf (DBCommand) Is OleDb.OleDbCommand Then
             Dim oDBCommand As OleDb.OleDbCommand = CType(DBCommand, OleDb.OleDbCommand)
             Using oDBCommand
                 If oDBCommand.Connection.State = ConnectionState.Closed Then oDBCommand.Connection.Open()
-                Dim oSqlReader As System.Data.OleDb.OleDbDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                Dim schemaTable As DataTable = oSqlReader.GetSchemaTable
-                oSqlReader.Close()
+                Dim oOleDbReader As System.Data.OleDb.OleDbDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Dim schemaTable As DataTable = oOleDbReader.GetSchemaTable
+                oOleDbReader.Close()
                 Return schemaTable
             End Using
         ElseIf TypeOf (DBCommand) Is Odbc.OdbcCommand Then
             Dim oDBCommand As Odbc.OdbcCommand = CType(DBCommand, Odbc.OdbcCommand)
             Using oDBCommand
                 If oDBCommand.Connection.State = ConnectionState.Closed Then oDBCommand.Connection.Open()
-                Dim oSqlReader As Odbc.OdbcDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                Dim schemaTable As DataTable = oSqlReader.GetSchemaTable
-                oSqlReader.Close()
+                Dim oOdbcReader As Odbc.OdbcDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Dim schemaTable As DataTable = oOdbcReader.GetSchemaTable
+                oOdbcReader.Close()
                 Return schemaTable
             End Using
         End If
@@ -105,22 +105,22 @@ Public Class DataManager
             Dim oDBCommand As OracleClient.OracleCommand = CType(DBCommand, OracleClient.OracleCommand)
             Using oDBCommand
                 If oDBCommand.Connection.State = ConnectionState.Closed Then oDBCommand.Connection.Open()
-                Dim oSqlReader As OracleClient.OracleDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                Return oSqlReader
+                Dim oOracleReader As OracleClient.OracleDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Return oOracleReader
             End Using
         ElseIf TypeOf (DBCommand) Is OleDb.OleDbCommand Then
             Dim oDBCommand As OleDb.OleDbCommand = CType(DBCommand, OleDb.OleDbCommand)
             Using oDBCommand
                 If oDBCommand.Connection.State = ConnectionState.Closed Then oDBCommand.Connection.Open()
-                Dim oSqlReader As System.Data.OleDb.OleDbDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                Return oSqlReader
+                Dim oOleDbReader As System.Data.OleDb.OleDbDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Return oOleDbReader
             End Using
         ElseIf TypeOf (DBCommand) Is Odbc.OdbcCommand Then
             Dim oDBCommand As Odbc.OdbcCommand = CType(DBCommand, Odbc.OdbcCommand)
             Using oDBCommand
                 If oDBCommand.Connection.State = ConnectionState.Closed Then oDBCommand.Connection.Open()
-                Dim oSqlReader As Odbc.OdbcDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                Return oSqlReader
+                Dim oOdbcReader As Odbc.OdbcDataReader = oDBCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Return oOdbcReader
             End Using
         End If
 

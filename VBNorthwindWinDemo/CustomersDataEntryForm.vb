@@ -231,10 +231,10 @@ Public Class CustomersDataEntryForm
             InitialDialogResult = SaveDialog.ShowDialog(Me)
             If InitialDialogResult = Windows.Forms.DialogResult.OK Then
                 Dim FileName As String = SaveDialog.FileName
-                Dim ColumnsToSkip As New System.Collections.Specialized.StringCollection
-                ' The key column is left out of the pivot.
-                ColumnsToSkip.Add("CustomerID")
-                FenteDor.Services.ExportManager.CreateXLPivotTable(ExportDataSet, ColumnsToSkip, FileName, True)
+                Dim PageFieldList As New System.Collections.Specialized.StringCollection
+                ' The key column is the pivot's only page field; the other columns become its row fields.
+                PageFieldList.Add("CustomerID")
+                FenteDor.Services.ExportManager.CreateXLPivotTable(ExportDataSet, PageFieldList, FileName, True)
             End If
         Catch ex As Exception
             PublishException(ex, CurrentMethodName)

@@ -181,9 +181,9 @@ Public Class OrdersDataEntryForm
             Dim ExportDataSet As DataSet = GetExportDataSet()
             Dim FileName As String = GetExportFileName("Excel files (*.xls)|*.xls|All files (*.*)|*.*")
             If FileName IsNot Nothing Then
-                Dim ColumnsToSkip As New System.Collections.Specialized.StringCollection
-                ColumnsToSkip.Add("OrderID")
-                CreateXLPivotTable(ExportDataSet, ColumnsToSkip, FileName, True)
+                Dim PageFieldList As New System.Collections.Specialized.StringCollection
+                PageFieldList.Add("OrderID")
+                CreateXLPivotTable(ExportDataSet, PageFieldList, FileName, True)
             End If
         Catch ex As Exception
             PublishException(ex, CurrentMethodName)

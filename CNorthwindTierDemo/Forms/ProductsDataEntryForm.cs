@@ -346,10 +346,10 @@ public partial class ProductsDataEntryForm : Form
             if (result == DialogResult.OK)
             {
                 var Filename = SaveDialog.FileName;
-var RowFieldList = new StringCollection();
-      // ProductID is the only row field of the pivot.
-      RowFieldList.Add("ProductID");
-    ExportManager.CreateXLPivotTable(ExportDataSet, RowFieldList, Filename, true);
+var PageFieldList = new StringCollection();
+      // ProductID is the only page field of the pivot; the other columns become its row fields.
+      PageFieldList.Add("ProductID");
+    ExportManager.CreateXLPivotTable(ExportDataSet, PageFieldList, Filename, true);
            }
         }
         catch (Exception ex)

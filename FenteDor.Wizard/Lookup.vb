@@ -418,9 +418,9 @@ Public Class Lookup
 
                     oleConnection.ConnectionString = ConnectionBuilderInstance.Connection.ConnectionString
                     oleConnection.Open()
-                    Dim sqlCmd As New OleDb.OleDbCommand("Select * from " & TableName, oleConnection)
+                    Dim cmd As New OleDb.OleDbCommand("Select * from " & TableName, oleConnection)
                     Dim dr As OleDb.OleDbDataReader
-                    dr = sqlCmd.ExecuteReader
+                    dr = cmd.ExecuteReader
 
                     Dim dt As DataTable
                     dt = dr.GetSchemaTable()

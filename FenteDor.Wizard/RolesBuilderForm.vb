@@ -1186,30 +1186,30 @@ Public Class RolesBuilderForm
             ' "Select RoleName From [User Roles] Where UserId = @UserId". Oracle ends with
             ' ":pUserId" instead, and ODBC ends with "?". Column names are inserted as shown in
             ' the trees, without brackets.
-            Dim sqlCommand As New Text.StringBuilder("Select ")
-            sqlCommand.Append(tvwRoleNameColumns.SelectedNode.Text + " From ")
+            Dim strBuffer As New Text.StringBuilder("Select ")
+            strBuffer.Append(tvwRoleNameColumns.SelectedNode.Text + " From ")
 
             ' Only table names that contain a space are bracketed, and any "]" inside is doubled.
             ' For example, "a]b c" becomes "[a]]b c]".
             If StrTable.IndexOf(" ") <> -1 Then
                 StrTable = "[" + StrTable.Replace("]", "]]") + "]"
             End If
-            sqlCommand.Append(StrTable)
+            strBuffer.Append(StrTable)
 
             ' The placeholder style follows Login.DLClass.Connection.Provider, while the trees
             ' were loaded through ConnectionBuilderInstance.Connection. Both must name the same
             ' provider, or the parameter marker will not match the source.
             If ConnectionBuilderInstance.Login.DLClass.Connection.Provider = ProviderType.ODBC Then
-                sqlCommand.Append(" Where " + tvwUserIdColumns.SelectedNode.Text + " = ?")
+                strBuffer.Append(" Where " + tvwUserIdColumns.SelectedNode.Text + " = ?")
             ElseIf ConnectionBuilderInstance.Login.DLClass.Connection.Provider = ProviderType.Oracle Then
-                sqlCommand.Append(" Where " + tvwUserIdColumns.SelectedNode.Text + " = :p" + tvwUserIdColumns.SelectedNode.Text)
+                strBuffer.Append(" Where " + tvwUserIdColumns.SelectedNode.Text + " = :p" + tvwUserIdColumns.SelectedNode.Text)
             Else
 
-                sqlCommand.Append(" Where " + tvwUserIdColumns.SelectedNode.Text + " = @" + tvwUserIdColumns.SelectedNode.Text)
+                strBuffer.Append(" Where " + tvwUserIdColumns.SelectedNode.Text + " = @" + tvwUserIdColumns.SelectedNode.Text)
 
             End If
             ConnectionBuilderInstance.Login.DLClass.RoleCommand.CommandType = EnumerationManager.CommandType.Table
-            ConnectionBuilderInstance.Login.DLClass.RoleCommand.CommandText = sqlCommand.ToString
+            ConnectionBuilderInstance.Login.DLClass.RoleCommand.CommandText = strBuffer.ToString
 
         End If
         ' The role-name selection is stored in both modes. Validateform must have returned True

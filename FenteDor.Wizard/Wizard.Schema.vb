@@ -407,7 +407,7 @@ Friend Class SchemaManager
 
         writer.Formatting = Xml.Formatting.Indented
 
-        Dim stream As System.Text.Decoder
+        Dim decoder As System.Text.Decoder
         Dim Buffer() As Byte
         Dim len As Integer
         Dim chars() As Char
@@ -478,9 +478,9 @@ Friend Class SchemaManager
             ' all of the written XML.
             writer.Flush()
             Buffer = strm.GetBuffer()
-            stream = System.Text.Encoding.UTF8.GetDecoder
+            decoder = System.Text.Encoding.UTF8.GetDecoder
             ReDim chars(Buffer.Length)
-            len = stream.GetChars(Buffer, 3, CInt(strm.Length) - 3, chars, 0)
+            len = decoder.GetChars(Buffer, 3, CInt(strm.Length) - 3, chars, 0)
             procXML = New String(chars, 0, len)
 
             writer.Close()
@@ -505,8 +505,8 @@ Friend Class SchemaManager
                 oleCon = Nothing
             End If
 
-            If Not stream Is Nothing Then
-                stream = Nothing
+            If Not decoder Is Nothing Then
+                decoder = Nothing
             End If
 
             If Not strm Is Nothing Then
@@ -545,7 +545,7 @@ Friend Class SchemaManager
         Dim queryDef As DAO.QueryDef
 
         Dim dbPath As String
-        Dim stream As System.Text.Decoder
+        Dim decoder As System.Text.Decoder
         Dim Buffer() As Byte
         Dim len As Integer
         Dim chars() As Char
@@ -611,9 +611,9 @@ Friend Class SchemaManager
 
             writer.Flush()
             Buffer = strm.GetBuffer()
-            stream = System.Text.Encoding.UTF8.GetDecoder
+            decoder = System.Text.Encoding.UTF8.GetDecoder
             ReDim chars(Buffer.Length)
-            len = stream.GetChars(Buffer, 3, CInt(strm.Length) - 3, chars, 0)
+            len = decoder.GetChars(Buffer, 3, CInt(strm.Length) - 3, chars, 0)
             procXML = New String(chars, 0, len)
 
             writer.Close()

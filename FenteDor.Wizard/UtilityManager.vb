@@ -606,16 +606,16 @@ Public Class UtilityManager
     ''' entry file.
     ''' </summary>
     Public Shared Sub SaveSQL(ByVal SqlDoc As String, ByVal TableName As String)
-        Dim ProjectName As String
+        Dim ProjectSQLFolder As String
         Dim ProjectSQLPath As String
 
         ' Saving SQL code to the filesystem
-        ProjectName = GetProjectDirectory(Program.ProjectName) + "\SQL"
-        If Not Directory.Exists(ProjectName) Then
-            Directory.CreateDirectory(ProjectName)
+        ProjectSQLFolder = GetProjectDirectory(Program.ProjectName) + "\SQL"
+        If Not Directory.Exists(ProjectSQLFolder) Then
+            Directory.CreateDirectory(ProjectSQLFolder)
         End If
 
-        ProjectSQLPath = ProjectName + "\" + TableName + ".sql"
+        ProjectSQLPath = ProjectSQLFolder + "\" + TableName + ".sql"
         If File.Exists(ProjectSQLPath) Then
             File.Delete(ProjectSQLPath)
         End If
@@ -2956,8 +2956,8 @@ Public Class UtilityManager
         Dim objRuleRow As Validation.ValidationTableRow
         ' Runs the select command built by BuildDBCommand. For a Table command, that is the
         ' plain column list without parameters.
-        Dim Cnn As IDbCommand = BuildDBCommand()
-        Dim dsvalidate As DataSet = DataManager.GetDatset(Cnn, True, 1)
+        Dim cmd As IDbCommand = BuildDBCommand()
+        Dim dsvalidate As DataSet = DataManager.GetDatset(cmd, True, 1)
         ' When the returned set has more than one table, the columns of the second one are
         ' used; otherwise those of the first.
         If dsvalidate.Tables.Count > 1 Then
@@ -3246,7 +3246,7 @@ Public Class UtilityManager
         End If
         Dim newConnString As String
         Dim newOledbConnString As String
-        Dim searchChar As Char = Chr(34)
+        Dim searchChar As Char = ControlChars.Quote
         ' Double quotes are removed from both connection strings before saving. The change is
         ' made on the live connection, so later tables keep the stripped strings.
         newConnString = ConnectionBuilderInstance.DataSource.DLClass.Connection.ConnectionString.Replace(searchChar, "")
@@ -3286,7 +3286,7 @@ Public Class UtilityManager
             End If
             Dim newConnString As String
             Dim newOledbConnString As String
-            Dim searchChar As Char = Chr(34)
+            Dim searchChar As Char = ControlChars.Quote
             newConnString = lp.LPClass.Connection.ConnectionString.Replace(searchChar, "")
             newOledbConnString = lp.LPClass.Connection.OledbConnectionString.Replace(searchChar, "")
             lp.LPClass.Connection.OledbConnectionString = newOledbConnString

@@ -151,7 +151,7 @@ Public Class DataManager
                 If MaxRecords > 0 Then
                     ' The adapter opens a closed connection for the fill and closes it again
                     ' afterwards. An already open connection is left open.
-                    oDataAdapter.Fill(oDataSet, 1, MaxRecords, "TableData")
+                    oDataAdapter.Fill(oDataSet, 0, MaxRecords, "TableData")
                 Else
                     oDataAdapter.Fill(oDataSet, "TableData")
                 End If
@@ -165,7 +165,7 @@ Public Class DataManager
                 oDataSet.Tables.Add(New DataTable("TableData"))
                 If FillSchema Then oDataAdapter.FillSchema(oDataSet, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(oDataSet, 1, MaxRecords, "TableData")
+                    oDataAdapter.Fill(oDataSet, 0, MaxRecords, "TableData")
                 Else
                     oDataAdapter.Fill(oDataSet, "TableData")
                 End If
@@ -179,7 +179,7 @@ Public Class DataManager
                 oDataSet.Tables.Add(New DataTable("TableData"))
                 If FillSchema Then oDataAdapter.FillSchema(oDataSet, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(oDataSet, 1, MaxRecords, "TableData")
+                    oDataAdapter.Fill(oDataSet, 0, MaxRecords, "TableData")
                 Else
                     oDataAdapter.Fill(oDataSet, "TableData")
                 End If
@@ -193,7 +193,7 @@ Public Class DataManager
                 oDataSet.Tables.Add(New DataTable("TableData"))
                 If FillSchema Then oDataAdapter.FillSchema(oDataSet, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(oDataSet, 1, MaxRecords, "TableData")
+                    oDataAdapter.Fill(oDataSet, 0, MaxRecords, "TableData")
                 Else
                     oDataAdapter.Fill(oDataSet, "TableData")
                 End If
@@ -221,7 +221,7 @@ Public Class DataManager
                 End If
                 If FillSchema Then oDataAdapter.FillSchema(Dataset, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(Dataset, 1, MaxRecords, Dataset.Tables(0).TableName)
+                    oDataAdapter.Fill(Dataset, 0, MaxRecords, Dataset.Tables(0).TableName)
                 Else
                     oDataAdapter.Fill(Dataset, Dataset.Tables(0).TableName)
                 End If
@@ -236,7 +236,7 @@ Public Class DataManager
                 End If
                 If FillSchema Then oDataAdapter.FillSchema(Dataset, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(Dataset, 1, MaxRecords, Dataset.Tables(0).TableName)
+                    oDataAdapter.Fill(Dataset, 0, MaxRecords, Dataset.Tables(0).TableName)
                 Else
                     oDataAdapter.Fill(Dataset, Dataset.Tables(0).TableName)
                 End If
@@ -251,7 +251,7 @@ Public Class DataManager
                 End If
                 If FillSchema Then oDataAdapter.FillSchema(Dataset, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(Dataset, 1, MaxRecords, Dataset.Tables(0).TableName)
+                    oDataAdapter.Fill(Dataset, 0, MaxRecords, Dataset.Tables(0).TableName)
                 Else
                     oDataAdapter.Fill(Dataset, Dataset.Tables(0).TableName)
                 End If
@@ -266,7 +266,7 @@ Public Class DataManager
                 End If
                 If FillSchema Then oDataAdapter.FillSchema(Dataset, SchemaType.Source)
                 If MaxRecords > 0 Then
-                    oDataAdapter.Fill(Dataset, 1, MaxRecords, Dataset.Tables(0).TableName)
+                    oDataAdapter.Fill(Dataset, 0, MaxRecords, Dataset.Tables(0).TableName)
                 Else
                     oDataAdapter.Fill(Dataset, Dataset.Tables(0).TableName)
                 End If

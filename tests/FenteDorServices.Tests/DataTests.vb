@@ -22,11 +22,13 @@ Public Class DataTests
         reader.Close()
         Assert.Equal(2, DataManager.GetTableSchema(selectAll()).Rows.Count)
         Assert.Equal(1, DataManager.GetDatset(selectAll(), True, 1).Tables("TableData").Rows.Count)
+        Assert.Equal("ALFKI", DataManager.GetDatset(selectAll(), True, 1).Tables("TableData").Rows(0)("CustomerID"))
         Assert.Equal(2, DataManager.GetDatset(selectAll(), "Customers").Tables("Customers").Rows.Count)
         Dim filled As New DataSet
         DataManager.GetDatset(selectAll(), filled)
         DataManager.GetDatset(selectAll(), filled, False, 1)
         Assert.Equal(3, filled.Tables("TableData").Rows.Count)
+        Assert.Equal("ALFKI", filled.Tables("TableData").Rows(2)("CustomerID"))
 
         Dim data As DataSet = DataManager.GetDatset(selectAll())
         data.Tables(0).Rows.Add("BERGS", "Berglunds")

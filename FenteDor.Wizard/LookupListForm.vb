@@ -50,9 +50,9 @@ Public Class LookupListForm
 
     ''' <summary>
     ''' Builds one LPClassManager per grid row that has a table. First every such row is checked for
-    ''' display, key and class name. The first missing value shows a message and returns.
+    ''' display, key and class name. The first missing value shows a message and returns False.
     ''' </summary>
-    Private Sub CreateLookups()
+    Private Function CreateLookups() As Boolean
 
         'loop through the gridview to validate that a column can be associated with a table
         For k As Integer = 0 To LookupListGrid.Rows.Count - 1
@@ -62,13 +62,13 @@ Public Class LookupListForm
 
                 If LookupListGrid.Rows(k).Cells(1).Value Is Nothing Then
                     MessageBox.Show("Display column for " & LookupListGrid.Rows(k).Cells(0).Value & " must selected")
-                    Exit Sub
+                    Return False
                 ElseIf LookupListGrid.Rows(k).Cells(2).Value Is Nothing Then
                     MessageBox.Show("Key column for " & LookupListGrid.Rows(k).Cells(0).Value & " must selected")
-                    Exit Sub
+                    Return False
                 ElseIf LookupListGrid.Rows(k).Cells(3).Value Is Nothing Then
                     MessageBox.Show("Class name for " & LookupListGrid.Rows(k).Cells(0).Value & " must entered")
-                    Exit Sub
+                    Return False
                 End If
             End If
         Next
@@ -152,7 +152,8 @@ Public Class LookupListForm
             End If
         Next
 
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Clears all grid rows and the table combo, then refills the combo from the current provider's
@@ -705,7 +706,7 @@ Public Class LookupListForm
     ''' </summary>
     Private Sub bntFinish_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bntFinish.Click
         Try
-            CreateLookups()
+            If Not CreateLookups() Then Return
             UtilityManager.SaveLookups(LookupsCol, Program.ProjectName)
             Program.ConnectionBuilderInstance.Close()
         Catch ex As Exception
@@ -749,7 +750,7 @@ Public Class LookupListForm
     Private Sub btnNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnNext.Click
 
         Try
-            CreateLookups()
+            If Not CreateLookups() Then Return
 
             If Program.TableListInstance Is Nothing Then
                 Program.TableListInstance = New TableListForm

@@ -247,6 +247,11 @@ Public Class FlowTests
                    form.Hide()
                End Sub)
         Program.LookupListInstance = Ui.Open(Function() New LookupListForm())
+        ' A lookup row with its table but no display column keeps the wizard on the list.
+        Ui.Run(Sub() Program.LookupListInstance.LookupListGrid.Rows.Add("Shippers"))
+        Assert.Equal({"Display column for Shippers must selected"}, Ui.Click(Program.LookupListInstance.btnNext).ToArray())
+        Assert.Equal({"LookupListForm"}, Ui.VisibleScreens().ToArray())
+        Ui.Run(Sub() Program.LookupListInstance.LookupListGrid.Rows.RemoveAt(0))
         Ui.Click(Program.LookupListInstance.btnNext)
         Assert.Equal({"TableListForm"}, Ui.VisibleScreens().ToArray())
         Ui.Click(Program.TableListInstance.btnPrevious)

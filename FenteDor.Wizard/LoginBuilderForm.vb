@@ -1303,6 +1303,12 @@ Public Class LoginBuilderForm
             Case EnumerationManager.CommandType.StoredProcedure
                 optSelectSP.Checked = True
                 LoadStoredProcedures()
+                For Each Node As TreeNode In tvwTables.Nodes
+                    If String.Compare(Node.Text, Program.ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.LoginCommand.ObjectName) = 0 Then
+                        tvwTables.SelectedNode = Node
+                        Exit For
+                    End If
+                Next
 
                 tvwPasswordColumns.Nodes.Clear()
                 tvwUserIDColumns.Nodes.Clear()

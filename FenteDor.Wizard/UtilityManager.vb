@@ -756,7 +756,8 @@ Public Class UtilityManager
                 End Try
 
             Catch ex As Exception
-                tran.Rollback()
+                ' A committed transaction has no connection left and is not rolled back.
+                If tran.Connection IsNot Nothing Then tran.Rollback()
                 ' cmd.CommandText still holds the last text sent. For a failing batch, the
                 ' message therefore shows the statement that broke.
                 MessageBox.Show(ex.Message + System.Environment.NewLine + cmd.CommandText)

@@ -146,8 +146,9 @@ Partial Module GlobalModule
 
             Catch ex As Exception
                 ' The message shows cmd.CommandText, which is the last batch that was sent. For a
-                ' batch failure this is the failing batch.
-                trans.Rollback()
+                ' batch failure this is the failing batch. A committed transaction has no
+                ' connection left and is not rolled back.
+                If trans.Connection IsNot Nothing Then trans.Rollback()
                 MessageBox.Show(ex.Message & Environment.NewLine & cmd.CommandText)
             End Try
         End Using

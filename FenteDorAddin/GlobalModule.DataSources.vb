@@ -864,8 +864,9 @@ Partial Module GlobalModule
 
             Catch ex As Exception
                 ' XmlDoc belongs to the caller. Renames made in memory before a failure stay in
-                ' it, even though the file on disk is left as it was.
-                Trans.Rollback()
+                ' it, even though the file on disk is left as it was. A committed transaction has
+                ' no connection left and is not rolled back.
+                If Trans.Connection IsNot Nothing Then Trans.Rollback()
                 ' cmd.CommandText holds the last piece sent to the server. When the
                 ' error came from the script, that is the failing statement.
                 MessageBox.Show(ex.Message & Environment.NewLine & cmd.CommandText)

@@ -1104,7 +1104,7 @@ Public Class DataSourcesForm
             Else
                 ProjExt = "CSharp"
                 FileExt = ".cs"
-                GenerateWebDefaultPage(WebProj.Name, "VB")
+                GenerateWebDefaultPage(WebProj.Name, "CSharp")
             End If
         Catch ex As Exception
             DisplayMessage("Error occured : " & ex.Message)

@@ -426,36 +426,31 @@ Namespace Data
                                 Catch ex As OdbcException
                                     ' Rollback undoes every row this package wrote in the shared
                                     ' transaction, including rows from earlier commands.
-                                    ' _transactionFailed then blocks the commit in Finally.
+                                    ' _transactionFailed then blocks the commit in Finally, and
+                                    ' the package ends once this row is recorded. Outside a
+                                    ' transaction, rows already written stay in place and the
+                                    ' next row is tried.
                                     If Me._inTransaction Then
                                         Me._transactionFailed = True
                                         Me._transaction.Rollback()
-                                    Else
-                                        ' Outside a transaction, rows already written stay in
-                                        ' place; only the command's own connection is closed.
-                                        If (Me._command.Connection.State = ConnectionState.Open) Then
-                                            Me._command.Connection.Close()
-                                        End If
                                     End If
                                     Dim dbException As DBExceptionService = Me.BuildOdbcException(ex, command, "OdbcService:ExecuteBatchCommand")
                                     exceptions.Add(dbException)
                                     Dim failedRow As DataRow = FailedRecords.Rows.Add(row.ItemArray)
                                     failedRow.RowError = ex.Message
                                     dbException = Nothing
+                                    If Me._inTransaction Then Return False
                                 Catch ex As System.Exception
                                     If Me._inTransaction Then
                                         Me._transactionFailed = True
                                         Me._transaction.Rollback()
-                                    Else
-                                        If (Me._command.Connection.State = ConnectionState.Open) Then
-                                            Me._command.Connection.Close()
-                                        End If
                                     End If
                                     Dim dbException As DBExceptionService = Me.BuildException(ex, command, "ExecuteBatchCommand")
                                     exceptions.Add(dbException)
                                     Dim failedRow As DataRow = FailedRecords.Rows.Add(row.ItemArray)
                                     failedRow.RowError = ex.Message
                                     dbException = Nothing
+                                    If Me._inTransaction Then Return False
                                 End Try
                             Next
                             ' Only a command's own connection is closed here. The shared one stays

@@ -487,15 +487,9 @@ Namespace Data
 
                         Catch oleEx As OleDbException
                             ' Inside a transaction the connection stays open so the Finally block
-                            ' can roll back. Outside one, this command's own connection is closed.
+                            ' can roll back. Outside one, the next row is tried.
                             If _inTransaction Then
                                 _transactionFailed = True
-                            Else
-                                If _command.Connection.State = ConnectionState.Open Then
-                                    _command.Connection.Close()
-
-                                End If
-
                             End If
                             Dim dbException As DBExceptionService = BuildOleDbException(oleEx, command, "OleDbService:ExecuteBatchCommand")
                             exceptions.Add(dbException)
@@ -509,11 +503,6 @@ Namespace Data
                             If _inTransaction Then
 
                                 _transactionFailed = True
-                            Else
-                                If _command.Connection.State = ConnectionState.Open Then
-                                    _command.Connection.Close()
-
-                                End If
                             End If
                             Dim dbException As DBExceptionService = BuildException(ex, command, "ExecuteBatchCommand")
                             exceptions.Add(dbException)

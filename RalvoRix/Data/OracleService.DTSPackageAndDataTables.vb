@@ -531,12 +531,11 @@ Namespace Data
                             ' Rollback undoes every row written so far under the shared
                             ' transaction, across all transactional commands, not just this
                             ' command. _transactionFailed then keeps the Finally block from
-                            ' committing.
+                            ' committing, and the package ends once this row is recorded.
+                            ' Outside a transaction the next row is tried.
                             If _inTransaction Then
                                 _transactionFailed = True
                                 _transaction.Rollback()
-                            ElseIf _command.Connection.State = ConnectionState.Open Then
-                                _command.Connection.Close()
                             End If
 
                             Dim exception As DBExceptionService = BuildOracleException(ex, DBTransferCommand, "OracleService:ExecuteDTSPackage")
@@ -546,13 +545,12 @@ Namespace Data
                             Dim errorDataRow As DataRow = FailedRecords.Rows.Add(dtsDataRow.ItemArray)
                             errorDataRow.RowError = ex.Message
                             exception = Nothing
+                            If _inTransaction Then GoTo exitPoint
 
                         Catch ex As System.Exception
                             If _inTransaction Then
                                 _transactionFailed = True
                                 _transaction.Rollback()
-                            ElseIf _command.Connection.State = ConnectionState.Open Then
-                                _command.Connection.Close()
                             End If
 
                             Dim exception As DBExceptionService = BuildException(ex, DBTransferCommand, "ExecuteDTSPackage")
@@ -560,6 +558,7 @@ Namespace Data
                             Dim errorDataRow As DataRow = FailedRecords.Rows.Add(dtsDataRow.ItemArray)
                             errorDataRow.RowError = ex.Message
                             exception = Nothing
+                            If _inTransaction Then GoTo exitPoint
 
                         End Try
 

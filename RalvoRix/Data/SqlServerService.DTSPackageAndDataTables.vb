@@ -401,19 +401,12 @@ Namespace Data
                         Catch sql As SqlException
                             ' Rollback undoes every write made so far on the shared transaction,
                             ' including rows from earlier commands. The transaction is then
-                            ' finished, so later rows bound to it also throw and are added to
-                            ' FailedRecords. _transactionFailed keeps the Finally block from
-                            ' committing.
+                            ' finished, so the package ends once this row is recorded.
+                            ' _transactionFailed keeps the Finally block from committing.
+                            ' Outside a transaction the next row is tried.
                             If _inTransaction Then
                                 _transactionFailed = True
                                 _transaction.Rollback()
-                            Else
-                                ' Outside a transaction only this command's own connection is
-                                ' closed. Later rows of the same command then fail on the closed
-                                ' connection and are recorded as failed too.
-                                If _command.Connection.State = ConnectionState.Open Then
-                                    _command.Connection.Close()
-                                End If
                             End If
                             Dim dbException As DBExceptionService
                             dbException = BuildSqlException(sql, dbCommand, "SqlServerService:ExecuteBatchCommand")
@@ -421,14 +414,11 @@ Namespace Data
                             Dim br As DataRow = FailedRecords.Rows.Add(dataRow.ItemArray)
                             br.RowError = sql.Message
                             dbException = Nothing
+                            If _inTransaction Then Return False
                         Catch e As System.Exception
                             If _inTransaction Then
                                 _transactionFailed = True
                                 _transaction.Rollback()
-                            Else
-                                If _command.Connection.State = ConnectionState.Open Then
-                                    _command.Connection.Close()
-                                End If
                             End If
                             Dim dbException As DBExceptionService
                             dbException = BuildException(e, dbCommand, "ExecuteBatchCommand")
@@ -436,6 +426,7 @@ Namespace Data
                             Dim br As DataRow = FailedRecords.Rows.Add(dataRow.ItemArray)
                             br.RowError = e.Message
                             dbException = Nothing
+                            If _inTransaction Then Return False
                         End Try
                     Next
                     ' Only the per-command connection is closed here. The shared transactional

@@ -366,6 +366,25 @@ Public Class DataServiceTests
     End Sub
 
     <Fact>
+    Public Sub TransferPackageRowsThatTheDatabaseRejects()
+        ' Ids 1 and 2 exist already, so their inserts fail; the rows after them are new.
+        Sql(Shop, "CREATE TABLE Staging(Id INTEGER, Name TEXT, Email TEXT, Age INTEGER)")
+        Sql(Shop, "INSERT INTO Staging VALUES (?,?,?,?),(?,?,?,?),(?,?,?,?)", 1, "Dup", "d@example.com", 20, 21, "New", "n@example.com", 20, 2, "Dup", "d@example.com", 20)
+        Dim transfers As New DBTransferPackage
+        transfers.Commands.Add(Transfer(SelectCommand("SELECT * FROM Staging ORDER BY rowid", "Staging")))
+        Assert.True(Data.ExecuteDTSPackage(transfers, Errors), Messages())
+        Assert.Equal("New", CStr(Sql(Shop, "SELECT Name FROM Customer WHERE Id = ?", 21)))
+        Assert.Equal(2, transfers.Commands(0).FailedRecords.Rows.Count)
+
+        ' In a transaction the first failure rolls back and ends the package, so nothing is written.
+        Sql(Shop, "UPDATE Staging SET Id = 22 WHERE Id = 21")
+        transfers.Commands(0).UseTransaction = True
+        Assert.False(Data.ExecuteDTSPackage(transfers, Errors))
+        Assert.Equal(1, transfers.Commands(0).FailedRecords.Rows.Count)
+        Assert.Equal(0L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = ?", 22)))
+    End Sub
+
+    <Fact>
     Public Sub LocalTransactionCommitsOrRollsBackItsCommands()
         Data.BeginTransaction()
         Assert.True(Data.ExecuteActionCommand(Action(Shop, "INSERT INTO Customer(Id, Name) VALUES (?, ?)", 8, "Lea"), Errors))

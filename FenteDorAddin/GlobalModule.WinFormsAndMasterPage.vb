@@ -866,8 +866,9 @@ Partial Module GlobalModule
             OverwriteUI = True
         End If
 
-        ' Only top-level items of the project are searched, for example "Site.master.vb" next to
-        ' "Site.master". The loop reuses projItem as its variable.
+        ' Top-level items of the project are searched first, for example "Site.master.vb" next to
+        ' "Site.master"; a web project nests it under "Site.master" instead. The loop reuses
+        ' projItem as its variable.
         For Each projItem In project.ProjectItems
             If projItem.Name = FormName & ".master" & FileExt Then
                 ' we found item
@@ -875,6 +876,9 @@ Partial Module GlobalModule
                 Exit For
             End If
         Next
+        If designerItem Is Nothing AndAlso Not masterPageItem Is Nothing Then
+            designerItem = masterPageItem.ProjectItems.Item(FormName & ".master" & FileExt)
+        End If
 
         ' Code file does not exist, create Visual Basic code file.
         If masterPageItem Is Nothing Then

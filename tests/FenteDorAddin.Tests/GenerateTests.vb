@@ -97,6 +97,22 @@ Public Class GenerateTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AMasterPageWithItsCodeNestedUnderItIsWrittenAgain()
+        Using Host As New AddinHost
+            Dim Site As EnvDTE.Project = Host.Solution("Site/").Projects.Item(1)
+            Site.ProjectItems.AddFromTemplate("MasterPage.zip", "WebMasterPageClass.master").ProjectItems.AddFromTemplate("Class.zip", "WebMasterPageClass.master.vb")
+            File.WriteAllText(Path.Combine(Host.Work, "Site/WebMasterPageClass.master.vb"), "' <overwrite_me>Y</overwrite_me>")
+            Host.Dte.ExecuteCommand("Window.CloseAllDocuments")
+            Dim T As String = "\VB.NET\Web\"
+            Host.Templates(T & "WebMasterPage.XSL", T & "WebMasterPageDesigner.XSL")
+            Host.SelectNode("Projects", "Miscellenous", "WebMasterPage")
+            Host.Reply(DialogResult.Yes)
+            Host.Menu("mnuGenerateWebMasterPage")
+            Assert.Equal(T & "WebMasterPage.XSL WebMasterPage", Host.Text("Site/WebMasterPageClass.master.vb"))
+        End Using
+    End Sub
+
     <Theory, InlineData("VB.NET", ".vbproj", ".vb", "/"), InlineData("CSharp", ".csproj", ".cs", ".cs/")>
     Public Sub GenerateAllLayersAsksWhichProjectIsWhichThenWritesEachLayerIntoItsProject(ByVal Lang As String, ByVal Kind As String, ByVal Ext As String, ByVal Site As String)
         Using Host As New AddinHost

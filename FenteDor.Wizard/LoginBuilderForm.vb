@@ -1298,8 +1298,9 @@ Public Class LoginBuilderForm
                         Exit For
                     End If
                 Next
-            ' The column lists are rebuilt from the procedure's result columns, and the saved user
-            ' id and password are matched by ColumnName.
+            ' The lists are rebuilt from the procedure's parameters, as selecting it does, and the
+            ' saved user id and password are matched by ColumnName, the parameter name without its
+            ' "@" or ":p" marker.
             Case EnumerationManager.CommandType.StoredProcedure
                 optSelectSP.Checked = True
                 LoadStoredProcedures()
@@ -1312,13 +1313,13 @@ Public Class LoginBuilderForm
 
                 tvwPasswordColumns.Nodes.Clear()
                 tvwUserIDColumns.Nodes.Clear()
-                GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwUserIDColumns)
-                GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwPasswordColumns)
+                ViewSPParameters(tvwTables.SelectedNode.Text, tvwUserIDColumns)
+                ViewSPParameters(tvwTables.SelectedNode.Text, tvwPasswordColumns)
 
 
                 'Set the User ID
                 For Each Node As TreeNode In tvwUserIDColumns.Nodes
-                    If String.Compare(Node.Text, Program.ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.LoginUserID.ColumnName) = 0 Then
+                    If String.Compare(Node.Text.Replace("@", "").Replace(":p", ""), Program.ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.LoginUserID.ColumnName) = 0 Then
                         tvwUserIDColumns.SelectedNode = Node
                         Exit For
                     End If
@@ -1326,7 +1327,7 @@ Public Class LoginBuilderForm
 
                 'Set the password
                 For Each Node As TreeNode In tvwPasswordColumns.Nodes
-                    If String.Compare(Node.Text, Program.ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.Password.ColumnName) = 0 Then
+                    If String.Compare(Node.Text.Replace("@", "").Replace(":p", ""), Program.ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.Password.ColumnName) = 0 Then
                         tvwPasswordColumns.SelectedNode = Node
                         Exit For
                     End If

@@ -1713,13 +1713,15 @@ Public Class RolesBuilderForm
                     Next objTreeNode
                     tvwRoleNameColumns.Nodes.Clear()
                     tvwUserIdColumns.Nodes.Clear()
-                    GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwUserIdColumns)
+                    ' The user id is a parameter of the procedure, as selecting it lists, and its
+                    ' saved ColumnName is the parameter name without its "@" or ":p" marker.
+                    ViewSPParameters(tvwTables.SelectedNode.Text, tvwUserIdColumns)
                     GenerateSPColumns(tvwTables.SelectedNode.Text, tvwTables, tvwRoleNameColumns)
                     ViewColumTables(tvwTables.SelectedNode.Text, tvwTables, tvwRoleNameColumns)
 
                     For Each objTreeNode As TreeNode In tvwUserIdColumns.Nodes
 
-                        If String.Compare(objTreeNode.Text, ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.RoleUserID.ColumnName) = 0 Then
+                        If String.Compare(objTreeNode.Text.Replace("@", "").Replace(":p", ""), ConnectionBuilderInstance.ExistingLoginDataSource.DLClass.RoleUserID.ColumnName) = 0 Then
                             tvwUserIdColumns.SelectedNode = objTreeNode
                             Exit For
                         End If

@@ -531,7 +531,8 @@ Public Class UtilityManager
     End Function
     ''' <summary>
     ''' Builds text such as "Select Id,Name From Customers" from the selected columns and
-    ''' ObjectName. With no column selected, the removed character is the space after "Select".
+    ''' ObjectName. With no column selected, the removed character is the space after "Select". A
+    ''' name with a space is bracketed unless the command screen has already bracketed it.
     ''' </summary>
     Public Shared Function BuildCommandTextWithoutParameters() As String
 
@@ -546,7 +547,11 @@ Public Class UtilityManager
         Next
 
         SQL.Remove(SQL.Length - 1, 1)
-        SQL.Append(" From " + ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName)
+        Dim objectName As String = ConnectionBuilderInstance.DataSource.DLClass.SelectCommand.ObjectName
+        If objectName.Contains(" ") AndAlso Not objectName.StartsWith("[") Then
+            objectName = "[" + objectName + "]"
+        End If
+        SQL.Append(" From " + objectName)
 
         Return SQL.ToString
     End Function

@@ -56,6 +56,10 @@ Public Class FlowTests
         Ui.Click(builder.btnNext)
         Dim command = Program.ConnectionBuilderInstance.DataSource.DLClass.SelectCommand
         Assert.Equal("Select OrderID,ProductID,Quantity From [Order Details] Where OrderID = @OrderID AND ProductID = @ProductID", command.CommandText)
+        ' The rules read the ticked columns from the name as this screen brackets it, or as the table list leaves it.
+        Assert.Equal("Select OrderID,ProductID,Quantity From [Order Details]", UtilityManager.BuildCommandTextWithoutParameters())
+        command.ObjectName = "Order Details"
+        Assert.Equal("Select OrderID,ProductID,Quantity From [Order Details]", UtilityManager.BuildCommandTextWithoutParameters())
         ' Built again with the first key unticked, that key stays in the columns that bind the Where.
         Ui.Run(Sub() builder.tvwColumns.Nodes(0).Checked = False)
         Ui.Click(builder.btnNext)

@@ -467,6 +467,12 @@ Namespace Data
                         Return False
                     End If
                 End If
+            Catch ex As System.Exception
+                ' An error that escapes the loop, such as a later command's connection failing to
+                ' open, fails the package, so the Finally block does not commit what earlier
+                ' commands wrote.
+                _transactionFailed = True
+                Throw
             Finally
                 ' Commit runs only when no transactional row failed and the connection is still
                 ' open. An early return after a failed Open skips it because _transactionFailed

@@ -530,6 +530,12 @@ Namespace Data
                     Return True
                 End If
                 Return False
+            Catch ex As System.Exception
+                ' An error that escapes the loop, such as a later command's connection failing to
+                ' open, fails the package, so the Finally block does not commit what earlier
+                ' commands wrote.
+                _transactionFailed = True
+                Throw
             Finally
                 ' Runs on every exit, including the early returns. Commit or rollback happens only
                 ' while the shared connection is still open, and the connection is always closed

@@ -584,6 +584,12 @@ exitPoint:
                     ExecuteDTSPackage = False
                 End If
 
+            Catch ex As System.Exception
+                ' An error that escapes the loop, such as a later command's connection failing to
+                ' open, fails the package, so the Finally block does not commit what earlier
+                ' commands wrote.
+                _transactionFailed = True
+                Throw
             Finally
                 If oracleConn IsNot Nothing Then
                     ' Commit runs only when no failure was recorded and the shared connection is

@@ -442,6 +442,12 @@ Namespace Data
                 Else
                     Return False
                 End If
+            Catch ex As System.Exception
+                ' An error that escapes the loop, such as a later command's connection failing to
+                ' open, fails the package, so the Finally block does not commit what earlier
+                ' commands wrote.
+                _transactionFailed = True
+                Throw
             Finally
                 ' Commit only happens when no row or command set _transactionFailed and the shared
                 ' connection is still open. It must come before the Close on the next line.

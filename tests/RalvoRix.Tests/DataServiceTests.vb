@@ -382,6 +382,16 @@ Public Class DataServiceTests
         Assert.False(Data.ExecuteDTSPackage(transfers, Errors))
         Assert.Equal(1, transfers.Commands(0).FailedRecords.Rows.Count)
         Assert.Equal(0L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = ?", 22)))
+
+        ' A later command whose database cannot be opened fails the package, and the row the
+        ' transactional command before it wrote is rolled back.
+        Dim written As New DBTransferPackage
+        written.Commands.Add(Transfer(SelectCommand("SELECT * FROM Staging WHERE Id = 22", "Staging")))
+        written.Commands(0).UseTransaction = True
+        written.Commands.Add(Transfer(SelectCommand("SELECT * FROM Staging WHERE Id = 22", "Staging")))
+        written.Commands(1).ConnectionString = "Driver=SQLite3;Database=" & IO.Path.Combine(Folder, "missing", "shop.db")
+        Assert.False(Data.ExecuteDTSPackage(written, Errors))
+        Assert.Equal(0L, CLng(Sql(Shop, "SELECT COUNT(*) FROM Customer WHERE Id = ?", 22)))
     End Sub
 
     <Fact>

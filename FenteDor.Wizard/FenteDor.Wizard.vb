@@ -793,6 +793,13 @@ Public Class ColumnManager
   <XmlAttribute()> _
   Public IsAutoIncrement As Boolean
 
+  ''' <summary>
+  ''' A copy with the same values, which can be renamed without renaming this column.
+  ''' </summary>
+  Public Function Clone() As ColumnManager
+    Return CType(MemberwiseClone(), ColumnManager)
+  End Function
+
 End Class
 #End Region
 

@@ -124,8 +124,10 @@ Public Class LookupListForm
                 'add display column to list
                 For Each col As ColumnManager In Me.DisplayColumnsCol
                     If col.ColumnName = LookupListGrid.Rows(i).Cells(1).Value Then
-                        ' The rename is made on the stored instance, which is also held in
-                        ' KeyColumnsCol. From here on, both lists see the bare name.
+                        ' The lookup renames its own copy, so the stored instance, which is also
+                        ' held in KeyColumnsCol, keeps its qualified name for the key search below
+                        ' and for a later call.
+                        col = col.Clone()
                         col.ColumnName = GetColumnName(LookupListGrid.Rows(i).Cells(1).Value.ToString)
                         LPDataClass.SelectCommand.ColumList.Add(col)
                         ' The display column is added before the key column, matching the order of
@@ -138,6 +140,7 @@ Public Class LookupListForm
                 'add key column to list
                 For Each col As ColumnManager In Me.KeyColumnsCol
                     If col.ColumnName = LookupListGrid.Rows(i).Cells(2).Value Then
+                        col = col.Clone()
                         col.ColumnName = GetColumnName(LookupListGrid.Rows(i).Cells(2).Value.ToString)
                         LPDataClass.SelectCommand.ColumList.Add(col)
                         LPDataClass.ValueColumn = col

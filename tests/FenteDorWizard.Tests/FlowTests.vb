@@ -243,7 +243,15 @@ Public Class FlowTests
         Dim project As String = "FlowProject" & Guid.NewGuid().ToString("N")
         Ui.Start(Program.WizardEnum.Project, "")
         Dim form = Program.ConnectionBuilderInstance
+        ' The lookup columns are read over ODBC, from a SQLite file.
+        Dim shop As String = "Driver=SQLite3;Database=" & Path.Combine(Path.GetTempPath(), project & ".db")
+        Using connection As New Data.Odbc.OdbcConnection(shop)
+            connection.Open()
+            Call New Data.Odbc.OdbcCommand("CREATE TABLE Shippers(ShipperID INTEGER PRIMARY KEY, CompanyName TEXT)", connection).ExecuteNonQuery()
+        End Using
         Ui.Run(Sub()
+                   form.Connection.Provider = EnumerationManager.ProviderType.ODBC
+                   form.Connection.ConnectionString = shop
                    form.Connection.ConnectionTimeout = 1
                    Program.ProjectName = project
                    form.DataSource.DLClass = New DLClassManager With {.Connection = form.Connection}
@@ -255,11 +263,22 @@ Public Class FlowTests
         Ui.Run(Sub() Program.LookupListInstance.LookupListGrid.Rows.Add("Shippers"))
         Assert.Equal({"Display column for Shippers must selected"}, Ui.Click(Program.LookupListInstance.btnNext).ToArray())
         Assert.Equal({"LookupListForm"}, Ui.VisibleScreens().ToArray())
-        Ui.Run(Sub() Program.LookupListInstance.LookupListGrid.Rows.RemoveAt(0))
+        Ui.Run(Sub()
+                   Dim row = Program.LookupListInstance.LookupListGrid.Rows(0)
+                   row.Cells(0).Value = "Shippers"
+                   row.Cells(1).Value = "Shippers.CompanyName"
+                   row.Cells(2).Value = "Shippers.ShipperID"
+               End Sub)
         Ui.Click(Program.LookupListInstance.btnNext)
         Assert.Equal({"TableListForm"}, Ui.VisibleScreens().ToArray())
         Ui.Click(Program.TableListInstance.btnPrevious)
         Assert.Equal({"LookupListForm"}, Ui.VisibleScreens().ToArray())
+        ' Going on a second time builds the lookup from the same columns again.
+        Ui.Click(Program.LookupListInstance.btnNext)
+        Dim lookup = Program.LookupListInstance.LookupsCol.Single().LPClass
+        Assert.Equal({"CompanyName", "ShipperID"}, {lookup.DisplayColumn.ColumnName, lookup.ValueColumn.ColumnName})
+        Assert.Equal("ShippersList", lookup.ClassName)
+        Ui.Click(Program.TableListInstance.btnPrevious)
         Ui.Click(Program.LookupListInstance.btnPrevious)
         Assert.Equal({"ConnectionBuilderForm"}, Ui.VisibleScreens().ToArray())
     End Sub

@@ -269,7 +269,8 @@ Partial Module GlobalModule
             Throw New System.ApplicationException("Data source not found")
         End If
 
-        Dim myProjectItem As Project = selProjects(0)
+        ' With no project selected in Solution Explorer the array is empty.
+        Dim myProjectItem As Project = If(selProjects.Length > 0, selProjects(0), Nothing)
 
         reader.Load(CommandPath)
         ' The class name comes from @ClassName on the root element, which must be present.

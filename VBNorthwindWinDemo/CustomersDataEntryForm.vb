@@ -409,6 +409,8 @@ Public Class CustomersDataEntryForm
         ' record stays bound in an editable form.
         EnableControls()
         BLCustomersObject = BLCustomers.GetRecord(CustomerID)
+        ' This opens an edit level, so Cancel rolls back the user's edits to the record as loaded.
+        BLCustomersObject.BeginEdit()
         ' Delete and "Export Current Record" act on the record shown, also after navigation.
         Me.CustomerID = CustomerID
         BLCustomersBindingSource.DataSource = BLCustomersObject

@@ -250,6 +250,8 @@ Public Class OrdersDataEntryForm
     Public Sub EditData(ByVal OrderID As Int32)
         EnableControls()
         BLOrdersObject = BLOrders.GetRecord(OrderID)
+        ' This opens an edit level, so Cancel rolls back the user's edits to the record as loaded.
+        BLOrdersObject.BeginEdit()
         Me.OrderID = OrderID
         BLOrdersBindingSource.DataSource = BLOrdersObject
     End Sub

@@ -754,6 +754,8 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 		// Gets the record by its CustomerID
 		EnableControls();
 		BLCustomersObject = BLCustomers.GetRecord(CustomerID);
+		// Open an undo level, so Cancel rolls back the user's edits to the record as loaded.
+		BLCustomersObject.BeginEdit();
 		this.CustomerID = CustomerID;
 		BLCustomersBindingSource.DataSource = BLCustomersObject;
 		BLCustomersOrdersBindingSource.DataSource = BLCustomersObject.OrdersCollection;

@@ -585,6 +585,8 @@ var PageFieldList = new StringCollection();
         // Fetch a fresh record on every navigation, so edits to the previous object are not
         // carried over.
         BLProductsObject = BLProducts.GetRecord(ProductID);
+        // Open an undo level, so Cancel rolls back the user's edits to the record as loaded.
+        BLProductsObject.BeginEdit();
         // Delete and "Export Current Record" act on the record shown, also after navigation.
         this.ProductID = ProductID;
         BLProductsBindingSource.DataSource = BLProductsObject;

@@ -143,8 +143,9 @@ Public Class DataManager
             Using oDataAdapter
                 oDataAdapter.SelectCommand = oDBCommand
                 oDataSet.Tables.Add(New DataTable("TableData"))
-                ' FillSchema runs first so primary keys exist before rows load. With a key
-                ' present, Fill updates rows whose key matches instead of appending duplicates.
+                ' FillSchema adds the source's schema, keys included, as a second table named
+                ' "Table", while the rows go into TableData. The wizard reads its column rules
+                ' from that second table.
                 If FillSchema Then oDataAdapter.FillSchema(oDataSet, SchemaType.Source)
                 ' MaxRecords of 0 or less means no limit. For example, 0 or -5 both load every
                 ' row.

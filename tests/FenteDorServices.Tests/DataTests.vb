@@ -21,8 +21,9 @@ Public Class DataTests
         Assert.Equal("ALFKI", reader("CustomerID"))
         reader.Close()
         Assert.Equal(2, DataManager.GetTableSchema(selectAll()).Rows.Count)
-        Assert.Equal(1, DataManager.GetDatset(selectAll(), True, 1).Tables("TableData").Rows.Count)
-        Assert.Equal("ALFKI", DataManager.GetDatset(selectAll(), True, 1).Tables("TableData").Rows(0)("CustomerID"))
+        Dim first As DataTable = DataManager.GetDatset(selectAll(), True, 1).Tables("TableData")
+        Assert.Equal(1, first.Rows.Count)
+        Assert.Equal("ALFKI", first.Rows(0)("CustomerID"))
         Assert.Equal(2, DataManager.GetDatset(selectAll(), "Customers").Tables("Customers").Rows.Count)
         Dim filled As New DataSet
         DataManager.GetDatset(selectAll(), filled)

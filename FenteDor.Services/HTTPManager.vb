@@ -133,11 +133,9 @@ Public Class HttpManager
 
 			If Not _headers Is Nothing Then
 				Dim head As String
-				' Enumerating a NameValueCollection yields its keys, and Headers.Add(String)
-				' takes one "name:value" line. Each key must therefore hold a whole header
-				' line.
+				' Enumerating a NameValueCollection yields its keys; each is sent with its value.
 				For Each head In _headers
-					request.Headers.Add(head)
+					request.Headers.Add(head, _headers(head))
 				Next
 			End If
 
@@ -206,7 +204,7 @@ Public Class HttpManager
 			If Not _headers Is Nothing Then
 				Dim head As String
 				For Each head In _headers
-					request.Headers.Add(head)
+					request.Headers.Add(head, _headers(head))
 				Next
 			End If
 			If Not _contentType Is Nothing Then
@@ -289,7 +287,7 @@ Public Class HttpManager
 			If Not _headers Is Nothing Then
 				Dim head As String
 				For Each head In _headers
-					request.Headers.Add(head)
+					request.Headers.Add(head, _headers(head))
 				Next
 			End If
 
@@ -342,7 +340,7 @@ Public Class HttpManager
 			If Not _headers Is Nothing Then
 				Dim head As String
 				For Each head In _headers
-					request.Headers.Add(head)
+					request.Headers.Add(head, _headers(head))
 				Next
 			End If
 			If Not _contentType Is Nothing Then
@@ -414,8 +412,7 @@ Public Class HttpManager
 			End If
 
 			If Not command.Headers Is Nothing AndAlso command.Headers.Count > 0 Then
-				' Copies every name/value pair of the command's collection, unlike the
-				' key-only loop in Post and Get.
+				' Copies every name/value pair of the command's collection, as Post and Get do.
 				request.Headers.Add(command.Headers)
 			End If
 			If Not command.ContentType Is Nothing Then

@@ -340,7 +340,7 @@ Partial Module GlobalModule
                                     'Load the xml document
                                     XmlDoc = New XmlDocument
                                     XmlDoc.Load(fileString)
-                                    NewParentNode.NodeType = DataSourceNode.NodeEnum.DataEntry
+                                    NewParentNode.NodeType = DataSourceNode.NodeEnum.Lookup
                                     'Give it the g icon
                                     NewParentNode.SelectedImageIndex = 4
                                     NewParentNode.ImageIndex = 4
@@ -383,7 +383,7 @@ Partial Module GlobalModule
                                     'Load the xml document
                                     XmlDoc = New XmlDocument
                                     XmlDoc.Load(fileString)
-                                    NewParentNode.NodeType = DataSourceNode.NodeEnum.DataEntry
+                                    NewParentNode.NodeType = DataSourceNode.NodeEnum.Login
                                     'Give it the g icon
                                     NewParentNode.SelectedImageIndex = 4
                                     NewParentNode.ImageIndex = 4

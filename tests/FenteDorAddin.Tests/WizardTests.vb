@@ -33,6 +33,12 @@ Public Class WizardTests
             Assert.Contains("<WinProject Name=""ShopWin""", File.ReadAllText(Path.Combine(AddinHost.DemoDir, "DataEntry/Orders.xml")))
             Assert.Empty(Host.Said)
             Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Visible AndAlso (TypeOf f Is FenteDorAddin.ApplicationTypeForm OrElse TypeOf f Is FenteDorAddin.DataSourcesForm))
+            ' The picker's tree of every project types each definition by its folder.
+            Dim All As New TreeView
+            GetType(FenteDorAddin.Connect).Assembly.GetType("FenteDorAddin.GlobalModule").GetMethod("LoadDataSources", New Type() {GetType(TreeView)}).Invoke(Nothing, New Object() {All})
+            Dim Kinds As Dictionary(Of String, FenteDorAddin.DataSourceNode.NodeEnum) = All.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "AddinTests").Nodes.Cast(Of TreeNode).SelectMany(Function(f) f.Nodes.Cast(Of FenteDorAddin.DataSourceNode)).ToDictionary(Function(n) n.Text, Function(n) n.NodeType)
+            Assert.Equal(FenteDorAddin.DataSourceNode.NodeEnum.Lookup, Kinds("Categories"))
+            Assert.Equal(FenteDorAddin.DataSourceNode.NodeEnum.Login, Kinds("Users"))
         End Using
     End Sub
 

@@ -443,9 +443,10 @@ Public Class CustomersDataEntryForm
             ' This re-opens an edit level, so Cancel rolls back to the saved state.
             BLCustomersObject.BeginEdit()
             ' Clearing the source first forces the binding source to rebind to the new instance
-            ' rather than treat it as the same object.
+            ' rather than treat it as the same object. The orders grid follows its orders.
             BLCustomersBindingSource.DataSource = Nothing
             BLCustomersBindingSource.DataSource = BLCustomersObject
+            BLCustomersOrdersBindingSource.DataSource = BLCustomersObject.OrdersCollection
             MessageBox.Show("Data saved successfully")
         Finally
             BLCustomersBindingSource.RaiseListChangedEvents = True

@@ -799,9 +799,10 @@ public class CustomersDataEntryForm : System.Windows.Forms.Form
 			BLCustomersObject.BeginEdit();
 			
 			// The previous operation broke the current edit so 
-			// assign the returned object to the binding source
+			// assign the returned object and its orders to the binding sources
 			BLCustomersBindingSource.DataSource = null;
 			BLCustomersBindingSource.DataSource = BLCustomersObject;
+			BLCustomersOrdersBindingSource.DataSource = BLCustomersObject.OrdersCollection;
 			
 			System.Windows.Forms.MessageBox.Show("Data saved successfully");
 

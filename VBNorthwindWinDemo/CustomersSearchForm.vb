@@ -108,6 +108,7 @@ Public Class CustomersSearchForm
                 If BLCustomers.CanEditObject Then
                     CustomersDataEntryForm.EditData(ID)
                 Else
+                    CustomersDataEntryForm.FormMode = "View"
                     CustomersDataEntryForm.ViewData(ID)
                 End If
                 CustomersDataEntryForm.Show()

@@ -109,6 +109,7 @@ Public Class OrdersSearchForm
                 If BLOrders.CanEditObject Then
                     OrdersDataEntryForm.EditData(ID)
                 Else
+                    OrdersDataEntryForm.FormMode = "View"
                     OrdersDataEntryForm.ViewData(ID)
                 End If
                 OrdersDataEntryForm.Show()

@@ -176,6 +176,7 @@ public class CustomersSearchForm : System.Windows.Forms.Form
                 }
                 else
                 {
+                    DataEntryForm.FormMode = "View";
                     DataEntryForm.ViewData(CustomerID);             
                 }
                 DataEntryForm.Show();

@@ -193,6 +193,7 @@ public class ProductsSearchForm : Form
                 else
                 {
                     // Load the data into the form for View
+                    frm.FormMode = "View";
                     frm.ViewData(ID);
                 }
 
